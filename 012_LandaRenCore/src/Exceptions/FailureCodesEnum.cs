@@ -1,0 +1,10 @@
+namespace LandaRen.Core.Exceptions
+{
+    public enum FailureCodesEnum
+    {
+        /// <summary>
+        /// Zero, so default(FailureCodesEnum) is General.
+        /// </summary>
+        General = 0
+    }
+}
