@@ -13,7 +13,8 @@ if [ -z "${DISPLAY:-}" ]; then
   sleep 1
 fi
 passed=0; failed=0
-for dll in tests/*/bin/Debug/*.Tests.dll; do
+for proj in $(dotnet sln Skate.sln list | grep -E '^tests/' | tr '\\' '/'); do
+  name=$(basename "$proj"); dll="$(dirname "$proj")/bin/Debug/${name%.*}.dll"
   out=$(timeout 900 mono "$runner" "$dll" -noshadow -parallel none 2>&1)
   rc=$?
   echo "$out" | grep -vE '^\s*$' | tail -n 40

@@ -14,7 +14,7 @@ namespace BIPRNDRVLib {
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfacesAttribute("BIPRNDRVLib._DBiPrnDrvEvents\0\0")]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate | System.Runtime.InteropServices.TypeLibTypeFlags.FControl)]
-    public class BiPrnDrvClass : _DBiPrnDrv, BiPrnDrv, _DBiPrnDrvEvents_Event {
+    public partial class BiPrnDrvClass : _DBiPrnDrv, BiPrnDrv, _DBiPrnDrvEvents_Event {
         
         /// <summary>
         /// Each call is forwarded to the COM object through the dispatch ID in DispId rather than

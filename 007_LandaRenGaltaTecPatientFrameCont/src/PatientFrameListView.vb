@@ -11,6 +11,10 @@ Public Class PatientFrameListView
         Delete = 0
         Edit = 1
         View = 2
+        ' The capture dialog's names for the two change links: the edit link at the card's right,
+        ' and the view link (hidden) that shares its place.
+        ChangeRight = Edit
+        ChangeLeft = View
 
     End Enum
 

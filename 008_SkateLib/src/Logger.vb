@@ -11,6 +11,8 @@ Public Class Logger
         fcError = 0
         fcInfo = 1
         fcWarning = 2
+        Information = fcInfo
+        Warning = fcWarning
     End Enum
 
     Private mstrLogPath As String = ""

@@ -12,6 +12,9 @@ Public Class Patient
         skNew = 0
         skHL7 = 1
         skUser = 2
+        EnteredByUser = skNew
+        skisPatientDemographicSystem = skHL7
+        GaltaTecDB = skUser
     End Enum
 
     ''' <summary>

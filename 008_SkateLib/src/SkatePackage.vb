@@ -264,6 +264,7 @@ Public Class SkatePackage
         BWHighContrast
         XPSPrint
         NETPrint
+        PhotoAssign = Photo
     End Enum
     Public Enum skFileTypes
         ImageFile
@@ -1302,6 +1303,7 @@ Public Class SkatePackage
                 captureType = Utilities.StringToInt(strTemp)
                 strTemp = Utilities.GetNodeValue(xNode, 2)
                 If Utilities.ValidDate(strTemp) Then captureDate = strTemp
+                numPages = Utilities.StringToInt(Utilities.GetNodeValue(xNode, 3))
                 sourcePath = Utilities.GetNodeValue(xNode, 4)
                 imageFilePath = Utilities.GetNodeValue(xNode, 5)
                 textFilePath = Utilities.GetNodeValue(xNode, 6)

@@ -9,6 +9,9 @@ Public Class cStandardField
         Payer = 6
         PatientInsuranceID = 7
         AdmitDate = 8
+        LastName = PatientLastName
+        FirstName = PatientFirstName
+        InsuranceID = PatientInsuranceID
     End Enum
 
     ''' <summary>
