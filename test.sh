@@ -12,6 +12,8 @@ if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:97
   sleep 1
 fi
+# a CUPS printer queue for the TIFF printing test (System.Drawing printing under Mono needs one)
+sh tests/LandaRenImaging.Tests/start-test-printer.sh >/dev/null 2>&1
 passed=0; failed=0
 for proj in $(dotnet sln Skate.sln list | grep -E '^tests/' | tr '\\' '/'); do
   name=$(basename "$proj"); dll="$(dirname "$proj")/bin/Debug/${name%.*}.dll"

@@ -16,6 +16,7 @@ namespace LandaRen.TraceVoice.Lib
         FTPUsernameOverride,
         FTPPasswordOverride,
         FTPPortOverride,
-        ViewMode
+        ViewMode,
+        EtfPath
     }
 }

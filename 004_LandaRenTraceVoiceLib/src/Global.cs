@@ -15,7 +15,8 @@ namespace LandaRen.TraceVoice.Lib
     {
         None = 1,
         Default = 2,
-        Custom = 3
+        Custom = 3,
+        CustomAnonymousProxy = 4
     }
 
     /// <summary>

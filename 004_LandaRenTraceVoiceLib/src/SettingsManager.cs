@@ -33,7 +33,7 @@ namespace LandaRen.TraceVoice.Lib
     {
       get
       {
-        var appSettingsPath = AppDirectory.FullName + @"\ApplicationSettings.xml";
+        var appSettingsPath = Path.Combine(AppDirectory.FullName, "ApplicationSettings.xml");
 
         if (!File.Exists(appSettingsPath))
         {
@@ -80,7 +80,7 @@ namespace LandaRen.TraceVoice.Lib
     {
       get
       {
-        return UsersDirectory.FullName + @"\UserSettings.xml";
+        return Path.Combine(UsersDirectory.FullName, "UserSettings.xml");
       }
     }
 

@@ -26,6 +26,13 @@ namespace LandaRen.TraceVoice.Lib
         AutoRecordAutoSave,
         ViewMode,
         AutoRecordAllowClose,
-        CustomUrlIntegrationOn
+        CustomUrlIntegrationOn,
+        AutoRecordSecondsToStart,
+        WaveFileDirectory,
+        LastUserName,
+        AutoSaveInterval,
+        StartWithWindows,
+        SkipSeconds,
+        PollingInterval
     }
 }

@@ -12,6 +12,11 @@ Public Class TiffPrinter
     Private mobjTiff As Image
     Private mobjFrameDim As FrameDimension
 
+    ''' <summary>
+    ''' The print controller the job goes through; Nothing keeps the document's own, the printer.
+    ''' </summary>
+    Public Property PrintController As PrintController
+
     Public Sub Dispose() Implements System.IDisposable.Dispose
         If Not mobjTiff Is Nothing Then
             mobjTiff.Dispose()
@@ -25,6 +30,7 @@ Public Class TiffPrinter
     Public Sub Print(ByVal TIFFPath As String, ByVal pPrinterName As String)
         Try
             mobjPrintDoc = New PrintDocument()
+            If PrintController IsNot Nothing Then mobjPrintDoc.PrintController = PrintController
             mobjTiff = Image.FromFile(TIFFPath)
 
             ' Each page of a multi-page TIFF is a frame along the first frame dimension. The page
@@ -88,15 +94,18 @@ Public Class TiffPrinter
             Dim tiffBounds As RectangleF = New RectangleF(0, 0, _
             mobjTiff.Width, mobjTiff.Height)
 
+            ' Mono leaves PrintableArea empty; there the page bounds stand in for it.
+            Dim printableArea As RectangleF = e.PageSettings.PrintableArea
+            If printableArea.IsEmpty Then printableArea = e.PageBounds
             Dim printSize As RectangleF
             ' A page wider than tall gets the full printable width but keeps its pixel height. Any
             ' other page is stretched to fill the whole printable area.
             If tiffBounds.Width > tiffBounds.Height Then
-                printSize = New RectangleF(0, 0, e.PageSettings.PrintableArea.Width, _
+                printSize = New RectangleF(0, 0, printableArea.Width, _
                     tiffBounds.Height)
             Else
-                printSize = New RectangleF(0, 0, e.PageSettings.PrintableArea.Width, _
-           e.PageSettings.PrintableArea.Height)
+                printSize = New RectangleF(0, 0, printableArea.Width, _
+           printableArea.Height)
 
             End If
 

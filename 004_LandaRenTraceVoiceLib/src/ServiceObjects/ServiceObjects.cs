@@ -1,7 +1,7 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
-using LandaRen.Core.Flags.DataAccess.FlagDataSet;
+using static LandaRen.Core.Flags.DataAccess.FlagDataSet;
 
 
 namespace LandaRen.TraceVoice.Lib.ServiceObjects

@@ -5,7 +5,6 @@ using System.Collections.ObjectModel;
 using System.Web;
 using System.Diagnostics;
 using LandaRen.Core.Servers.DataAccess;
-using LandaRen.Core.Servers.DataAccess.ServerDataSetTableAdapters;
 
 namespace LandaRen.Core.Servers
 {

@@ -3,13 +3,7 @@ using Microsoft.Practices.EnterpriseLibrary.Data;
 using LandaRen.Core;
 using LandaRen.Core.Alarms;
 using LandaRen.Core.Exceptions;
-using LandaRen.Core.Files;
-using LandaRen.Core.Notes;
-using LandaRen.Core.Invoices;
-using LandaRen.Core.FileTypes;
-using LandaRen.Core.Fax.FaxDefinitions;
 using LandaRen.Core.Fax;
-using LandaRen.Core.Medias;
 
 namespace LandaRen.Core.Utilities
 {

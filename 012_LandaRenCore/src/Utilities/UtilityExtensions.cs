@@ -68,6 +68,14 @@ namespace LandaRen.Core.Utilities
             }
         }
 
+        /// <summary>
+        /// The column's value as text; an empty string for a database null.
+        /// </summary>
+        public static string ToString(this IDataRecord dr, string columnName)
+        {
+            return Convert.ToString(dr[columnName]);
+        }
+
         public static bool HasColumn(this IDataRecord dr, string columnName)
         {
             for (int i = 0; i < dr.FieldCount; i++)

@@ -1,6 +1,5 @@
 using System;
 using System.Resources;
-using LandaRen.Core.Resources;
 
 namespace LandaRen.Core.Imaging.Exceptions
 {
