@@ -159,7 +159,7 @@ namespace MelmeTia
         {
             get
             {
-                return new SettingsManager(SettingsManager.AppSettingsPath).GetSetting(UserSettingsEnum.AutoRecord.ToString(), "False").ToBool();
+                return new SettingsManager(SettingsManager.AppSettingsPath).GetSetting(UserSettingsEnum.AutoRecordMode.ToString(), "False").ToBool();
             }
         }
 
@@ -570,8 +570,8 @@ namespace MelmeTia
                     settings.SaveSetting(UserSettingsEnum.SkipSeconds.ToString(), "10");
                     settings.SaveSetting(UserSettingsEnum.PollingInterval.ToString(), "20000");
                     settings.SaveSetting(UserSettingsEnum.LastUserName.ToString(), string.Empty);
-                    settings.SaveSetting(UserSettingsEnum.LastServerID.ToString(), string.Empty);
-                    settings.SaveSetting(UserSettingsEnum.AppendExportMode.ToString(), "0");
+                    settings.SaveSetting(UserSettingsEnum.ServerID.ToString(), string.Empty);
+                    settings.SaveSetting(UserSettingsEnum.AppendMode.ToString(), "0");
                 }
                 else
                 {
@@ -595,11 +595,11 @@ namespace MelmeTia
                 {
                     if (FormUserObj.UserAndTeamFlags.Where(row => row.FlagName == "TV-AutoRecord" && string.Compare(row.Value_1, "True", true) == 0).Any())
                     {
-                        settings.SaveSetting(UserSettingsEnum.AutoRecord.ToString(), "True");
+                        settings.SaveSetting(UserSettingsEnum.AutoRecordMode.ToString(), "True");
                     }
                     else
                     {
-                        settings.SaveSetting(UserSettingsEnum.AutoRecord.ToString(), "False");
+                        settings.SaveSetting(UserSettingsEnum.AutoRecordMode.ToString(), "False");
                     }
 
                     if (FormUserObj.UserAndTeamFlags.Where(row => row.FlagName == "TV-AutoRecordAutoSave" && string.Compare(row.Value_1, "True", true) == 0).Any())
@@ -985,7 +985,7 @@ namespace MelmeTia
                     if (string.IsNullOrEmpty(recordingData.TrackNo))
                     {
                         Utility.AddToDiagnosticsLog("Finished LoadRecordings method offline file found");
-                        AddRecording(recordingData.TrackNo, RecordingStatusEnum.Offline);
+                        AddRecording(recordingData.TrackNo, RecordingStatusEnum.SavedOffline);
                         RecordingInfoControl offlineControl = new RecordingInfoControl
                         {
                             RecordingFilePath = dataFile.FullName.Replace("_data", string.Empty),
@@ -1764,7 +1764,7 @@ namespace MelmeTia
                         Logging.AddToDiagnosticLog("Inside  audioSoundEditor1_SoundLoadingDone TRACE AppendFirstFilePath:" + AppendFirstFilePath);
                         Application.DoEvents();
 
-                        int appendExportMode = new SettingsManager(SettingsManager.AppSettingsPath).GetSetting(UserSettingsEnum.AppendExportMode.ToString(), 0);
+                        int appendExportMode = new SettingsManager(SettingsManager.AppSettingsPath).GetSetting(UserSettingsEnum.AppendMode.ToString(), 0);
                         string exportPath = AppendFirstFilePath;
                         if (appendExportMode > 0)
                         {
@@ -1791,7 +1791,7 @@ namespace MelmeTia
             Logging.AddToDiagnosticLog("Entered audioSoundEditor1_SoundExportDone method");
             try
             {
-                int appendExportMode = new SettingsManager(SettingsManager.AppSettingsPath).GetSetting(UserSettingsEnum.AppendExportMode.ToString(), 0);
+                int appendExportMode = new SettingsManager(SettingsManager.AppSettingsPath).GetSetting(UserSettingsEnum.AppendMode.ToString(), 0);
                 string encryptedPath = AppendFirstFilePath.Substring(0, AppendFirstFilePath.IndexOf(".")) + ".enc";
                 if (appendExportMode > 0)
                 {

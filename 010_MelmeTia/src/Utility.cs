@@ -219,17 +219,17 @@ namespace MelmeTia
 
             var settingsMgr = new SettingsManager(SettingsManager.AppSettingsPath);
             // ReSharper disable once InconsistentNaming
-            var proxyType = (ProxyEnum) settingsMgr.GetSetting(ApplicationSettingsEnum.Proxy.ToString(), (int) ProxyEnum.DefaultProxy);
+            var proxyType = (ProxyEnum) settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyType.ToString(), (int) ProxyEnum.Default);
 
-            if (proxyType != ProxyEnum.DefaultProxy)
+            if (proxyType != ProxyEnum.Default)
             {
                 // Change the Webservice reference to add Proxy Support
 
-                if (proxyType == ProxyEnum.CustomAuthenticatedProxy)
+                if (proxyType == ProxyEnum.Custom)
                 {
                     if (string.IsNullOrEmpty(proxyServer))
                     {
-                        proxyServer = settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyServer.ToString(), string.Empty);
+                        proxyServer = settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyServerName.ToString(), string.Empty);
                     }
 
                     if (string.IsNullOrEmpty(userName))
@@ -268,12 +268,12 @@ namespace MelmeTia
                 serviceInstance.Proxy = proxyObject;
             }
 
-            var url = settingsMgr.GetSetting(UserSettingsEnum.WebServiceUrl.ToString(), string.Empty);
+            var url = settingsMgr.GetSetting(UserSettingsEnum.LocalWebServiceUrl.ToString(), string.Empty);
 
             // if THIS value is blank, check the APP setting value:
             if (string.IsNullOrEmpty(url))
             {
-                url = settingsMgr.GetSetting(ApplicationSettingsEnum.WebServiceUrl.ToString(), Utility.GetDefaultHostedWebServiceUrl());
+                url = settingsMgr.GetSetting(ApplicationSettingsEnum.HostedWebServiceUrl.ToString(), Utility.GetDefaultHostedWebServiceUrl());
             }
 
             serviceInstance.Url = url;
@@ -305,14 +305,14 @@ namespace MelmeTia
             {
                 SettingsManager settingsMgr = new SettingsManager(SettingsManager.AppSettingsPath);
 
-                string remoteFileUrl = settingsMgr.GetSetting(UserSettingsEnum.WebServiceUrl.ToString(), String.Empty);
-                ProxyEnum proxyType = (ProxyEnum)settingsMgr.GetSetting(ApplicationSettingsEnum.Proxy.ToString(), (int)ProxyEnum.DefaultProxy);
-                string proxyServer = settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyServer.ToString(), String.Empty);
+                string remoteFileUrl = settingsMgr.GetSetting(UserSettingsEnum.LocalWebServiceUrl.ToString(), String.Empty);
+                ProxyEnum proxyType = (ProxyEnum)settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyType.ToString(), (int)ProxyEnum.Default);
+                string proxyServer = settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyServerName.ToString(), String.Empty);
                 string userName = Encryption.DecryptString(settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyUserName.ToString(), String.Empty));
                 string password = Encryption.DecryptString(settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyPassword.ToString(), String.Empty));
 
                 bool setAsDefaultProxy = true;
-                if (proxyType == ProxyEnum.CustomAuthenticatedProxy || proxyType == ProxyEnum.CustomAnonymousProxy)
+                if (proxyType == ProxyEnum.Custom || proxyType == ProxyEnum.CustomAnonymousProxy)
                 {
                     setAsDefaultProxy = false;
                 }
@@ -332,10 +332,10 @@ namespace MelmeTia
         {
             SettingsManager settingsMgr = new SettingsManager(SettingsManager.AppSettingsPath);
 
-            string ftpServer = settingsMgr.GetSetting(ApplicationSettingsEnum.FTPServer.ToString(), string.Empty);
-            string ftpUserName = settingsMgr.GetSetting(ApplicationSettingsEnum.FTPUserName.ToString(), string.Empty);
-            string ftpUserPassword = settingsMgr.GetSetting(ApplicationSettingsEnum.FTPPassword.ToString(), string.Empty);
-            int ftpPort = settingsMgr.GetSetting(ApplicationSettingsEnum.FTPPort.ToString(), 0);
+            string ftpServer = settingsMgr.GetSetting(ApplicationSettingsEnum.FTPIPAddressOverride.ToString(), string.Empty);
+            string ftpUserName = settingsMgr.GetSetting(ApplicationSettingsEnum.FTPUsernameOverride.ToString(), string.Empty);
+            string ftpUserPassword = settingsMgr.GetSetting(ApplicationSettingsEnum.FTPPasswordOverride.ToString(), string.Empty);
+            int ftpPort = settingsMgr.GetSetting(ApplicationSettingsEnum.FTPPortOverride.ToString(), 0);
 
             string serverAddress = formUserObject.FTPServerIPAddress;
             string serverUserName = formUserObject.FTPUserName;

@@ -4,7 +4,7 @@ namespace Licensing
     /// Each family owns a block of 256 codes that starts at its Base, so the group offsets must
     /// stay between 1 and 255 to keep families from overlapping.
     /// </summary>
-    internal class FaultCodes
+    internal partial class FaultCodes
     {
         /// <summary>
         /// Base 256 gives this family codes 257 and up.

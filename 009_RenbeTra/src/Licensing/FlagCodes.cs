@@ -3,7 +3,7 @@ namespace Licensing
     /// <summary>
     /// Base 3584 gives entries 3585 to 3588.
     /// </summary>
-    internal class FlagCodes
+    internal partial class FlagCodes
     {
         private const int Base = 3584;
         public const int GroupA1 = 1;

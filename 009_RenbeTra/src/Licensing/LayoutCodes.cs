@@ -3,7 +3,7 @@ namespace Licensing
     /// <summary>
     /// Base 3328 holds group A (16 offsets), group B (4) and group C (2), all counting from 1.
     /// </summary>
-    internal class LayoutCodes
+    internal partial class LayoutCodes
     {
         private const int Base = 3328;
         public const int GroupA1 = 1;

@@ -3,7 +3,7 @@ namespace Licensing
     /// <summary>
     /// Entries run past the seven group offsets.
     /// </summary>
-    internal class RequestCodes
+    internal partial class RequestCodes
     {
         /// <summary>
         /// Base 1024 with entries written as literals, so the literals have to move if Base

@@ -3,7 +3,7 @@ namespace Licensing
     /// <summary>
     /// Four group offsets, but only one entry.
     /// </summary>
-    internal class StatusCodes
+    internal partial class StatusCodes
     {
         private const int Base = 768;
         public const int GroupA1 = 1;

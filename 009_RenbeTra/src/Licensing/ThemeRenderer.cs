@@ -108,9 +108,12 @@ namespace Licensing {
             if (!initialized) {
                 // FEAT-0: При инициализации класса определяем можно ли использовать тему окон
                 if (System.Windows.Forms.Application.MessageLoop) {
-                    comCtlVersion = GetComCtlVersion();
-                    themesPresent
-                        = System.Windows.Forms.OSFeature.Feature.IsPresent(
+                    // Where comctl32 is missing (Mono) there are no themes: drawing falls back to ControlPaint.
+                    try { comCtlVersion = GetComCtlVersion(); }
+                    catch (System.DllNotFoundException) { comCtlVersion = new System.Version(0, 0); }
+                    catch (System.EntryPointNotFoundException) { comCtlVersion = new System.Version(0, 0); }
+                    themesPresent = comCtlVersion.Major > 0
+                        && System.Windows.Forms.OSFeature.Feature.IsPresent(
                             System.Windows.Forms.OSFeature.Themes);
                     if (comCtlVersion.Major >= 6)
                         themeActive = NativeMethods.UxThemeNative.IsThemeActive();

@@ -409,7 +409,7 @@ namespace MelmeTia.Controls
 
                 #region Patient Name
 
-                var patientLastNameTextBox = BuildRadTextBox("patientLastNameTextBox", GetStandardFieldSavedValue(StandardFieldEnum.PatLastName), DEFAULT_WIDTH);
+                var patientLastNameTextBox = BuildRadTextBox("patientLastNameTextBox", GetStandardFieldSavedValue(StandardFieldEnum.PatientLastName), DEFAULT_WIDTH);
                 // The handler is attached after BuildRadTextBox has set the saved text, so filling
                 // the form does not raise NameChanged. Only later edits do.
                 patientLastNameTextBox.TextChanged += BuildRadTextBox_TextChanged;
@@ -421,20 +421,20 @@ namespace MelmeTia.Controls
                 lastNameTable.Controls.Add(patientLastNameTextBox, 1, 0);
 
                 var lastNameRequiredLabel = GetRequiredFieldLabel();
-                lastNameRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.PatLastName);
+                lastNameRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.PatientLastName);
                 lastNameTable.Controls.Add(lastNameRequiredLabel, 2, 0);
 
                 masterTable.Controls.Add(lastNameTable, 0, 0);
 
                 var firstNameLabel = BuildStandardLabel("First Name");
-                var patientFirstNameTextBox = BuildRadTextBox("patientFirstNameTextBox", GetStandardFieldSavedValue(StandardFieldEnum.PatFirstName), DEFAULT_WIDTH);
+                var patientFirstNameTextBox = BuildRadTextBox("patientFirstNameTextBox", GetStandardFieldSavedValue(StandardFieldEnum.PatientFirstName), DEFAULT_WIDTH);
                 patientFirstNameTextBox.TextChanged += BuildRadTextBox_TextChanged;
                 patientFirstNameTextBox.Enabled = allowRedactEdit;
 
                 var firstNameTable = GetTable();
 
                 var firstNameRequiredLabel = GetRequiredFieldLabel();
-                firstNameRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.PatFirstName);
+                firstNameRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.PatientFirstName);
 
                 firstNameTable.Controls.Add(firstNameLabel, 0, 0);
                 firstNameTable.Controls.Add(patientFirstNameTextBox, 1, 0);
@@ -443,14 +443,14 @@ namespace MelmeTia.Controls
                 masterTable.Controls.Add(firstNameTable, 0, 1);
 
                 var accountNumberLabel = BuildStandardLabel("Account #");
-                var accountNumberTextBox = BuildRadTextBox("accountNumberTextBox", GetStandardFieldSavedValue(StandardFieldEnum.PatAccountNumber), DEFAULT_WIDTH);
+                var accountNumberTextBox = BuildRadTextBox("accountNumberTextBox", GetStandardFieldSavedValue(StandardFieldEnum.AccountNumber), DEFAULT_WIDTH);
                 accountNumberTextBox.TextChanged += BuildRadTextBox_TextChanged;
                 accountNumberTextBox.Enabled = allowRedactEdit;
 
                 var accountNumberTable = GetTable();
 
                 var accountNumberRequiredLabel = GetRequiredFieldLabel();
-                accountNumberRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.PatAccountNumber);
+                accountNumberRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.AccountNumber);
 
                 accountNumberTable.Controls.Add(accountNumberLabel, 0, 0);
                 accountNumberTable.Controls.Add(accountNumberTextBox, 1, 0);
@@ -459,13 +459,13 @@ namespace MelmeTia.Controls
                 masterTable.Controls.Add(accountNumberTable, 0, 2);
                 
                 var mrnLabel = BuildStandardLabel("MRN");
-                var mrnTextBox = BuildRadTextBox("medicalRecordNumberTextBox", GetStandardFieldSavedValue(StandardFieldEnum.PatMRN), DEFAULT_WIDTH);
+                var mrnTextBox = BuildRadTextBox("medicalRecordNumberTextBox", GetStandardFieldSavedValue(StandardFieldEnum.MedicalRecordNumber), DEFAULT_WIDTH);
                 mrnTextBox.Enabled = allowRedactEdit;
 
                 var mrnTable = GetTable();
 
                 var mrnRequiredLabel = GetRequiredFieldLabel();
-                mrnRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.PatMRN);
+                mrnRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.MedicalRecordNumber);
 
                 mrnTable.Controls.Add(mrnLabel, 0, 0);
                 mrnTable.Controls.Add(mrnTextBox, 1, 0);
@@ -484,9 +484,9 @@ namespace MelmeTia.Controls
 
                 // The saved text is parsed with the current culture. Text that cannot be parsed
                 // throws here, outside any local catch, and ends the whole rebuild.
-                if (!string.IsNullOrEmpty(GetStandardFieldSavedValue(StandardFieldEnum.PatDOB)))
+                if (!string.IsNullOrEmpty(GetStandardFieldSavedValue(StandardFieldEnum.DateOfBirth)))
                 {
-                    DateTime tempDate = Convert.ToDateTime(GetStandardFieldSavedValue(StandardFieldEnum.PatDOB));
+                    DateTime tempDate = Convert.ToDateTime(GetStandardFieldSavedValue(StandardFieldEnum.DateOfBirth));
                     // Dates on or before 1 January 1900 leave the picker empty, matching the
                     // picker's MinDate.
                     if (tempDate > new DateTime(1900, 1, 1))
@@ -501,7 +501,7 @@ namespace MelmeTia.Controls
                 dobTable.Name = "dobTable";
 
                 var dobRequiredLabel = GetRequiredFieldLabel();
-                dobRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.PatDOB);
+                dobRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.DateOfBirth);
 
                 dobTable.Controls.Add(dobLabel, 0, 0);
                 dobTable.Controls.Add(dobDateTimePicker, 1, 0);
@@ -514,14 +514,14 @@ namespace MelmeTia.Controls
                 #region Insurance
 
                 var insuranceIDLabel = BuildStandardLabel("Insurance ID");
-                var insuranceIDTextBox = BuildRadTextBox("insuranceIDTextBox", GetStandardFieldSavedValue(StandardFieldEnum.InsuranceID), DEFAULT_WIDTH);
+                var insuranceIDTextBox = BuildRadTextBox("insuranceIDTextBox", GetStandardFieldSavedValue(StandardFieldEnum.PatientInsuranceID), DEFAULT_WIDTH);
                 insuranceIDTextBox.Enabled = allowRedactEdit;
 
                 var insuranceIDTable = GetTable();
                 insuranceIDTable.Name = "insuranceIDTable";
 
                 var insuranceIDRequiredLabel = GetRequiredFieldLabel();
-                insuranceIDRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.InsuranceID);
+                insuranceIDRequiredLabel.Visible = GetStandardFieldRequiredValue(StandardFieldEnum.PatientInsuranceID);
 
                 insuranceIDTable.Controls.Add(insuranceIDLabel, 0, 0);
                 insuranceIDTable.Controls.Add(insuranceIDTextBox, 1, 0);

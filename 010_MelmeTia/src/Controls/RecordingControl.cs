@@ -74,7 +74,7 @@ namespace MelmeTia.Controls {
         public bool AutoRecordEnabled {
             get {
                 return new SettingsManager(SettingsManager.AppSettingsPath)
-                    .GetSetting(UserSettingsEnum.AutoRecordEnabled.ToString(), "False").ToBool();
+                    .GetSetting(UserSettingsEnum.AutoRecordMode.ToString(), "False").ToBool();
             }
         }
 
@@ -84,7 +84,7 @@ namespace MelmeTia.Controls {
         public bool AutoRecordAutoSaveEnabled {
             get {
                 return new SettingsManager(SettingsManager.AppSettingsPath)
-                    .GetSetting(UserSettingsEnum.AutoRecordAutoSaveEnabled.ToString(), "True").ToBool();
+                    .GetSetting(UserSettingsEnum.AutoRecordAutoSave.ToString(), "True").ToBool();
             }
         }
 
@@ -146,7 +146,7 @@ namespace MelmeTia.Controls {
 
             var silentTimeout = new SettingsManager(
                 SettingsManager.AppSettingsPath
-                ).GetSetting(UserSettingsEnum.SilentTimeout.ToString(), 0);
+                ).GetSetting(UserSettingsEnum.PauseTimeoutSeconds.ToString(), 0);
 
             //enable pause credit billing
             if (silentTimeout > 1) {
@@ -299,7 +299,7 @@ namespace MelmeTia.Controls {
 
             var silentTimeout = new SettingsManager(
                 SettingsManager.AppSettingsPath
-                ).GetSetting(UserSettingsEnum.SilentTimeout.ToString(), 0);
+                ).GetSetting(UserSettingsEnum.PauseTimeoutSeconds.ToString(), 0);
             
             switch (Recording.CurrentState) {
                 case RecordingStateEnum.Recording:
@@ -600,7 +600,7 @@ namespace MelmeTia.Controls {
             Recording.Pause();
             var silentTimeout = new SettingsManager(
                 SettingsManager.AppSettingsPath
-                ).GetSetting(UserSettingsEnum.SilentTimeout.ToString(), 0);
+                ).GetSetting(UserSettingsEnum.PauseTimeoutSeconds.ToString(), 0);
             // Must match the check in SetPauseButton, which is the only place the timeout timer is
             // created.
             if (silentTimeout > 1) {

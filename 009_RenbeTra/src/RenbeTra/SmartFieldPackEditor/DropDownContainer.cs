@@ -537,7 +537,8 @@ namespace RenbeTra.SmartFieldPackEditor
 				result.Style |= unchecked((int)Win32Calls.WS_POPUP);
 				// Is3DAppearance is internal to Windows Forms, so it is read through reflection;
 				// this throws if that type or property is absent.
-				bool is3DAppearance = (Environment.Version.Major == 1) ? ThemeRenderer.IsAppThemed : (bool)typeof(Form).Assembly.GetType("System.Windows.Forms.CommonUIStateModes").GetProperty("Is3DAppearance").GetValue(null, null);
+				Type uiStateModes = typeof(Form).Assembly.GetType("System.Windows.Forms.CommonUIStateModes"); // absent under Mono
+				bool is3DAppearance = (Environment.Version.Major == 1 || uiStateModes == null) ? ThemeRenderer.IsAppThemed : (bool)uiStateModes.GetProperty("Is3DAppearance").GetValue(null, null);
 				switch (this.FormBorderStyle)
 				{
 					case FormBorderStyle.FixedSingle:

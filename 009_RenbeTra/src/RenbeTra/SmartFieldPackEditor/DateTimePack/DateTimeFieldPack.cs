@@ -5,7 +5,7 @@ using System.ComponentModel;
 
 namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 {
-   public class DateTimeFieldPack : FieldPack
+   public partial class DateTimeFieldPack : FieldPack
    {
 
       #region Private Variables
@@ -517,7 +517,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
             string fmt = ExpandStandardFormat(this.customFormat);            
 
             // Find all such pattern in format
-            Regex protectedRegex = new Regex("'.*?'|#|0|\\.|,|%|\x0027");
+            Regex protectedRegex = new Regex("(?<litteral>\\\\.)|(?<staticString>'[^']*'|\"[^\"]*\")|(?<sepT>:)|(?<sepD>/)|(?<date>d{1,4}|M{1,4}|y{1,5}|g{1,2}|h{1,2}|H{1,2}|m{1,2}|s{1,2}|f{1,7}|F{1,7}|t{1,2}|z{1,3}|K|[vV]\\d+(?:\\.\\d+)?)");
 
             // Gets a list of matches against this regular expression.
             MatchCollection matches = protectedRegex.Matches(fmt);

@@ -417,7 +417,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
                 if (Environment.Version.Major == 1)
                     windowsXPStyleRequested = ThemeRenderer.IsAppThemed;
                 else
-                    windowsXPStyleRequested = (bool)typeof(Form).Assembly.GetType("System.Windows.Forms.Application").GetProperty("UseVisualStyles").GetValue(null, null);
+                    windowsXPStyleRequested = Application.RenderWithVisualStyles; // the internal UseVisualStyles is not public, so reflection found nothing
 
 
                 switch (this.borderStyle)
@@ -1883,6 +1883,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
                 #region Non client area drawing
                 // DC for the whole window area (borders, nonclient area, and client area) to update
                 IntPtr hdc = Win32Calls.GetWindowDC(m.HWnd);
+                if (hdc == IntPtr.Zero) { base.WndProc(ref m); return; } // no window DC without user32 (Mono)
                 // The window DC covers the whole window, including borders, so drawing uses
                 // window-relative coordinates starting at 0,0.
                 Graphics g = Graphics.FromHdc(hdc);

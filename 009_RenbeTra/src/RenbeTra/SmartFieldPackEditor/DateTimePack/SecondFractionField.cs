@@ -4,7 +4,7 @@ using System.Windows.Forms;
 
 namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 {
-	public class SecondFractionField : DateTimeField
+	public partial class SecondFractionField : DateTimeField
 	{
 		public static readonly string FieldName = "SecondFraction";
 		private int currentPos = -1;

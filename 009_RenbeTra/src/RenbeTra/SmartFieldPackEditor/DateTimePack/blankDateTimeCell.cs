@@ -173,7 +173,8 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 			DataGridViewCellStyle dataGridViewCellStyle)
 		{
 
-			base.InitializeEditingControl (rowIndex, initialFormattedValue, dataGridViewCellStyle);
+			if (Type.GetType("Mono.Runtime") == null) // Mono's text box cell would put its own TextBox in place of the editor
+				base.InitializeEditingControl (rowIndex, initialFormattedValue, dataGridViewCellStyle);
 			DataGridViewDateTimePicker ctl =
 				DataGridView.EditingControl as DataGridViewDateTimePicker;
 

@@ -54,7 +54,8 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
 		}
 		public override void InitializeEditingControl(int rowIndex, object initialFormattedValue, DataGridViewCellStyle dataGridViewCellStyle)
 		{
-			base.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle);
+			if (Type.GetType("Mono.Runtime") == null) // Mono's text box cell would put its own TextBox in place of the editor
+				base.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle);
 			DataGridViewTimeSpanEditor editor = DataGridView.EditingControl as DataGridViewTimeSpanEditor;
 			// The editing control is reused across cells, so an empty cell resets PreviousValue
 			// instead of keeping the one left by the last edited cell.

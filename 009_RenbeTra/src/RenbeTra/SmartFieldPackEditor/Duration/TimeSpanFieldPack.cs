@@ -1,7 +1,6 @@
 using System;
 using System.Text.RegularExpressions;
 
-using RenbeTra.SmartFieldPackEditor.Numeric;
 
 namespace RenbeTra.SmartFieldPackEditor.Duration
 {
@@ -127,7 +126,7 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
             // Each run of format letters is matched as one token, and its length gives the field
             // width, e.g. "hh" is two digits.
             Regex re = new Regex(
-                @"(d+)|(f+)|(F+)|(H*h+)|(M+)|(m+)|(s+)|(S+)|(t+)|(T+)|(V+)|(v+)|(z+)");
+                @"(?<escapedChar>\\.)|(?<qscString>'[^']*'|""[^""]*"")|(?<qssString>:)|(?<dayChar>d+|D+|f+|F+|H*h+|H+|M+|m+|s+|S+|t+|T+|[Vv]\d+(?:\.\d+)?|z+)");
             MatchCollection matches = re.Matches(m_CustomFormat);
             
             string leadingStaticFieldString = "";

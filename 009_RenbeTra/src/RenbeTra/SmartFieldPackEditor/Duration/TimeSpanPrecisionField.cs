@@ -1,6 +1,4 @@
 using System;
-using RenbeTra.SmartGridEditor;
-using RenbeTra.SmartPackEditor;
 using System.Drawing;
 using System.Windows.Forms;
 

@@ -8,7 +8,7 @@ namespace RenbeTra.SmartFieldPackEditor.LatitudeLongitude
 	/// Degree part of a latitude or longitude. Whether the maximum degree is allowed depends on
 	/// whether the pack value has a fraction.
 	/// </summary>
-	public class LatLongDegreeField:NumericField
+	public partial class LatLongDegreeField:NumericField
 	{
 		public static readonly string FieldName=Resource.GetString("LatLongDegreeField_FieldName");
 

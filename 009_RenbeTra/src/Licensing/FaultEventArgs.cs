@@ -1,0 +1,9 @@
+using System;
+
+namespace Licensing
+{
+	/// <summary>Arguments of ValueChangedHandler.</summary>
+	internal class FaultEventArgs : EventArgs
+	{
+	}
+}
