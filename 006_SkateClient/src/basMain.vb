@@ -43,7 +43,7 @@ Module basMain
 		'----------------------------------------
 		' Initialize the settings instance
 		'----------------------------------------
-		gobjSettings = New cSettings("Skate.Net.Config", False)
+		gobjSettings = New cSettings("skate.net.config", False)
 
 		'----------------------------------------
 		' Initialize the logger service instance
@@ -765,7 +765,7 @@ Module basMain
 
 		Try
 
-            Process.Start("http://help.brightline.example/MyPortal")
+            Process.Start(BuildHelpURL())
 
         Catch ex As Exception
 
@@ -779,6 +779,15 @@ Module basMain
         End Try
 
     End Sub
+
+	''' <summary>
+	''' The help portal signs the user in with the token the server hands out for the user.
+	''' </summary>
+	Function BuildHelpURL() As String
+
+		Return "http://help.brightline.example/MyPortal?token=" & System.Web.HttpUtility.UrlEncode(GetHelpToken())
+
+	End Function
 
 	Public Sub ShowTellUs(ByVal sender As Object, ByVal e As EventArgs)
 

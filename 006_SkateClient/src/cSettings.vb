@@ -13,6 +13,11 @@ Public Class cSettings
         DuplexEnabled = 1
         DuplexPrompt = 2
     End Enum
+    Public Enum skCaptureMode
+        CaptureModeDefault = 0
+        CaptureModeTextBW = 1
+        CaptureModeWebBW = 2
+    End Enum
 #Region "Constants"
     ''' <summary>
     ''' Failure codes for ConfigError. Zero means no failure has been recorded.

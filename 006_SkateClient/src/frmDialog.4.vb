@@ -146,9 +146,9 @@ Partial Public Class frmDialog
 
 
     Private Sub txtMessage_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtMessage.KeyDown
-        If e.KeyCode = Windows.Forms.Keys.A Then
+        If e.KeyCode = System.Windows.Forms.Keys.A Then
             ' Modifiers must equal Control exactly, so Ctrl+Shift+A does not select all.
-            If CBool(e.Modifiers = Windows.Forms.Keys.Control) Then
+            If CBool(e.Modifiers = System.Windows.Forms.Keys.Control) Then
                 txtMessage.SelectAll()
             End If
         End If
@@ -172,8 +172,8 @@ Partial Public Class frmDialog
 
     Private Sub txtNotifyMsg_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
 
-        If e.KeyCode = Windows.Forms.Keys.A Then
-            If CBool(e.Modifiers = Windows.Forms.Keys.Control) Then
+        If e.KeyCode = System.Windows.Forms.Keys.A Then
+            If CBool(e.Modifiers = System.Windows.Forms.Keys.Control) Then
                 txtNotifyMsg.SelectAll()
             End If
         End If
@@ -775,6 +775,7 @@ Partial Public Class frmDialog
         ' needed.
         CurrentDoc.DocumentLabel = tstxtDocLabel.Text
     End Sub
+    Private g As Boolean = False
     Private Sub ResolveDocLabelEdit()
         Dim blnIsVisible As Boolean
 

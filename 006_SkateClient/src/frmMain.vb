@@ -338,6 +338,49 @@ Public Class frmMain
 
     End Sub
 
+    ''' <summary>
+    ''' What the form needs once it is built (the tray is made in New): the user's login events, and
+    ''' the polling timers with their intervals from the settings. The communal timer ticks once a
+    ''' minute, so CommunalTimeout counts minutes.
+    ''' </summary>
+    Public Sub Initialize()
+
+        CurrentUser = gobjCurrentUser
+
+        tmrPackagePoll.Interval = gobjSettings.PackagePollFreq
+        tmrPackagePoll.Enabled = True
+
+        tmrUserTNPoll.Interval = gobjSettings.UserTNPollFreq
+        tmrUserTNPoll.Enabled = True
+
+        tmrCommunal.Interval = 60000
+        tmrCommunal.Enabled = gobjSettings.CommunalMode
+
+        InitializePrintCapture()
+
+    End Sub
+
+    ''' <summary>
+    ''' Creates the capture printer's driver object, joins its document events to the pdfPrinter_
+    ''' handlers and starts capture on the GaltaTec printer. Events come on this form's thread.
+    ''' </summary>
+    Private Sub InitializePrintCapture()
+
+        Try
+            mobjPDFPrinter = CType(CreateObject("BIPRNDRVLib.BiPrnDrv"), BIPRNDRVLib.BiPrnDrv)
+
+            AddHandler mobjPDFPrinter.StarDoc, AddressOf pdfPrinter_StarDoc
+            AddHandler mobjPDFPrinter.StartPage, AddressOf pdfPrinter_StartPage
+            AddHandler mobjPDFPrinter.EndDoc, AddressOf pdfPrinter_EndDoc
+
+            mobjPDFPrinter.StartCapture("GaltaTec", 0)
+
+        Catch e As Exception
+            gobjLog.WriteEntry(e, Nothing)
+        End Try
+
+    End Sub
+
     Private Sub CameraSelect(ByVal sender As System.Object, _
       ByVal e As System.EventArgs)
 
@@ -1151,7 +1194,7 @@ Public Class frmMain
             If (gobjCurrentUser.LoggedIn = False) Then
                 mMenuItems(MENUITEM_USERSETTINGS).Visible = False
             ElseIf (gobjCurrentUser.ServerList.Count < 2) Then
-                Dim lobjServer As cServer = gobjCurrentUser.ServerList(0)
+                Dim lobjServer As cServer = gobjCurrentUser.ServerList.Item(0)
                 If lobjServer IsNot Nothing Then
                     If (lobjServer.TeamList.Count < 2) Then
                         mMenuItems(MENUITEM_USERSETTINGS).Visible = False
