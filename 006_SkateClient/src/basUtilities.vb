@@ -473,6 +473,14 @@ Module basUtilities
 			lobjParams.Param(0) = lobjParam
 			lobjBmp.SaveAdd(lobjParams)
 
+		Catch ex As NotImplementedException
+			' Mono's libgdiplus has no SaveAdd: the pages are written by the managed TIFF writer.
+			Try
+				WriteMultiPageTiff(pFilePath, pBmpArray)
+			Catch ex2 As Exception
+				gobjLog.WriteEntry(ex2)
+				Return False
+			End Try
 		Catch ex As Exception
 			gobjLog.WriteEntry(ex)
 			Return False

@@ -116,14 +116,22 @@ Public Class FrmMainTests
 
     <Fact>
     Public Sub DeleteUserProfilesRemovesTheStoredProfiles()
+        Dim profiles As String() = Directory.GetFiles(mobjSaved.UsersDirectory, "*.xml")
+        Dim kept As Byte()() = profiles.Select(Function(f) File.ReadAllBytes(f)).ToArray()
         Dim profile As String = Path.Combine(mobjSaved.UsersDirectory, "settings-test-user.xml")
         File.WriteAllText(profile, "<User/>")
-        Using form As SkateSettings.frmMain = Open("Yes")
-            Expand(form)
-            Find(Of Button)(form, "cmdDeleteProfiles").PerformClick()
-        End Using
-        Assert.False(File.Exists(profile))
-        Assert.Contains("successfully deleted", mstrMessages(1))
+        Try
+            Using form As SkateSettings.frmMain = Open("Yes")
+                Expand(form)
+                Find(Of Button)(form, "cmdDeleteProfiles").PerformClick()
+            End Using
+            Assert.Empty(Directory.GetFiles(mobjSaved.UsersDirectory, "*.xml"))
+            Assert.Contains("successfully deleted", mstrMessages(1))
+        Finally
+            For i As Integer = 0 To profiles.Length - 1
+                File.WriteAllBytes(profiles(i), kept(i))
+            Next
+        End Try
     End Sub
 
 End Class
