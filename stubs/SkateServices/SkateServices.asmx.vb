@@ -113,18 +113,31 @@ Public Class SkateServices
 
     ''' <summary>
     ''' Reads the package with SkatePackage.LoadXML and keeps it in packages/ under its track number.
+    ''' A photo package carries no track number: it is kept as photo-<CaptureID>.xml, and its photo
+    ''' becomes the visit's photo that GetPatientPhoto answers.
     ''' </summary>
     <WebMethod(), SoapHeader("SKInfoHeaderValue", Direction:=SoapHeaderDirection.InOut)>
     Public Function UploadPackage(ByVal PackageXML As String) As Boolean
         SetError(0, "")
         Dim lstrXML As String = SkateStore.Decrypt(PackageXML)
         Dim lobjPackage As New SkateLib.SkatePackage(SkateStore.Log)
-        If lstrXML.Length = 0 OrElse Not lobjPackage.LoadXML(lstrXML) OrElse lobjPackage.TrackNo <= 0 Then
+        If lstrXML.Length = 0 OrElse Not lobjPackage.LoadXML(lstrXML) Then
+            SetError(4, "The package could not be read.")
+            Return False
+        End If
+        Dim lflgPhoto As Boolean = (lobjPackage.CaptureType = SkateLib.SkatePackage.skCaptureTypes.Photo)
+        If lobjPackage.TrackNo <= 0 AndAlso Not lflgPhoto Then
             SetError(4, "The package could not be read.")
             Return False
         End If
         Directory.CreateDirectory(SkateStore.DataPath("packages"))
-        File.WriteAllText(SkateStore.DataPath("packages", lobjPackage.TrackNo & ".xml"), lstrXML)
+        If lflgPhoto Then
+            File.WriteAllText(SkateStore.DataPath("packages", "photo-" & lobjPackage.CaptureID & ".xml"), lstrXML)
+            Directory.CreateDirectory(SkateStore.DataPath("photos"))
+            File.WriteAllBytes(SkateStore.DataPath("photos", lobjPackage.ServerID & "_" & lobjPackage.PhotoVisitID & "_" & lobjPackage.PhotoHL7VisitID & ".jpg"), Convert.FromBase64String(lobjPackage.ImageFileBuffer))
+        Else
+            File.WriteAllText(SkateStore.DataPath("packages", lobjPackage.TrackNo & ".xml"), lstrXML)
+        End If
         Return True
     End Function
 

@@ -110,6 +110,30 @@ Public Module SkateStore
             For Each lobjPayer As XmlElement In lobjData.SelectNodes("Payer")
                 lobjServer.PayerList.Add(lobjPayer.GetAttribute("Name"))
             Next
+            For Each lobjField As XmlElement In lobjData.SelectNodes("StandardField")
+                lobjServer.StandardFields.Add(CType(CInt(lobjField.GetAttribute("ID")), SkateLib.cStandardField.StandardFieldIDs), SkateLib.Utilities.StringToBool(lobjField.GetAttribute("Required")), lobjField.GetAttribute("Description"))
+            Next
+            For Each lobjField As XmlElement In lobjData.SelectNodes("CustomField")
+                Dim lobjCustom As SkateLib.cCustomField = lobjServer.CustomFields.Add(CInt(lobjField.GetAttribute("ID")), lobjField.GetAttribute("Type"), lobjField.GetAttribute("Name"), lobjField.GetAttribute("Default"), SkateLib.Utilities.StringToBool(lobjField.GetAttribute("Required")), "")
+                For Each lobjValue As XmlElement In lobjField.SelectNodes("Value")
+                    lobjCustom.CustomFieldValues.Add(lobjValue.InnerText)
+                Next
+            Next
+            For Each lobjNotify As XmlElement In lobjData.SelectNodes("Notify")
+                Dim lobjRecip As SkateLib.cNotifyRecip = lobjServer.NotificationList.Add(lobjNotify.GetAttribute("ID"), lobjNotify.GetAttribute("Name"), lobjNotify.GetAttribute("Type"))
+                For Each lobjMember As XmlElement In lobjNotify.SelectNodes("Member")
+                    lobjRecip.SecGroup.Add(lobjMember.GetAttribute("ID"), lobjMember.GetAttribute("Name"), lobjMember.GetAttribute("Type"))
+                Next
+            Next
+            For Each lobjFax As XmlElement In lobjData.SelectNodes("FaxRecipient")
+                lobjServer.FaxRecipients.Add(CInt(lobjFax.GetAttribute("DialID")), lobjFax.GetAttribute("Group"), lobjFax.GetAttribute("Phone"), lobjFax.GetAttribute("Name"))
+            Next
+            For Each lobjFax As XmlElement In lobjData.SelectNodes("FaxFavorite")
+                lobjServer.FaxFavorites.Add(CInt(lobjFax.GetAttribute("DialID")), lobjFax.GetAttribute("Group"), lobjFax.GetAttribute("Phone"), lobjFax.GetAttribute("Name"))
+            Next
+            For Each lobjNumber As XmlElement In lobjData.SelectNodes("BlackList")
+                lobjServer.BlackList.Add(lobjNumber.GetAttribute("Number"))
+            Next
             For Each lobjNote As XmlElement In lobjNotes.SelectNodes("/Notes/Note[@ServerID='" & lintID & "' and @UserID='" & lobjUser.RHAID & "']")
                 lobjServer.CoversheetNotes.Add(New Guid(lobjNote.GetAttribute("NoteID")), CInt(lobjNote.GetAttribute("NoteTypeID")), lobjNote.GetAttribute("UserID"), lobjNote.GetAttribute("Subject"), lobjNote.GetAttribute("Body"))
             Next
