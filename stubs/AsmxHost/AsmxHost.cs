@@ -41,7 +41,7 @@ namespace AsmxHost
                     headers[2 * i + 1] = context.Request.Headers.Get(i);
                 }
                 Answer answer = host.Process(context.Request.HttpMethod, context.Request.Url.AbsolutePath.TrimStart('/'),
-                    context.Request.Url.Query.TrimStart('?'), headers, body.ToArray());
+                    context.Request.Url.Query.TrimStart('?'), headers, body.ToArray(), context.Request.Url.Port);
                 context.Response.StatusCode = answer.Status;
                 for (int i = 0; i < answer.Headers.Length; i += 2)
                     if (!string.Equals(answer.Headers[i], "Content-Length", StringComparison.OrdinalIgnoreCase))
@@ -75,13 +75,13 @@ namespace AsmxHost
             return null;
         }
 
-        public Answer Process(string verb, string page, string query, string[] headers, byte[] body)
+        public Answer Process(string verb, string page, string query, string[] headers, byte[] body, int port)
         {
             var answer = new Answer();
             var output = new MemoryStream();
             using (var writer = new StreamWriter(output))
             {
-                HttpRuntime.ProcessRequest(new Request(page, query, writer, verb, headers, body, answer));
+                HttpRuntime.ProcessRequest(new Request(page, query, writer, verb, headers, body, answer, port));
                 writer.Flush();
             }
             answer.Body = output.ToArray();
@@ -95,11 +95,13 @@ namespace AsmxHost
         private readonly string[] headers;
         private readonly byte[] body;
         private readonly Answer answer;
+        private readonly int port;
         private readonly System.Collections.Generic.List<string> responseHeaders = new System.Collections.Generic.List<string>();
 
-        public Request(string page, string query, TextWriter output, string verb, string[] headers, byte[] body, Answer answer)
+        public Request(string page, string query, TextWriter output, string verb, string[] headers, byte[] body, Answer answer, int port)
             : base(page, query, output)
         {
+            this.port = port;
             this.verb = verb;
             this.headers = headers;
             this.body = body;
@@ -107,6 +109,8 @@ namespace AsmxHost
         }
 
         public override string GetHttpVerbName() { return verb; }
+        public override int GetLocalPort() { return port; }
+        public override string GetServerName() { return "127.0.0.1"; }
 
         public override string GetKnownRequestHeader(int index)
         {

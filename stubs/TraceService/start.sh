@@ -12,7 +12,7 @@ for i in $(seq 1 50); do
 done
 # FTP host for the recording uploads (Debian's python3-pyftpdlib), with the user and port of Web.config
 setting() { sed -n "s/.*key=\"$1\" value=\"\([^\"]*\)\".*/\1/p" "$here/site/Web.config"; }
-mkdir -p "$here/site/App_Data/ftp"
+mkdir -p "$here/site/App_Data/ftp/PCCall"
 nohup /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p "$(setting FtpPort)" -w -u "$(setting FtpUserName)" -P "$(setting FtpPassword)" \
   -d "$here/site/App_Data/ftp" > "$here/site/ftp.log" 2>&1 &
 echo $! > "$here/site/ftp.pid"
