@@ -1499,6 +1499,9 @@ Module basMain
 			failoverPath = gobjSettings.FailureDir & currPack.PackageFileName
 
 			Try
+                ' The upload decrypted the file in place; it is encrypted again for the retry,
+                ' which decrypts it once more.
+                basUtilities.EncryptFile(pPackageFilePath)
                 ' On a failover retry the package already sits at its failover path, so it is left
                 ' in place instead of being moved onto itself.
                 If pPackageFilePath <> failoverPath Then

@@ -65,7 +65,8 @@ Public Class frmCSNotesEdit
         mobjNote.Subject = txtSubject.Text
         mobjNote.Body = txtBody.Text
 
-        Me.Hide()
+        ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub txtSubject_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtSubject.TextChanged
@@ -92,6 +93,7 @@ Public Class frmCSNotesEdit
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         mflgCanceled = True
-        Me.Hide()
+        ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 End Class

@@ -204,7 +204,8 @@ Public Class frmEditDocList
         mflgCancelled = False
         ' Hide ends the dialog with Cancelled False, and the caller then reads DocumentList and
         ' DeletionList.
-        Me.Hide()
+        ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub tsbtnMoveUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbtnMoveUp.Click

@@ -29,11 +29,13 @@ Public Class frmFaxConfirm
     Private Sub cmdYes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdYes.Click
         mflgConfirmed = True
         ' Hiding rather than closing keeps the form alive so the caller can still read Confirmed.
-        Me.Hide()
+        ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub cmdNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNo.Click
         mflgConfirmed = False
-        Me.Hide()
+        ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 End Class

@@ -198,6 +198,8 @@ Public Class frmPhoto
         objPackage.ServerName = gobjCurrentUser.ServerList.DefaultServer.ServerName
         ' The package must be written first, because the upload works from PackageFilePath.
         objPackage.Save()
+        ' UploadPackage decrypts the package file, so it is encrypted as the capture dialog's are.
+        EncryptFile(objPackage.PackageFilePath)
 
         'Begin the upload background process
         objDel = New basMain.UploadPackageDelegate(AddressOf basMain.UploadPackage)

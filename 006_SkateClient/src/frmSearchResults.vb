@@ -21,7 +21,8 @@ Public Class frmSearchResults
         Dim objPatient As SkateLib.Patient
         Dim lngRowNumber As Integer = 0
         Dim objRow As DataGridViewRow
-        Dim strPicturePath As String = SkateLib.Utilities.EnsureBackSlash(Application.StartupPath) & "HL7Icon.png"
+        ' Path.Combine: the image is read by GDI+, which does not take a backslash as a separator.
+        Dim strPicturePath As String = System.IO.Path.Combine(Application.StartupPath, "HL7Icon.png")
         ' One bitmap is shared by all flagged rows; this throws if the icon file is missing.
         Dim objBitmap As New Bitmap(strPicturePath)
         ' One row is added up front and one after each patient but the last, so 3 patients give
@@ -62,7 +63,8 @@ Public Class frmSearchResults
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         mflgCanceled = True
         ' Hide rather than Close, so the caller can still read Canceled and SelectedPatient.
-        Me.Hide()
+        ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub dgvPatients_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvPatients.CellContentClick
@@ -70,7 +72,8 @@ Public Class frmSearchResults
         If e.ColumnIndex = 1 Then
             mflgCanceled = False
             mobjSelectedPatient = mobjPatients.Item(e.RowIndex)
-            Me.Hide()
+            ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
+            Me.DialogResult = DialogResult.OK
         End If
     End Sub
 
@@ -79,7 +82,8 @@ Public Class frmSearchResults
             If dgvPatients.SelectedRows.Count > 0 Then
                 mflgCanceled = False
                 mobjSelectedPatient = mobjPatients.Item(dgvPatients.SelectedRows.Item(0).Index)
-                Me.Hide()
+                ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
+                Me.DialogResult = DialogResult.OK
             End If
         End If
     End Sub

@@ -160,6 +160,9 @@ Public Module Tray
 
     Public Sub CloseMainForm()
         If mainForm Is Nothing Then Exit Sub
+        ' Its capture printer stops, so no later test's print job goes to it.
+        Dim printer = TryCast(GetType(frmMain).GetField("mobjPDFPrinter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(mainForm), BIPRNDRVLib.BiPrnDrv)
+        If printer IsNot Nothing Then printer.StopCapture()
         mainForm.sysTray.Visible = False
         mainForm.sysScanTray.Visible = False
         mainForm.Dispose()
