@@ -7,6 +7,7 @@ using LandaRen.TraceVoice.Lib;
 using LandaRen.TraceVoice.Lib.ServiceObjects;
 using LandaRen.TraceVoice.Lib.Utilities;
 using MelmeTia.Controls;
+using Encryption = LandaRen.TraceVoice.Lib.Utilities.Encryption;
 
 namespace MelmeTia
 {

@@ -9,9 +9,7 @@ using System.Collections.Specialized;
 using System.Web;
 using System.Diagnostics;
 
-using LandaRen.Core.Debug;
 using LandaRen.Core.Exceptions;
-using LandaRen.Core.Syscom;
 using LandaRen.Core.Utilities;
 using LandaRen.TraceVoice.Lib;
 

@@ -23,6 +23,12 @@ using MelmeTia.Recordings;
 using ViewMode = LandaRen.TraceVoice.Lib.ViewMode;
 using SmartDateTimePicker = RenbeTra.SmartFieldPackEditor.DateTimePack.DateTimePicker;
 using FieldPackEditor = RenbeTra.SmartFieldPackEditor.FieldPackEditor;
+using RecordingData = MelmeTia.localhost.RecordingData;
+using StandardFields = MelmeTia.localhost.StandardFields;
+using StandardField = MelmeTia.localhost.StandardField;
+using CustomFields = MelmeTia.localhost.CustomFields;
+using CustomField = MelmeTia.localhost.CustomField;
+using Encryption = LandaRen.TraceVoice.Lib.Utilities.Encryption;
 
 namespace MelmeTia
 {
@@ -377,7 +383,7 @@ namespace MelmeTia
                 return;
             }
 
-            FileInfo[] userFiles = Utility.UsersDirectory.GetFiles("*_" + FormUserObj.CurrentServer?.ToString() + "*.*");
+            FileInfo[] userFiles = Utility.UsersDirectory.GetFiles("*_" + FormUserObj.CurrentServer?.ServerID.ToString() + "*.*");
             DirectoryInfo workingFolder = UserManager.GetUserWorkingFolder(FormUserObj.CurrentUser.UserID);
             DirectoryInfo archiveFolder = UserManager.GetUserArchiveFolder(FormUserObj.CurrentUser.UserID);
 
@@ -385,7 +391,7 @@ namespace MelmeTia
             {
                 userFile.MoveTo(Path.Combine(workingFolder.FullName, userFile.Name));
             }
-            foreach (FileInfo archivedFile in Utility.ArchiveDirectory.GetFiles("*_" + FormUserObj.CurrentServer?.ToString() + "*.*"))
+            foreach (FileInfo archivedFile in Utility.ArchiveDirectory.GetFiles("*_" + FormUserObj.CurrentServer?.ServerID.ToString() + "*.*"))
             {
                 archivedFile.MoveTo(Path.Combine(archiveFolder.FullName, archivedFile.Name));
             }
@@ -479,6 +485,13 @@ namespace MelmeTia
             if (splashForm == null)
             {
                 splashForm = new SplashForm();
+            }
+            if (Type.GetType("Mono.Runtime") != null)
+            {
+                // Mono's X11 driver hangs with a second UI thread (each thread's loop takes the other's X events): shown on this thread.
+                splashForm.Show();
+                splashForm.Refresh();
+                return;
             }
             splashThread = new System.Threading.Thread(new System.Threading.ThreadStart(ShowSplashForm));
             splashThread.IsBackground = true;
@@ -596,6 +609,13 @@ namespace MelmeTia
                     if (FormUserObj.UserAndTeamFlags.Where(row => row.FlagName == "TV-AutoRecord" && string.Compare(row.Value_1, "True", true) == 0).Any())
                     {
                         settings.SaveSetting(UserSettingsEnum.AutoRecordMode.ToString(), "True");
+                        if (radMenuItemPhone.Enabled)
+                        {
+                            // Watches for the phone adapter being unplugged while auto-recording.
+                            autoRecordDevicePollTimer = new System.Windows.Forms.Timer { Interval = 2000 };
+                            autoRecordDevicePollTimer.Tick += new EventHandler(autoRecordDevicePollTimer_Tick);
+                            autoRecordDevicePollTimer.Start();
+                        }
                     }
                     else
                     {

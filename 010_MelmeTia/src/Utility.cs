@@ -169,8 +169,35 @@ namespace MelmeTia
 
         }
         
+        /// <summary>
+        /// Writes the recent recordings (the rows of the first table) to a CSV file the user picks.
+        /// </summary>
         public static void ExportCalls(DataSet dataSet)
         {
+            if (dataSet == null || dataSet.Tables.Count == 0 || dataSet.Tables[0].Rows.Count == 0)
+            {
+                MessageBox.Show(NO_RECORDINGS, APPLICATION_NAME);
+                return;
+            }
+
+            using (var saveFileDialog = new SaveFileDialog { Title = "Export Recordings", Filter = "CSV files (*.csv)|*.csv|All files (*.*)|*.*", FileName = "Recordings.csv" })
+            {
+                if (saveFileDialog.ShowDialog() != DialogResult.OK)
+                {
+                    return;
+                }
+
+                DataTable table = dataSet.Tables[0];
+                using (var writer = new StreamWriter(saveFileDialog.FileName, false))
+                {
+                    writer.WriteLine(string.Join(",", table.Columns.Cast<DataColumn>().Select(column => CsvValue(column.ColumnName))));
+                    foreach (DataRow row in table.Rows)
+                    {
+                        writer.WriteLine(string.Join(",", row.ItemArray.Select(value => CsvValue(Convert.ToString(value)))));
+                    }
+                }
+                AddToDiagnosticsLog("Finished ExportCalls " + table.Rows.Count + " recordings to:" + saveFileDialog.FileName);
+            }
         }
 
         public static string GetDefaultHostedWebServiceUrl()
@@ -420,6 +447,15 @@ namespace MelmeTia
         #endregion
 
         #region Private Methods
+
+        private static string CsvValue(string value)
+        {
+            if (value.IndexOfAny(new[] { ',', '"', '\r', '\n' }) >= 0)
+            {
+                return "\"" + value.Replace("\"", "\"\"") + "\"";
+            }
+            return value;
+        }
 
         private static string SetLength(string workingText)
         {

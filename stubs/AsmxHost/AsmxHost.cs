@@ -1,10 +1,14 @@
-// Small web host for the stand-in web services (xsp4 does not start with this Mono):
-// creates the ASP.NET runtime for a site folder, listens with HttpListener on 127.0.0.1
-// and hands each request to HttpRuntime.ProcessRequest.
-// Usage: mono <site>/bin/AsmxHost.exe <site folder> <port>   (the exe must sit in the site's bin/)
+// Small web host for the stand-in web services (xsp4 does not start with this Mono): creates the
+// ASP.NET runtime over a site folder (ApplicationHost), listens with HttpListener on 127.0.0.1 and
+// hands each request to HttpRuntime.ProcessRequest.
+// Usage: mono <site>/bin/AsmxHost.exe <site folder> <port> [data folder]
+// (the exe must sit in the site's bin/; the data folder reaches the site as the application domain's
+// "DataFolder" data).
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Net;
+using System.Threading;
 using System.Web;
 using System.Web.Hosting;
 
@@ -17,6 +21,8 @@ namespace AsmxHost
             string site = Path.GetFullPath(args[0]);
             int port = int.Parse(args[1]);
             var host = (Host)ApplicationHost.CreateApplicationHost(typeof(Host), "/", site);
+            if (args.Length > 2)
+                host.SetDataFolder(Path.GetFullPath(args[2]));
             var listener = new HttpListener();
             listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
             listener.Start();
@@ -24,7 +30,7 @@ namespace AsmxHost
             while (true)
             {
                 HttpListenerContext context = listener.GetContext();
-                System.Threading.ThreadPool.QueueUserWorkItem(_ => Serve(host, context));
+                ThreadPool.QueueUserWorkItem(_ => Serve(host, context));
             }
         }
 
@@ -34,29 +40,47 @@ namespace AsmxHost
             {
                 var body = new MemoryStream();
                 context.Request.InputStream.CopyTo(body);
-                var headers = new string[context.Request.Headers.Count * 2];
-                for (int i = 0; i < context.Request.Headers.Count; i++)
+                var headers = new List<string>();
+                foreach (string name in context.Request.Headers.AllKeys)
                 {
-                    headers[2 * i] = context.Request.Headers.GetKey(i);
-                    headers[2 * i + 1] = context.Request.Headers.Get(i);
+                    headers.Add(name);
+                    headers.Add(context.Request.Headers[name]);
                 }
                 Answer answer = host.Process(context.Request.HttpMethod, context.Request.Url.AbsolutePath.TrimStart('/'),
-                    context.Request.Url.Query.TrimStart('?'), headers, body.ToArray(), context.Request.Url.Port);
+                    context.Request.Url.Query.TrimStart('?'), headers.ToArray(), body.ToArray(), context.Request.Url.Port);
                 context.Response.StatusCode = answer.Status;
-                for (int i = 0; i < answer.Headers.Length; i += 2)
-                    if (!string.Equals(answer.Headers[i], "Content-Length", StringComparison.OrdinalIgnoreCase))
-                        context.Response.Headers[answer.Headers[i]] = answer.Headers[i + 1];
+                for (int i = 0; i + 1 < answer.Headers.Length; i += 2)
+                {
+                    switch (answer.Headers[i].ToLowerInvariant())
+                    {
+                        case "content-length": case "transfer-encoding": case "connection": case "keep-alive": case "server": case "date":
+                            break;
+                        case "content-type":
+                            context.Response.ContentType = answer.Headers[i + 1];
+                            break;
+                        default:
+                            context.Response.AddHeader(answer.Headers[i], answer.Headers[i + 1]);
+                            break;
+                    }
+                }
+                context.Response.ContentLength64 = answer.Body.Length;
                 context.Response.OutputStream.Write(answer.Body, 0, answer.Body.Length);
             }
             catch (Exception e)
             {
                 Console.Error.WriteLine(e);
-                context.Response.StatusCode = 500;
+                try { context.Response.StatusCode = 500; } catch { }
             }
-            context.Response.Close();
+            finally
+            {
+                context.Response.Close();
+            }
         }
     }
 
+    /// <summary>
+    /// What the ASP.NET side sends back for one request: status, header name/value pairs and body.
+    /// </summary>
     [Serializable]
     public class Answer
     {
@@ -66,7 +90,7 @@ namespace AsmxHost
     }
 
     /// <summary>
-    /// Lives in the site's application domain.
+    /// Lives in the site's application domain and runs each request there.
     /// </summary>
     public class Host : MarshalByRefObject
     {
@@ -75,41 +99,54 @@ namespace AsmxHost
             return null;
         }
 
+        public void SetDataFolder(string folder)
+        {
+            AppDomain.CurrentDomain.SetData("DataFolder", folder);
+        }
+
         public Answer Process(string verb, string page, string query, string[] headers, byte[] body, int port)
         {
-            var answer = new Answer();
-            var output = new MemoryStream();
-            using (var writer = new StreamWriter(output))
-            {
-                HttpRuntime.ProcessRequest(new Request(page, query, writer, verb, headers, body, answer, port));
-                writer.Flush();
-            }
-            answer.Body = output.ToArray();
-            return answer;
+            var request = new Request(verb, page, query, headers, body, port);
+            HttpRuntime.ProcessRequest(request);
+            request.Done.WaitOne();
+            return request.Answer;
         }
     }
 
-    internal class Request : SimpleWorkerRequest
+    /// <summary>
+    /// A SimpleWorkerRequest that also passes the verb, headers and POST body in, and collects status,
+    /// headers and body bytes out.
+    /// </summary>
+    public class Request : SimpleWorkerRequest
     {
         private readonly string verb;
-        private readonly string[] headers;
+        private readonly string page;
+        private readonly Dictionary<string, string> headers = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
         private readonly byte[] body;
-        private readonly Answer answer;
         private readonly int port;
-        private readonly System.Collections.Generic.List<string> responseHeaders = new System.Collections.Generic.List<string>();
+        private readonly MemoryStream output = new MemoryStream();
+        private readonly List<string> outputHeaders = new List<string>();
+        public readonly Answer Answer = new Answer();
+        public readonly ManualResetEvent Done = new ManualResetEvent(false);
 
-        public Request(string page, string query, TextWriter output, string verb, string[] headers, byte[] body, Answer answer, int port)
-            : base(page, query, output)
+        public Request(string verb, string page, string query, string[] headers, byte[] body, int port)
+            : base(page, query, TextWriter.Null)
         {
-            this.port = port;
             this.verb = verb;
-            this.headers = headers;
+            this.page = page;
             this.body = body;
-            this.answer = answer;
+            this.port = port;
+            for (int i = 0; i + 1 < headers.Length; i += 2)
+                this.headers[headers[i]] = headers[i + 1];
         }
 
         public override string GetHttpVerbName() { return verb; }
+        public override string GetUriPath() { return "/" + page; }
+        public override string GetFilePath() { return "/" + page; }
+        public override string GetPathInfo() { return ""; }
+        public override string GetFilePathTranslated() { return Path.Combine(HttpRuntime.AppDomainAppPath, page); }
         public override int GetLocalPort() { return port; }
+        public override string GetLocalAddress() { return "127.0.0.1"; }
         public override string GetServerName() { return "127.0.0.1"; }
 
         public override string GetKnownRequestHeader(int index)
@@ -119,18 +156,27 @@ namespace AsmxHost
 
         public override string GetUnknownRequestHeader(string name)
         {
-            for (int i = 0; i < headers.Length; i += 2)
-                if (string.Equals(headers[i], name, StringComparison.OrdinalIgnoreCase))
-                    return headers[i + 1];
-            return null;
+            string value;
+            headers.TryGetValue(name, out value);
+            return value;
+        }
+
+        public override string[][] GetUnknownRequestHeaders()
+        {
+            var unknown = new List<string[]>();
+            foreach (KeyValuePair<string, string> header in headers)
+                if (GetKnownRequestHeaderIndex(header.Key) < 0)
+                    unknown.Add(new[] { header.Key, header.Value });
+            return unknown.ToArray();
         }
 
         public override byte[] GetPreloadedEntityBody() { return body; }
         public override bool IsEntireEntityBodyIsPreloaded() { return true; }
         public override int GetPreloadedEntityBodyLength() { return body.Length; }
         public override int GetTotalEntityBodyLength() { return body.Length; }
+        public override int ReadEntityBody(byte[] buffer, int size) { return 0; }
 
-        public override void SendStatus(int statusCode, string statusDescription) { answer.Status = statusCode; }
+        public override void SendStatus(int statusCode, string statusDescription) { Answer.Status = statusCode; }
 
         public override void SendKnownResponseHeader(int index, string value)
         {
@@ -139,9 +185,20 @@ namespace AsmxHost
 
         public override void SendUnknownResponseHeader(string name, string value)
         {
-            responseHeaders.Add(name);
-            responseHeaders.Add(value);
-            answer.Headers = responseHeaders.ToArray();
+            outputHeaders.Add(name);
+            outputHeaders.Add(value);
+        }
+
+        public override void SendResponseFromMemory(byte[] data, int length)
+        {
+            output.Write(data, 0, length);
+        }
+
+        public override void EndOfRequest()
+        {
+            Answer.Headers = outputHeaders.ToArray();
+            Answer.Body = output.ToArray();
+            Done.Set();
         }
     }
 }

@@ -4,8 +4,23 @@ Imports System.Xml
 
 Public Module SkateStore
 
-    Public DataFolder As String = ""
-    Public Log As SkateLib.Logger
+    Private mobjLog As SkateLib.Logger
+
+    ''' <summary>The data folder the host hands the site (AsmxHost's third argument).</summary>
+    Public ReadOnly Property DataFolder() As String
+        Get
+            Return CStr(AppDomain.CurrentDomain.GetData("DataFolder"))
+        End Get
+    End Property
+
+    Public ReadOnly Property Log() As SkateLib.Logger
+        Get
+            SyncLock mobjLock
+                If mobjLog Is Nothing Then mobjLog = New SkateLib.Logger(DataFolder, 1024, "skateservices.log")
+                Return mobjLog
+            End SyncLock
+        End Get
+    End Property
     Private ReadOnly mobjLock As New Object
     Private Const ENCRYPTION_KEY As String = "ENCRYPTION_KEY_PLACEHOLDER"
     Private Const TN_BLOCK_SIZE As Integer = 50

@@ -1,6 +1,6 @@
 // Stand-in for the TraceService web service that the voice client (010 MelmeTia) calls.
 // The real server can't be had; this one answers every call from the data files in its data
-// folder (site/App_Data, or the DataFolder setting in site/Web.config).
+// folder (the host's data-folder argument, else the DataFolder setting in site/Web.config, else site/App_Data).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -31,7 +31,7 @@ namespace TraceServiceStub
         {
             get
             {
-                string folder = WebConfigurationManager.AppSettings["DataFolder"];
+                string folder = (string)AppDomain.CurrentDomain.GetData("DataFolder") ?? WebConfigurationManager.AppSettings["DataFolder"];
                 return string.IsNullOrEmpty(folder) ? HttpRuntime.AppDomainAppPath + "App_Data" : folder;
             }
         }

@@ -3,7 +3,6 @@
 # Port: $TRACESERVICE_PORT (default 8091). Needs a build of Skate.sln first.
 here=$(cd "$(dirname "$0")" && pwd)
 port=${TRACESERVICE_PORT:-8091}
-cp "$here/../AsmxHost/bin/Debug/AsmxHost.exe" "$here/site/bin/"
 nohup mono "$here/site/bin/AsmxHost.exe" "$here/site" "$port" > "$here/site/host.log" 2>&1 &
 echo $! > "$here/site/host.pid"
 for i in $(seq 1 50); do

@@ -32,7 +32,7 @@ Public Class StandInServer
         listener.Start()
         Dim port As Integer = CType(listener.LocalEndpoint, IPEndPoint).Port
         listener.Stop()
-        mobjServer = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(stubDir, "site", "bin", "SkateServicesStub.exe") & """ " & port & " """ & DataDir & """") With {.UseShellExecute = False})
+        mobjServer = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(stubDir, "site", "bin", "AsmxHost.exe") & """ """ & Path.Combine(stubDir, "site") & """ " & port & " """ & DataDir & """") With {.UseShellExecute = False})
         Url = "http://127.0.0.1:" & port & "/"
         For i As Integer = 1 To 60
             Try

@@ -17,7 +17,7 @@ Public Class StandIn
         Dim stub As String = Path.Combine(repo, "stubs", "SkateServices")
 
         CopyFolder(Path.Combine(stub, "data"), Path.Combine(Root, "data"))
-        mobjServer = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(stub, "site", "bin", "SkateServicesStub.exe") & """ " & Port & " """ & Path.Combine(Root, "data") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        mobjServer = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(stub, "site", "bin", "AsmxHost.exe") & """ """ & Path.Combine(stub, "site") & """ " & Port & " """ & Path.Combine(Root, "data") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         WaitForPort()
 
         For Each dir As String In {"users", "working", "failover", "trackno", "log", "capture"}

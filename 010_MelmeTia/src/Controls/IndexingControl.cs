@@ -11,7 +11,6 @@ using LandaRen.TraceVoice.Lib.Utilities;
 using MelmeTia.Controls;
 using MelmeTia.localhost;
 using LandaRen.Core.Utilities;
-using LandaRen.Core.Configuration;
 using System.Drawing;
 using Encryption = LandaRen.TraceVoice.Lib.Utilities.Encryption;
 using DateTimePicker = RenbeTra.SmartFieldPackEditor.DateTimePack.DateTimePicker;
@@ -297,16 +296,21 @@ namespace MelmeTia.Controls
         /// </summary>
         public void ResetFields()
         {
-            CurrentRecordingData.Comment = null;
-            CurrentRecordingData.VisitID = null;
-            CurrentRecordingData.HL7VisitID = null;
+            // With no recording selected there is no CurrentRecordingData; the form's own field lists
+            // are the selected recording's lists otherwise.
+            if (CurrentRecordingData != null)
+            {
+                CurrentRecordingData.Comment = null;
+                CurrentRecordingData.VisitID = null;
+                CurrentRecordingData.HL7VisitID = null;
+            }
             
-            foreach (CustomField customField in CurrentRecordingData.CustomFieldsList.Fields)
+            foreach (CustomField customField in FormCustomFields.Fields)
             {
                 customField.SavedValue = null;
             }
 
-            foreach (StandardField standardField in CurrentRecordingData.StandardFieldsList.Fields)
+            foreach (StandardField standardField in FormStandardFields.Fields)
             {
                 standardField.SavedValue = null;
             }

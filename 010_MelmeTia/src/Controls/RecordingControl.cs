@@ -1,21 +1,16 @@
 namespace MelmeTia.Controls {
     using System;
     using Recordings;
+    using Recording = Recordings.Recording;
     using System.Threading;
     using System.IO;
     using System.Windows.Forms;
     using System.Drawing;
     using LandaRen.Core.Utilities;
-    using LandaRen.Core.Configuration;
-    using LandaRen.Core.DataAccess;
     using LandaRen.Core.Servers;
     using LandaRen.TraceVoice.Lib;
-    using LandaRen.TraceVoice.Lib.Linq;
-    using LandaRen.TraceVoice.Lib.Extensions;
-    using LandaRen.TraceVoice.Lib.Data;
     using Timer = System.Windows.Forms.Timer;
     using System.Timers;
-    using LandaRen.TraceVoice.Lib.Settings;
     
 
     /// <summary>

@@ -97,7 +97,7 @@ namespace Telerik.WinControls.UI
                 foreach (WeakReference reference in itemsWithShortcuts)
                 {
                     var item = (RadMenuItem)reference.Target;
-                    if (item != null && !item.IsDisposed && item.Enabled && item.Shortcuts.IsMatch(keyData))
+                    if (item != null && !item.IsDisposed && !item.IsOnDisposedStrip() && item.Enabled && item.Shortcuts.IsMatch(keyData))
                     {
                         Form owner = item.FindForm();
                         if (owner == null || owner == form)
@@ -108,6 +108,17 @@ namespace Telerik.WinControls.UI
                 }
             }
             return null;
+        }
+
+        /// <summary>True once the item is on no menu, or its menu is gone with its form.</summary>
+        private bool IsOnDisposedStrip()
+        {
+            ToolStripItem top = this;
+            while (top.OwnerItem != null)
+            {
+                top = top.OwnerItem;
+            }
+            return top.Owner == null || top.Owner.IsDisposed;
         }
 
         private Form FindForm()
