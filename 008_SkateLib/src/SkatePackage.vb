@@ -102,7 +102,7 @@ Public Class SkatePackage
     Private ELEMENT_PHOTOHL7VISITID As String = "PhotoHL7VisitID"
     Private ELEMENT_PHOTOACCOUNTNUMBER As String = "PhotoAccountNumber"
     Private ELEMENT_PHOTOMRN As String = "PhotoMRN"
-    Private ELEMENT_PHOTOADMITDATE As String = "AdmitDate"
+    Private ELEMENT_PHOTOADMITDATE As String = "PhotoAdmitDate"
     Private ELEMENT_PHOTOMIMETYPE As String = "PhotoMimeType"
 
     ''' <summary>

@@ -90,6 +90,10 @@ Public Class SkateServices
     Public Function RP8ActivateUser(ByVal RHAID As String, ByVal Password As String) As String
         Dim lobjUser As XmlElement = GetUser(RHAID)
         If Not PasswordMatches(lobjUser, Password) Then Return ""
+        If lobjUser.GetAttribute("Active").ToUpper() <> "Y" Then
+            SetError(ERR_CREDENTIALS, "The account is not active.")
+            Return ""
+        End If
         Return SkateStore.Encrypt(SkateStore.BuildUserXML(lobjUser, OwnURL()))
     End Function
 
@@ -112,7 +116,9 @@ Public Class SkateServices
     End Function
 
     ''' <summary>
-    ''' Reads the package with SkatePackage.LoadXML and keeps it in packages/ under its track number.
+    ''' Reads the package with SkatePackage.LoadXML and keeps it in packages/ under its track number,
+    ''' one file a document as the client writes them (<TrackNo>.xml, <TrackNo>_1.xml, …), so that the
+    ''' documents of one package, uploaded in parallel, never share a file.
     ''' A photo package carries no track number: it is kept as photo-<CaptureID>.xml, and its photo
     ''' becomes the visit's photo that GetPatientPhoto answers.
     ''' </summary>
@@ -136,7 +142,8 @@ Public Class SkateServices
             Directory.CreateDirectory(SkateStore.DataPath("photos"))
             File.WriteAllBytes(SkateStore.DataPath("photos", lobjPackage.ServerID & "_" & lobjPackage.PhotoVisitID & "_" & lobjPackage.PhotoHL7VisitID & ".jpg"), Convert.FromBase64String(lobjPackage.ImageFileBuffer))
         Else
-            File.WriteAllText(SkateStore.DataPath("packages", lobjPackage.TrackNo & ".xml"), lstrXML)
+            Dim lstrName As String = lobjPackage.TrackNo & If(lobjPackage.DocumentOrdPosition > 0, "_" & lobjPackage.DocumentOrdPosition, "")
+            File.WriteAllText(SkateStore.DataPath("packages", lstrName & ".xml"), lstrXML)
         End If
         Return True
     End Function
