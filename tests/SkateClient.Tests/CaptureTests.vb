@@ -58,13 +58,27 @@ Public Class CaptureTests
     Public Sub AppendModeAddsTheSecondPrintJob()
         Dim dialog As frmDialog = PrintAndWait("First document")
         Assert.True(dialog.AppendMode)
+        Dim trackNo As Integer = dialog.SkateItem.TrackNo
 
         Print("Second document")
         WaitFor(Function() dialog.DocumentList.Count = 2)
 
         Assert.Same(dialog, gobjDiagForm)
         Assert.Equal("2", dialog.tslblDocCount.Text)
-        CancelDialog(dialog)
+        dialog.txtPatLastName.Text = "Rivera"
+        FillRequiredCustomFields(dialog)
+        Using answer = DialogAnswerer.Press(DialogResult.OK)
+            dialog.tsbtnSavePatient.PerformClick()
+            dialog.tsbtnSave.PerformClick()
+        End Using
+
+        ' Each document is uploaded in a file of its own, in parallel; the server keeps both.
+        Assert.Equal(0, StoredPackage(trackNo.ToString()).DocumentOrdPosition)
+        Dim second As SkateLib.SkatePackage = StoredPackage(trackNo & "_1")
+        Assert.Equal(1, second.DocumentOrdPosition)
+        Assert.Equal(trackNo, second.TrackNo)
+        Assert.NotEmpty(second.ExtractImageBytes())
+        Assert.Null(gobjDiagForm)
     End Sub
 
     <Fact>
@@ -169,6 +183,7 @@ Public Class CaptureTests
         Assert.Equal(SkateLib.SkatePackage.skCaptureTypes.PhotoAssign, stored.CaptureType)
         Assert.Equal("Garcia", stored.PhotoPatLastName)
         Assert.Equal(7001, stored.PhotoVisitID)
+        Assert.Equal(New Date(2026, 11, 2, 9, 30, 0), stored.PhotoAdmitDate)
         Assert.NotEmpty(stored.ExtractImageBytes())
         Directory.Delete(camera, True)
     End Sub
