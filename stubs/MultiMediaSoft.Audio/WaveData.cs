@@ -116,39 +116,31 @@ namespace MultiMediaSoft.Audio
             return part;
         }
 
-        /// <summary>This sound with the other one added at its end, in this sound's format.</summary>
+        /// <summary>This sound with the other one, of the same rate and channels, added at its end, in this sound's sample size.</summary>
         public WaveData Append(WaveData other)
         {
-            WaveData tail = other.ConvertTo(Frequency, Channels, BitsPerSample);
+            WaveData tail = other.ConvertTo(BitsPerSample);
             var joined = new WaveData { Frequency = Frequency, Channels = Channels, BitsPerSample = BitsPerSample, Pcm = new byte[Pcm.Length + tail.Pcm.Length] };
             Array.Copy(Pcm, joined.Pcm, Pcm.Length);
             Array.Copy(tail.Pcm, 0, joined.Pcm, Pcm.Length, tail.Pcm.Length);
             return joined;
         }
 
-        /// <summary>Converts rate (nearest sample), channels (mixed or copied) and sample size (8 or 16 bits).</summary>
-        public WaveData ConvertTo(int frequency, short channels, short bitsPerSample)
+        /// <summary>Converts the sample size (8 or 16 bits); rate and channels stay.</summary>
+        public WaveData ConvertTo(short bitsPerSample)
         {
-            if (frequency == Frequency && channels == Channels && bitsPerSample == BitsPerSample)
+            if (bitsPerSample == BitsPerSample)
             {
                 return this;
             }
-            var result = new WaveData { Frequency = frequency, Channels = channels, BitsPerSample = bitsPerSample };
+            var result = new WaveData { Frequency = Frequency, Channels = Channels, BitsPerSample = bitsPerSample };
             long frames = Pcm.Length / BlockAlign;
-            long newFrames = frames * frequency / Frequency;
-            result.Pcm = new byte[newFrames * result.BlockAlign];
-            for (long i = 0; i < newFrames; i++)
+            result.Pcm = new byte[frames * result.BlockAlign];
+            for (long i = 0; i < frames; i++)
             {
-                long source = i * Frequency / frequency;
-                double mixed = 0;
                 for (int c = 0; c < Channels; c++)
                 {
-                    mixed += Sample(source, c);
-                }
-                for (int c = 0; c < channels; c++)
-                {
-                    double value = channels == Channels ? Sample(source, c) : mixed / Channels;
-                    result.SetSample(i, c, value);
+                    result.SetSample(i, c, Sample(i, c));
                 }
             }
             return result;

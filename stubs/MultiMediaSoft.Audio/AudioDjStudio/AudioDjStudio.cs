@@ -52,16 +52,6 @@ namespace AudioDjStudio
             return Result(enumErrorCodes.ERR_NOERROR);
         }
 
-        public short GetOutputDevicesCount()
-        {
-            return (short)OutputDevices.Length;
-        }
-
-        public string GetOutputDeviceDesc(short nOutputDevice)
-        {
-            return nOutputDevice >= 0 && nOutputDevice < OutputDevices.Length ? OutputDevices[nOutputDevice] : string.Empty;
-        }
-
         /// <summary>Volume of the output device in percent (-1: the default device).</summary>
         public enumErrorCodes SetOutputVolume(short nOutputDevice, short nVolume)
         {
@@ -71,11 +61,6 @@ namespace AudioDjStudio
             }
             outputVolumes[Math.Max(nOutputDevice, (short)0)] = Math.Max((short)0, Math.Min((short)100, nVolume));
             return Result(enumErrorCodes.ERR_NOERROR);
-        }
-
-        public short GetOutputVolume(short nOutputDevice)
-        {
-            return nOutputDevice >= -1 && nOutputDevice < OutputDevices.Length ? outputVolumes[Math.Max(nOutputDevice, (short)0)] : (short)0;
         }
 
         /// <summary>Loads the file into the player; SoundLoaded follows.</summary>

@@ -1,8 +1,8 @@
 // Stand-in for the MultiMedia Soft AudioSoundEditor control (no registry serves it). It loads PCM WAV
-// files (whatever their extension), appends one to another in append loading mode, and exports the
-// sound, or a part of it, to a WAV file at the asked rate and channels. Loading and exporting finish
-// before the call returns; SoundLoadingDone and SoundExportDone follow afterwards, as with a device.
-// There is no sound card: PlaySound only times the sound and then raises SoundPlaybackDone.
+// files (whatever their extension), appends one to another of the same rate and channels in append
+// loading mode, and exports the sound, or a part of it, to a WAV file at its own rate and channels.
+// Loading and exporting finish before the call returns; SoundLoadingDone and SoundExportDone follow
+// afterwards, as with a device. There is no sound card: PlaySound only times the sound.
 using System;
 using System.IO;
 using System.Threading;
@@ -14,13 +14,11 @@ namespace AudioSoundEditor
     [System.ComponentModel.DesignerCategory("Code")]
     public class AudioSoundEditor : UserControl
     {
-        public delegate void EventHandler(object sender, EventArgs e);
         public delegate void SoundLoadingDoneEventHandler(object sender, SoundLoadingDoneEventArgs e);
         public delegate void SoundExportDoneEventHandler(object sender, SoundExportDoneEventArgs e);
 
         public event SoundLoadingDoneEventHandler SoundLoadingDone;
         public event SoundExportDoneEventHandler SoundExportDone;
-        public event EventHandler SoundPlaybackDone;
 
         private readonly SynchronizationContext uiContext = SynchronizationContext.Current;
         private bool busy;
@@ -98,8 +96,13 @@ namespace AudioSoundEditor
             {
                 return Result(enumErrorCodes.ERR_INVALID_FORMAT);
             }
+            bool append = loadingMode == enumLoadingModes.LOAD_MODE_APPEND && sound != null;
+            if (append && (loaded.Frequency != sound.Frequency || loaded.Channels != sound.Channels))
+            {
+                return Result(enumErrorCodes.ERR_INVALID_FORMAT);
+            }
             StopSound();
-            sound = loadingMode == enumLoadingModes.LOAD_MODE_APPEND && sound != null ? sound.Append(loaded) : loaded;
+            sound = append ? sound.Append(loaded) : loaded;
             busy = true;
             EventPost.Post(this, uiContext, () =>
             {
@@ -121,15 +124,10 @@ namespace AudioSoundEditor
             return sound == null ? (short)0 : sound.Channels;
         }
 
-        /// <summary>Length of the loaded sound in milliseconds (0 when none).</summary>
-        public int GetSoundDuration()
-        {
-            return sound == null ? 0 : sound.DurationMs;
-        }
-
         /// <summary>
         /// Writes the sound from nStartPosition to nEndPosition (milliseconds; -1 is the end) to the file at
-        /// the given rate and channels; nBitsPerSample 0 keeps the loaded sample size. SoundExportDone follows.
+        /// its own rate and channels (no other is taken); nBitsPerSample 0 keeps the loaded sample size.
+        /// SoundExportDone follows.
         /// </summary>
         public enumErrorCodes ExportToFile(int nFrequency, short nChannels, short nBitsPerSample, int nStartPosition, int nEndPosition, string strOutputPathname)
         {
@@ -141,13 +139,13 @@ namespace AudioSoundEditor
             {
                 return Result(enumErrorCodes.ERR_NOTHING_LOADED);
             }
-            if (nFrequency <= 0 || nChannels < 1 || nChannels > 2 || (nBitsPerSample != 0 && nBitsPerSample != 8 && nBitsPerSample != 16))
+            if (nFrequency != sound.Frequency || nChannels != sound.Channels || (nBitsPerSample != 0 && nBitsPerSample != 8 && nBitsPerSample != 16))
             {
                 return Result(enumErrorCodes.ERR_INVALID_FORMAT);
             }
             try
             {
-                sound.Range(nStartPosition, nEndPosition).ConvertTo(nFrequency, nChannels, nBitsPerSample == 0 ? sound.BitsPerSample : nBitsPerSample).Write(strOutputPathname);
+                sound.Range(nStartPosition, nEndPosition).ConvertTo(nBitsPerSample == 0 ? sound.BitsPerSample : nBitsPerSample).Write(strOutputPathname);
             }
             catch (Exception ex) when (ex is IOException || ex is UnauthorizedAccessException || ex is ArgumentException || ex is NotSupportedException)
             {
@@ -162,7 +160,7 @@ namespace AudioSoundEditor
             return Result(enumErrorCodes.ERR_NOERROR);
         }
 
-        /// <summary>Plays the loaded sound (timed only); SoundPlaybackDone follows at its end.</summary>
+        /// <summary>Plays the loaded sound (timed only): the playback status is playing until its end.</summary>
         public enumErrorCodes PlaySound()
         {
             if (sound == null)
@@ -176,7 +174,6 @@ namespace AudioSoundEditor
                 if (id == playbackId && playbackTimer != null)
                 {
                     StopSound();
-                    SoundPlaybackDone?.Invoke(this, EventArgs.Empty);
                 }
             }), null, sound.DurationMs, Timeout.Infinite);
             return Result(enumErrorCodes.ERR_NOERROR);

@@ -136,11 +136,6 @@ namespace AudioSoundRecorder
             return (short)(nInputDevice >= 0 && nInputDevice < InputDevices.Length ? 1 : 0);
         }
 
-        public string GetInputDeviceChannelDesc(short nInputDevice, short nInputChannel)
-        {
-            return IsValidInput(nInputDevice, nInputChannel) ? "Line In" : string.Empty;
-        }
-
         public short GetInputDeviceChannelDefault(short nInputDevice)
         {
             return 0;
