@@ -18,11 +18,6 @@ namespace Microsoft.Practices.EnterpriseLibrary.Data
             this.factory = dbProviderFactory;
         }
 
-        public string ConnectionString
-        {
-            get { return connectionString; }
-        }
-
         /// <summary>The callers leave off the parameter prefix (e.g. @); each database adds its own.</summary>
         public virtual string BuildParameterName(string name)
         {
