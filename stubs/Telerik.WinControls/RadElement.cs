@@ -8,13 +8,6 @@ using System.Windows.Forms;
 
 namespace Telerik.WinControls
 {
-    public enum ElementVisibility
-    {
-        Visible,
-        Hidden,
-        Collapsed
-    }
-
     public class RadElement
     {
         private readonly List<RadElement> children = new List<RadElement>();
@@ -24,13 +17,12 @@ namespace Telerik.WinControls
         private Font font;
         private Padding padding;
         private Padding margin;
-        private ElementVisibility visibility;
 
         public RadElement()
         {
         }
 
-        /// <summary>An element whose text, colours, font, padding, margin and visibility are those of the host control.</summary>
+        /// <summary>An element whose text, colours, font, padding and margin are those of the host control.</summary>
         protected RadElement(Control host)
         {
             Host = host;
@@ -118,31 +110,8 @@ namespace Telerik.WinControls
             }
         }
 
-        public ElementVisibility Visibility
-        {
-            get { return Host != null ? (Host.Visible ? ElementVisibility.Visible : ElementVisibility.Collapsed) : visibility; }
-            set
-            {
-                visibility = value;
-                if (Host != null)
-                {
-                    Host.Visible = value == ElementVisibility.Visible;
-                }
-            }
-        }
-
-        /// <summary>Whether the element fills its parent's width and height; kept for layout.</summary>
-        public bool StretchHorizontally { get; set; }
-
-        public bool StretchVertically { get; set; }
-
         /// <summary>Outline of the element; null keeps it rectangular.</summary>
         public virtual ElementShape Shape { get; set; }
-
-        public IList<RadElement> Children
-        {
-            get { return children; }
-        }
 
         public RadElement GetChildAt(int index)
         {

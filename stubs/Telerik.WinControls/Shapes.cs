@@ -7,13 +7,7 @@ namespace Telerik.WinControls
 {
     public enum GradientStyles
     {
-        Solid,
-        Linear,
-        Radial,
-        Glass,
-        OfficeGlass,
-        Gel,
-        Vista
+        Solid
     }
 
     /// <summary>An outline that an element or a control can take.</summary>

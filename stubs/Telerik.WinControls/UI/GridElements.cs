@@ -22,11 +22,6 @@ namespace Telerik.WinControls.UI
         {
             get { return Row != null ? Row.DataBoundItem : null; }
         }
-
-        public int Index
-        {
-            get { return Row != null ? Row.Index : -1; }
-        }
     }
 
     /// <summary>A row as the formatting event sees it: the colour set here is painted when DrawFill is true.</summary>

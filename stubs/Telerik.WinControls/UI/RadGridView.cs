@@ -14,10 +14,7 @@ namespace Telerik.WinControls.UI
 {
     public enum RadGridViewNewRowEnterKeyMode
     {
-        None,
-        EnterMovesToNextCell,
-        EnterMovesToLastAddedRow,
-        EnterMovesToNextRow
+        None
     }
 
     public class RadGridView : DataGridView
@@ -212,16 +209,6 @@ namespace Telerik.WinControls.UI
             this.grid = grid;
         }
 
-        public int Count
-        {
-            get { return grid.Columns.Count; }
-        }
-
-        public GridViewColumn this[int index]
-        {
-            get { return Wrap(grid.Columns[index]); }
-        }
-
         /// <summary>The column of that name, in any case, or null.</summary>
         public GridViewColumn this[string name]
         {
@@ -236,11 +223,6 @@ namespace Telerik.WinControls.UI
                 }
                 return null;
             }
-        }
-
-        public void Add(GridViewColumn column)
-        {
-            grid.Columns.Add(column.Column);
         }
 
         public void Insert(int index, GridViewColumn column)
@@ -304,22 +286,11 @@ namespace Telerik.WinControls.UI
             get { return Column.Visible; }
             set { Column.Visible = value; }
         }
-
-        public int Index
-        {
-            get { return Column.Index; }
-        }
     }
 
     /// <summary>A column showing a field of the bound items.</summary>
     public class GridViewDataColumn : GridViewColumn
     {
-        public GridViewDataColumn(string fieldName)
-            : this(new DataGridViewTextBoxColumn { Name = fieldName, DataPropertyName = fieldName })
-        {
-            RadGridViewColumnCollection.Register(this);
-        }
-
         internal GridViewDataColumn(DataGridViewColumn column)
             : base(column)
         {

@@ -1,8 +1,7 @@
 // Stand-in for Telerik WinControls' RadPanel (not served by any registry), built on a Windows Forms
-// Panel. GetChildAt(0) is the panel element, whose child 0 is its fill; both carry the panel's look.
+// Panel.
 using System.ComponentModel;
 using System.Windows.Forms;
-using Telerik.WinControls.Primitives;
 
 namespace Telerik.WinControls.UI
 {
@@ -11,20 +10,11 @@ namespace Telerik.WinControls.UI
         public RadPanel()
         {
             RootElement = new RootRadElement(this);
-            PanelElement = new RadPanelElement(this);
-            RootElement.AddChild(PanelElement);
         }
 
         public RootRadElement RootElement { get; private set; }
 
-        public RadPanelElement PanelElement { get; private set; }
-
         public string ThemeName { get; set; }
-
-        public RadElement GetChildAt(int index)
-        {
-            return RootElement.GetChildAt(index);
-        }
 
         void ISupportInitialize.BeginInit()
         {
@@ -33,17 +23,5 @@ namespace Telerik.WinControls.UI
         void ISupportInitialize.EndInit()
         {
         }
-    }
-
-    public class RadPanelElement : RadElement
-    {
-        public RadPanelElement(Control host)
-            : base(host)
-        {
-            PanelFill = new FillPrimitive(host);
-            AddChild(PanelFill);
-        }
-
-        public FillPrimitive PanelFill { get; private set; }
     }
 }
