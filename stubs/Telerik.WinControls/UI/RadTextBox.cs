@@ -1,5 +1,5 @@
 // Stand-in for Telerik WinControls' RadTextBox (not served by any registry), built on a Windows Forms
-// TextBox. TextChanging comes before every change of the text, typed or set, and can cancel it;
+// TextBox. TextChanging comes with every change of the text, typed or set, before TextChanged;
 // NullText is shown in grey while the box is empty and has no focus.
 using System;
 using System.ComponentModel;
@@ -11,8 +11,6 @@ namespace Telerik.WinControls.UI
     public class RadTextBox : TextBox, ISupportInitialize
     {
         private const int WM_PAINT = 0x000F;
-        private string acceptedText = string.Empty;
-        private bool reverting;
         private string nullText = string.Empty;
 
         public RadTextBox()
@@ -47,25 +45,7 @@ namespace Telerik.WinControls.UI
 
         protected override void OnTextChanged(EventArgs e)
         {
-            if (reverting)
-            {
-                return;
-            }
-            string newText = Text;
-            if (newText != acceptedText)
-            {
-                var args = new TextChangingEventArgs(acceptedText, newText);
-                TextChanging?.Invoke(this, args);
-                if (args.Cancel)
-                {
-                    reverting = true;
-                    Text = acceptedText;
-                    SelectionStart = acceptedText.Length;
-                    reverting = false;
-                    return;
-                }
-                acceptedText = newText;
-            }
+            TextChanging?.Invoke(this, new TextChangingEventArgs());
             base.OnTextChanged(e);
         }
 
