@@ -1,5 +1,6 @@
 // Stand-in for Telerik WinControls (not served by any registry): keyboard shortcuts of menu items.
-// A RadForm runs the Click of the enabled item whose shortcut is pressed (see RadForm.ProcessCmdKey).
+// A RadForm runs the Click of the enabled item of its main menu whose shortcut is pressed (see
+// RadForm.ProcessCmdKey).
 using System.Collections.ObjectModel;
 using System.Windows.Forms;
 

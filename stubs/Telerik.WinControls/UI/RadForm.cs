@@ -1,6 +1,6 @@
 // Stand-in for Telerik WinControls' RadForm (not served by any registry), built on a Windows Forms
-// Form. It raises Initialized when its initialization ends, and runs the menu item whose RadShortcut
-// is pressed while the form is active.
+// Form. It raises Initialized when its initialization ends, and runs the item of its main menu whose
+// RadShortcut is pressed while the form is active.
 using System;
 using System.ComponentModel;
 using System.Windows.Forms;
@@ -40,7 +40,7 @@ namespace Telerik.WinControls.UI
 
         protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
         {
-            RadMenuItem item = RadMenuItem.FindShortcutItem(this, keyData);
+            RadMenuItem item = MainMenuStrip != null ? RadMenuItem.FindShortcutItem(MainMenuStrip.Items, keyData) : null;
             if (item != null)
             {
                 item.PerformClick();
