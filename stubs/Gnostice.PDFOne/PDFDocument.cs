@@ -25,7 +25,6 @@ namespace Gnostice.PDFOne
 
         internal PDFDocument(string fileName)
         {
-            FileName = fileName;
             data = File.ReadAllBytes(fileName);
             text = Encoding.GetEncoding(28591).GetString(data);
             if (!text.StartsWith("%PDF")) throw new FormatException(fileName + " is not a PDF document.");
@@ -39,8 +38,6 @@ namespace Gnostice.PDFOne
             }
             if (pages.Count == 0) pages.Add(new Page());
         }
-
-        public string FileName { get; private set; }
 
         public int PageCount
         {

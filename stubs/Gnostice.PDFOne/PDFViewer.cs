@@ -1,7 +1,7 @@
 // Stand-in for Gnostice.PDFOne.Windows.PDFViewer (a PDF renderer control): loads a document and
-// shows one page at a time, scaled by ZoomPercent, with the page number below it. A page that draws
-// a JPEG image shows that image; any other page is shown as a blank sheet. PageDown/PageUp, the
-// arrow keys and the mouse wheel turn the pages.
+// shows one page at a time, scaled by ZoomPercent. A page that draws a JPEG image shows that image;
+// any other page is shown as a blank sheet. With KeyNavigationEnabled, PageDown/PageUp and the arrow
+// keys turn the pages.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -139,12 +139,6 @@ namespace Gnostice.PDFOne.Windows.PDFViewer
             base.OnKeyDown(e);
         }
 
-        protected override void OnMouseWheel(MouseEventArgs e)
-        {
-            ShowPage(currentPage + (e.Delta < 0 ? 1 : -1));
-            base.OnMouseWheel(e);
-        }
-
         protected override void OnMouseDown(MouseEventArgs e)
         {
             Focus();
@@ -168,10 +162,6 @@ namespace Gnostice.PDFOne.Windows.PDFViewer
                 Image image = PageImage(currentPage, page);
                 if (image != null) e.Graphics.DrawImage(image, sheet);
                 e.Graphics.DrawRectangle(Pens.Gray, left, top, width, height);
-
-                string number = (currentPage + 1) + " / " + document.PageCount;
-                SizeF size = e.Graphics.MeasureString(number, Font);
-                e.Graphics.DrawString(number, Font, Brushes.Black, ClientSize.Width - size.Width - 4, ClientSize.Height - size.Height - 2);
             }
             base.OnPaint(e);
         }
