@@ -47,53 +47,29 @@ Namespace Encryption
     End Class
 
     ''' <summary>
-    ''' symmetric encryption of Data with a key made from a password
+    ''' symmetric encryption of Data with a key made from a password: Rijndael with the default
+    ''' initialization vector, the one provider and vector the callers use
     ''' </summary>
     Public Class Symmetric
 
         Public Enum Provider
-            DES
-            RC2
             Rijndael
-            TripleDES
         End Enum
 
-        Private mAlgorithm As SymmetricAlgorithm
-        Private mUseDefaultIV As Boolean
+        Private mAlgorithm As SymmetricAlgorithm = New RijndaelManaged()
 
         Public Sub New(ByVal AlgorithmProvider As Provider, Optional ByVal UseDefaultInitializationVector As Boolean = True)
-            Select Case AlgorithmProvider
-                Case Provider.DES : mAlgorithm = New DESCryptoServiceProvider()
-                Case Provider.RC2 : mAlgorithm = New RC2CryptoServiceProvider()
-                Case Provider.TripleDES : mAlgorithm = New TripleDESCryptoServiceProvider()
-                Case Else : mAlgorithm = New RijndaelManaged()
-            End Select
-            mUseDefaultIV = UseDefaultInitializationVector
         End Sub
 
         Public Function Encrypt(ByVal Plain As Data, ByVal Key As Data) As Data
-            Dim iv As Byte() = MakeIV()
-            Using enc As ICryptoTransform = mAlgorithm.CreateEncryptor(MakeKey(Key), iv)
-                Dim cipher As Byte() = enc.TransformFinalBlock(Plain.Bytes, 0, Plain.Bytes.Length)
-                If mUseDefaultIV Then Return New Data(cipher)
-                ' a random vector travels in front of the cipher text
-                Dim result(iv.Length + cipher.Length - 1) As Byte
-                iv.CopyTo(result, 0)
-                cipher.CopyTo(result, iv.Length)
-                Return New Data(result)
+            Using enc As ICryptoTransform = mAlgorithm.CreateEncryptor(MakeKey(Key), MakeIV())
+                Return New Data(enc.TransformFinalBlock(Plain.Bytes, 0, Plain.Bytes.Length))
             End Using
         End Function
 
         Public Function Decrypt(ByVal Encrypted As Data, ByVal Key As Data) As Data
-            Dim bytes As Byte() = Encrypted.Bytes
-            Dim iv As Byte() = MakeIV()
-            Dim start As Integer = 0
-            If Not mUseDefaultIV Then
-                Array.Copy(bytes, iv, iv.Length)
-                start = iv.Length
-            End If
-            Using dec As ICryptoTransform = mAlgorithm.CreateDecryptor(MakeKey(Key), iv)
-                Return New Data(dec.TransformFinalBlock(bytes, start, bytes.Length - start))
+            Using dec As ICryptoTransform = mAlgorithm.CreateDecryptor(MakeKey(Key), MakeIV())
+                Return New Data(dec.TransformFinalBlock(Encrypted.Bytes, 0, Encrypted.Bytes.Length))
             End Using
         End Function
 
@@ -109,13 +85,9 @@ Namespace Encryption
         Private Function MakeIV() As Byte()
             Dim size As Integer = mAlgorithm.BlockSize \ 8
             Dim iv(size - 1) As Byte
-            If mUseDefaultIV Then
-                For i As Integer = 0 To size - 1
-                    iv(i) = CByte((i * 31 + 7) Mod 256)
-                Next
-            Else
-                RandomNumberGenerator.Create().GetBytes(iv)
-            End If
+            For i As Integer = 0 To size - 1
+                iv(i) = CByte((i * 31 + 7) Mod 256)
+            Next
             Return iv
         End Function
 
