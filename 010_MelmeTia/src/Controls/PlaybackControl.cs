@@ -1,5 +1,4 @@
 using System;
-using System.Drawing;
 using System.Windows.Forms;
 
 namespace MelmeTia.Controls
@@ -156,73 +155,117 @@ namespace MelmeTia.Controls
             ShowPosition();
         }
 
-        private static Button BuildButton(string name, string text, int left)
-        {
-            return new Button
-            {
-                BackColor = Utility.TraceBlue,
-                FlatStyle = FlatStyle.Flat,
-                Font = new Font("Microsoft Sans Serif", 8.25F, FontStyle.Bold),
-                ForeColor = Color.White,
-                Location = new Point(left, 4),
-                Margin = new Padding(1),
-                Name = name,
-                Size = new Size(50, 40),
-                Text = text
-            };
-        }
-
         private void InitializeComponent()
         {
-            audioDjStudio1 = new AudioDjStudio.AudioDjStudio();
-            playButton = BuildButton("playButton", "Play", 4);
-            stopButton = BuildButton("stopButton", "Stop", 56);
-            appendButton = BuildButton("appendButton", "Append", 108);
-            newButton = BuildButton("newButton", "New", 160);
-            saveButton = BuildButton("saveButton", "Save", 212);
-            positionLabel = new Label();
-            positionTimer = new Timer();
-            SuspendLayout();
+            this.audioDjStudio1 = new AudioDjStudio.AudioDjStudio();
+            this.playButton = new System.Windows.Forms.Button();
+            this.stopButton = new System.Windows.Forms.Button();
+            this.appendButton = new System.Windows.Forms.Button();
+            this.newButton = new System.Windows.Forms.Button();
+            this.saveButton = new System.Windows.Forms.Button();
+            this.positionLabel = new System.Windows.Forms.Label();
+            this.positionTimer = new System.Windows.Forms.Timer();
+            this.SuspendLayout();
             // 
             // audioDjStudio1
             // 
-            audioDjStudio1.Location = new Point(280, 60);
-            audioDjStudio1.Name = "audioDjStudio1";
-            audioDjStudio1.Size = new Size(1, 1);
-            audioDjStudio1.Visible = false;
-            audioDjStudio1.SoundLoaded += new AudioDjStudio.AudioDjStudio.PlayerEventHandler(audioDjStudio1_SoundLoaded);
-            audioDjStudio1.SoundDone += new AudioDjStudio.AudioDjStudio.PlayerEventHandler(audioDjStudio1_SoundDone);
-            playButton.Click += new EventHandler(playButton_Click);
-            stopButton.Click += new EventHandler(stopButton_Click);
-            appendButton.Click += new EventHandler(appendButton_Click);
-            newButton.Click += new EventHandler(newButton_Click);
-            saveButton.Click += new EventHandler(saveButton_Click);
+            this.audioDjStudio1.Location = new System.Drawing.Point(280, 60);
+            this.audioDjStudio1.Name = "audioDjStudio1";
+            this.audioDjStudio1.Size = new System.Drawing.Size(1, 1);
+            this.audioDjStudio1.Visible = false;
+            this.audioDjStudio1.SoundLoaded += new AudioDjStudio.AudioDjStudio.PlayerEventHandler(this.audioDjStudio1_SoundLoaded);
+            this.audioDjStudio1.SoundDone += new AudioDjStudio.AudioDjStudio.PlayerEventHandler(this.audioDjStudio1_SoundDone);
+            // 
+            // playButton
+            // 
+            this.playButton.BackColor = Utility.TraceBlue;
+            this.playButton.FlatStyle = System.Windows.Forms.FlatStyle.Flat;
+            this.playButton.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Bold);
+            this.playButton.ForeColor = System.Drawing.Color.White;
+            this.playButton.Location = new System.Drawing.Point(4, 4);
+            this.playButton.Margin = new System.Windows.Forms.Padding(1);
+            this.playButton.Name = "playButton";
+            this.playButton.Size = new System.Drawing.Size(50, 40);
+            this.playButton.Text = "Play";
+            this.playButton.Click += new System.EventHandler(this.playButton_Click);
+            // 
+            // stopButton
+            // 
+            this.stopButton.BackColor = Utility.TraceBlue;
+            this.stopButton.FlatStyle = System.Windows.Forms.FlatStyle.Flat;
+            this.stopButton.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Bold);
+            this.stopButton.ForeColor = System.Drawing.Color.White;
+            this.stopButton.Location = new System.Drawing.Point(56, 4);
+            this.stopButton.Margin = new System.Windows.Forms.Padding(1);
+            this.stopButton.Name = "stopButton";
+            this.stopButton.Size = new System.Drawing.Size(50, 40);
+            this.stopButton.Text = "Stop";
+            this.stopButton.Click += new System.EventHandler(this.stopButton_Click);
+            // 
+            // appendButton
+            // 
+            this.appendButton.BackColor = Utility.TraceBlue;
+            this.appendButton.FlatStyle = System.Windows.Forms.FlatStyle.Flat;
+            this.appendButton.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Bold);
+            this.appendButton.ForeColor = System.Drawing.Color.White;
+            this.appendButton.Location = new System.Drawing.Point(108, 4);
+            this.appendButton.Margin = new System.Windows.Forms.Padding(1);
+            this.appendButton.Name = "appendButton";
+            this.appendButton.Size = new System.Drawing.Size(50, 40);
+            this.appendButton.Text = "Append";
+            this.appendButton.Click += new System.EventHandler(this.appendButton_Click);
+            // 
+            // newButton
+            // 
+            this.newButton.BackColor = Utility.TraceBlue;
+            this.newButton.FlatStyle = System.Windows.Forms.FlatStyle.Flat;
+            this.newButton.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Bold);
+            this.newButton.ForeColor = System.Drawing.Color.White;
+            this.newButton.Location = new System.Drawing.Point(160, 4);
+            this.newButton.Margin = new System.Windows.Forms.Padding(1);
+            this.newButton.Name = "newButton";
+            this.newButton.Size = new System.Drawing.Size(50, 40);
+            this.newButton.Text = "New";
+            this.newButton.Click += new System.EventHandler(this.newButton_Click);
+            // 
+            // saveButton
+            // 
+            this.saveButton.BackColor = Utility.TraceBlue;
+            this.saveButton.FlatStyle = System.Windows.Forms.FlatStyle.Flat;
+            this.saveButton.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Bold);
+            this.saveButton.ForeColor = System.Drawing.Color.White;
+            this.saveButton.Location = new System.Drawing.Point(212, 4);
+            this.saveButton.Margin = new System.Windows.Forms.Padding(1);
+            this.saveButton.Name = "saveButton";
+            this.saveButton.Size = new System.Drawing.Size(50, 40);
+            this.saveButton.Text = "Save";
+            this.saveButton.Click += new System.EventHandler(this.saveButton_Click);
             // 
             // positionLabel
             // 
-            positionLabel.Location = new Point(4, 52);
-            positionLabel.Name = "positionLabel";
-            positionLabel.Size = new Size(260, 18);
-            positionLabel.Text = "00:00:00 / 00:00:00";
+            this.positionLabel.Location = new System.Drawing.Point(4, 52);
+            this.positionLabel.Name = "positionLabel";
+            this.positionLabel.Size = new System.Drawing.Size(260, 18);
+            this.positionLabel.Text = "00:00:00 / 00:00:00";
             // 
             // positionTimer
             // 
-            positionTimer.Interval = 500;
-            positionTimer.Tick += new EventHandler(positionTimer_Tick);
+            this.positionTimer.Interval = 500;
+            this.positionTimer.Tick += new System.EventHandler(this.positionTimer_Tick);
             // 
             // PlaybackControl
             // 
-            Controls.Add(playButton);
-            Controls.Add(stopButton);
-            Controls.Add(appendButton);
-            Controls.Add(newButton);
-            Controls.Add(saveButton);
-            Controls.Add(positionLabel);
-            Controls.Add(audioDjStudio1);
-            Margin = new Padding(1);
-            Name = "playbackControl";
-            Size = new Size(268, 76);
-            ResumeLayout(false);
+            this.Controls.Add(this.playButton);
+            this.Controls.Add(this.stopButton);
+            this.Controls.Add(this.appendButton);
+            this.Controls.Add(this.newButton);
+            this.Controls.Add(this.saveButton);
+            this.Controls.Add(this.positionLabel);
+            this.Controls.Add(this.audioDjStudio1);
+            this.Margin = new System.Windows.Forms.Padding(1);
+            this.Name = "playbackControl";
+            this.Size = new System.Drawing.Size(268, 76);
+            this.ResumeLayout(false);
         }
     }
 }

@@ -1,5 +1,4 @@
 using System;
-using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
 using Telerik.WinControls.UI;
@@ -104,97 +103,108 @@ namespace MelmeTia.Controls
             }
         }
 
-        private static PictureBox BuildIcon(string name, Color color, int left)
-        {
-            return new PictureBox
-            {
-                BackColor = color,
-                Cursor = Cursors.Hand,
-                Location = new Point(left, 50),
-                Name = name,
-                Size = new Size(16, 16),
-                Visible = false
-            };
-        }
-
         private void InitializeComponent()
         {
-            infoPanel = new RadPanel();
-            trackingNumberLink = new LinkLabel();
-            nameLabel = new Label();
-            accountNumberLabel = new Label();
-            createdDateLabel = new Label();
-            statusLabel = new Label();
-            deletePictureBox = BuildIcon("deletePictureBox", Color.IndianRed, 120);
-            saveLocalPictureBox = BuildIcon("saveLocalPictureBox", Utility.TraceYellow, 140);
-            saveFinalPictureBox = BuildIcon("saveFinalPictureBox", Utility.TraceBlue, 160);
-            toolTip = new ToolTip();
-            infoPanel.SuspendLayout();
-            SuspendLayout();
+            this.infoPanel = new Telerik.WinControls.UI.RadPanel();
+            this.trackingNumberLink = new System.Windows.Forms.LinkLabel();
+            this.nameLabel = new System.Windows.Forms.Label();
+            this.accountNumberLabel = new System.Windows.Forms.Label();
+            this.createdDateLabel = new System.Windows.Forms.Label();
+            this.statusLabel = new System.Windows.Forms.Label();
+            this.deletePictureBox = new System.Windows.Forms.PictureBox();
+            this.saveLocalPictureBox = new System.Windows.Forms.PictureBox();
+            this.saveFinalPictureBox = new System.Windows.Forms.PictureBox();
+            this.toolTip = new System.Windows.Forms.ToolTip();
+            this.infoPanel.SuspendLayout();
+            this.SuspendLayout();
             // 
             // trackingNumberLink
             // 
-            trackingNumberLink.Location = new Point(2, 2);
-            trackingNumberLink.Name = "trackingNumberLink";
-            trackingNumberLink.Size = new Size(110, 15);
-            trackingNumberLink.LinkColor = Utility.TraceBlue;
-            trackingNumberLink.LinkClicked += new LinkLabelLinkClickedEventHandler(trackingNumberLink_LinkClicked);
+            this.trackingNumberLink.Location = new System.Drawing.Point(2, 2);
+            this.trackingNumberLink.Name = "trackingNumberLink";
+            this.trackingNumberLink.Size = new System.Drawing.Size(110, 15);
+            this.trackingNumberLink.LinkColor = Utility.TraceBlue;
+            this.trackingNumberLink.LinkClicked += new System.Windows.Forms.LinkLabelLinkClickedEventHandler(this.trackingNumberLink_LinkClicked);
             // 
             // statusLabel
             // 
-            statusLabel.Location = new Point(112, 2);
-            statusLabel.Name = "statusLabel";
-            statusLabel.Size = new Size(66, 15);
-            statusLabel.TextAlign = ContentAlignment.TopRight;
+            this.statusLabel.Location = new System.Drawing.Point(112, 2);
+            this.statusLabel.Name = "statusLabel";
+            this.statusLabel.Size = new System.Drawing.Size(66, 15);
+            this.statusLabel.TextAlign = System.Drawing.ContentAlignment.TopRight;
             // 
             // nameLabel
             // 
-            nameLabel.Font = new Font("Microsoft Sans Serif", 8.25F, FontStyle.Bold);
-            nameLabel.Location = new Point(2, 18);
-            nameLabel.Name = "nameLabel";
-            nameLabel.Size = new Size(176, 15);
+            this.nameLabel.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Bold);
+            this.nameLabel.Location = new System.Drawing.Point(2, 18);
+            this.nameLabel.Name = "nameLabel";
+            this.nameLabel.Size = new System.Drawing.Size(176, 15);
             // 
             // accountNumberLabel
             // 
-            accountNumberLabel.Location = new Point(2, 34);
-            accountNumberLabel.Name = "accountNumberLabel";
-            accountNumberLabel.Size = new Size(176, 15);
+            this.accountNumberLabel.Location = new System.Drawing.Point(2, 34);
+            this.accountNumberLabel.Name = "accountNumberLabel";
+            this.accountNumberLabel.Size = new System.Drawing.Size(176, 15);
             // 
             // createdDateLabel
             // 
-            createdDateLabel.Location = new Point(2, 50);
-            createdDateLabel.Name = "createdDateLabel";
-            createdDateLabel.Size = new Size(116, 15);
+            this.createdDateLabel.Location = new System.Drawing.Point(2, 50);
+            this.createdDateLabel.Name = "createdDateLabel";
+            this.createdDateLabel.Size = new System.Drawing.Size(116, 15);
             // 
-            // icons
+            // deletePictureBox
             // 
-            deletePictureBox.Click += new EventHandler(deletePictureBox_Click);
-            saveLocalPictureBox.Click += new EventHandler(saveLocalPictureBox_Click);
-            saveFinalPictureBox.Click += new EventHandler(saveFinalPictureBox_Click);
-            toolTip.SetToolTip(deletePictureBox, "Delete recording");
-            toolTip.SetToolTip(saveLocalPictureBox, "Quick save");
-            toolTip.SetToolTip(saveFinalPictureBox, "Save to server");
+            this.deletePictureBox.BackColor = System.Drawing.Color.IndianRed;
+            this.deletePictureBox.Cursor = System.Windows.Forms.Cursors.Hand;
+            this.deletePictureBox.Location = new System.Drawing.Point(120, 50);
+            this.deletePictureBox.Name = "deletePictureBox";
+            this.deletePictureBox.Size = new System.Drawing.Size(16, 16);
+            this.deletePictureBox.Visible = false;
+            this.toolTip.SetToolTip(this.deletePictureBox, "Delete recording");
+            this.deletePictureBox.Click += new System.EventHandler(this.deletePictureBox_Click);
+            // 
+            // saveLocalPictureBox
+            // 
+            this.saveLocalPictureBox.BackColor = Utility.TraceYellow;
+            this.saveLocalPictureBox.Cursor = System.Windows.Forms.Cursors.Hand;
+            this.saveLocalPictureBox.Location = new System.Drawing.Point(140, 50);
+            this.saveLocalPictureBox.Name = "saveLocalPictureBox";
+            this.saveLocalPictureBox.Size = new System.Drawing.Size(16, 16);
+            this.saveLocalPictureBox.Visible = false;
+            this.toolTip.SetToolTip(this.saveLocalPictureBox, "Quick save");
+            this.saveLocalPictureBox.Click += new System.EventHandler(this.saveLocalPictureBox_Click);
+            // 
+            // saveFinalPictureBox
+            // 
+            this.saveFinalPictureBox.BackColor = Utility.TraceBlue;
+            this.saveFinalPictureBox.Cursor = System.Windows.Forms.Cursors.Hand;
+            this.saveFinalPictureBox.Location = new System.Drawing.Point(160, 50);
+            this.saveFinalPictureBox.Name = "saveFinalPictureBox";
+            this.saveFinalPictureBox.Size = new System.Drawing.Size(16, 16);
+            this.saveFinalPictureBox.Visible = false;
+            this.toolTip.SetToolTip(this.saveFinalPictureBox, "Save to server");
+            this.saveFinalPictureBox.Click += new System.EventHandler(this.saveFinalPictureBox_Click);
             // 
             // infoPanel
             // 
-            infoPanel.Controls.Add(trackingNumberLink);
-            infoPanel.Controls.Add(statusLabel);
-            infoPanel.Controls.Add(nameLabel);
-            infoPanel.Controls.Add(accountNumberLabel);
-            infoPanel.Controls.Add(createdDateLabel);
-            infoPanel.Controls.Add(deletePictureBox);
-            infoPanel.Controls.Add(saveLocalPictureBox);
-            infoPanel.Controls.Add(saveFinalPictureBox);
-            infoPanel.Dock = DockStyle.Fill;
-            infoPanel.Name = "infoPanel";
+            this.infoPanel.Controls.Add(this.trackingNumberLink);
+            this.infoPanel.Controls.Add(this.statusLabel);
+            this.infoPanel.Controls.Add(this.nameLabel);
+            this.infoPanel.Controls.Add(this.accountNumberLabel);
+            this.infoPanel.Controls.Add(this.createdDateLabel);
+            this.infoPanel.Controls.Add(this.deletePictureBox);
+            this.infoPanel.Controls.Add(this.saveLocalPictureBox);
+            this.infoPanel.Controls.Add(this.saveFinalPictureBox);
+            this.infoPanel.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.infoPanel.Name = "infoPanel";
             // 
             // RecordingInfoControl
             // 
-            Controls.Add(infoPanel);
-            Margin = new Padding(0, 0, 0, 1);
-            Size = new Size(180, 70);
-            infoPanel.ResumeLayout(false);
-            ResumeLayout(false);
+            this.Controls.Add(this.infoPanel);
+            this.Margin = new System.Windows.Forms.Padding(0, 0, 0, 1);
+            this.Size = new System.Drawing.Size(180, 70);
+            this.infoPanel.ResumeLayout(false);
+            this.ResumeLayout(false);
         }
     }
 }
