@@ -1,7 +1,8 @@
 Imports SkateLib
 
 ''' <summary>
-''' Hides rather than closes; the caller reads Canceled and Note once ShowDialog returns.
+''' OK and Cancel set DialogResult, which ends ShowDialog and hides the form without closing it (Hide alone
+''' would leave the owner disabled under Mono); the caller reads Canceled and Note once ShowDialog returns.
 ''' </summary>
 Public Class frmCSNotesEdit
     Dim mflgAdding As Boolean = False
@@ -65,7 +66,6 @@ Public Class frmCSNotesEdit
         mobjNote.Subject = txtSubject.Text
         mobjNote.Body = txtBody.Text
 
-        ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
         Me.DialogResult = DialogResult.OK
     End Sub
 
@@ -93,7 +93,6 @@ Public Class frmCSNotesEdit
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         mflgCanceled = True
-        ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
         Me.DialogResult = DialogResult.Cancel
     End Sub
 End Class

@@ -202,9 +202,8 @@ Public Class frmEditDocList
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         mflgCancelled = False
-        ' Hide ends the dialog with Cancelled False, and the caller then reads DocumentList and
-        ' DeletionList.
-        ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
+        ' Setting the result ends the dialog with Cancelled False, and the caller then reads DocumentList and
+        ' DeletionList; Hide alone would leave the owner disabled under Mono.
         Me.DialogResult = DialogResult.OK
     End Sub
 

@@ -28,8 +28,8 @@ Public Class frmFaxConfirm
     End Property
     Private Sub cmdYes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdYes.Click
         mflgConfirmed = True
-        ' Hiding rather than closing keeps the form alive so the caller can still read Confirmed.
-        ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
+        ' Setting the result ends ShowDialog and hides the form without closing it, so the caller can still
+        ' read Confirmed; Hide alone would leave the owner disabled under Mono.
         Me.DialogResult = DialogResult.OK
     End Sub
 

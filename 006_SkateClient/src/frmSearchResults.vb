@@ -62,8 +62,8 @@ Public Class frmSearchResults
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         mflgCanceled = True
-        ' Hide rather than Close, so the caller can still read Canceled and SelectedPatient.
-        ' Setting the result ends ShowDialog as Hide does; after Hide alone Mono leaves the owner disabled.
+        ' Setting the result ends ShowDialog and hides the form without closing it, so the caller can still
+        ' read Canceled and SelectedPatient; Hide alone would leave the owner disabled under Mono.
         Me.DialogResult = DialogResult.Cancel
     End Sub
 
