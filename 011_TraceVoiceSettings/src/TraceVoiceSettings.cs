@@ -161,6 +161,11 @@ namespace TraceVoiceSettings
             Close();
         }
 
+        private void cancelButton_Click(object sender, EventArgs e)
+        {
+            Close();
+        }
+
         private string Get(string settingName, string defaultValue)
         {
             return settings.GetSetting(settingName, defaultValue);
@@ -576,6 +581,7 @@ namespace TraceVoiceSettings
             this.cancelButton.Size = new System.Drawing.Size(75, 23);
             this.cancelButton.TabIndex = 42;
             this.cancelButton.Text = "Cancel";
+            this.cancelButton.Click += new System.EventHandler(this.cancelButton_Click);
             // 
             // TraceVoiceSettings
             // 

@@ -71,6 +71,9 @@ namespace TraceVoiceSettings.Tests
                 Find<TextBox>(form, "webServiceUrlTextBox").Text = "http://127.0.0.1:9/changed.asmx";
                 Find<TextBox>(form, "recordingReminderTextBox").Text = "5";
                 Find<Button>(form, "cancelButton").PerformClick();
+
+                // Shown as Program.Main shows it (not modal), where DialogResult alone closes nothing.
+                Assert.True(form.IsDisposed);
             }
 
             Assert.Equal(before, File.ReadAllBytes(settingsPath));
