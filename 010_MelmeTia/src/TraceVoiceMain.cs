@@ -321,6 +321,13 @@ namespace MelmeTia
 
                 recordingControl.CurrentUser = FormUserObj.CurrentUser;
                 recordingControl.CurrentServer = FormUserObj.CurrentServer;
+                // The recording control loads the disclaimer when it is added, so it is in place first.
+                string sourceDisclaimer = Path.Combine(Application.StartupPath, "disclaimer.wav");
+                string targetDisclaimer = Path.Combine(Utility.DisclaimerDirectory.FullName, "disclaimer.wav");
+                if (!File.Exists(targetDisclaimer))
+                {
+                    File.Copy(sourceDisclaimer, targetDisclaimer);
+                }
                 topControlsPanel.Controls.Add(recordingControl);
 
                 deviceReconnected += new deviceReconnectedEventHandler(TraceVoiceMain_deviceReconnected);
@@ -568,13 +575,6 @@ namespace MelmeTia
             {
                 Utility.AddToDiagnosticsLog("Inside InitializeSettingsFile method");
                 SettingsManager settings = new SettingsManager(SettingsManager.AppSettingsPath);
-
-                string sourceDisclaimer = Path.Combine(Application.StartupPath, "disclaimer.wav");
-                string targetDisclaimer = Path.Combine(Utility.DisclaimerDirectory.FullName, "disclaimer.wav");
-                if (!File.Exists(targetDisclaimer))
-                {
-                    File.Copy(sourceDisclaimer, targetDisclaimer);
-                }
 
                 if (!File.Exists(SettingsManager.AppSettingsPath))
                 {
@@ -1129,6 +1129,11 @@ namespace MelmeTia
 
         private void loadPreviousRecordingsDataWorker_RunWorkerCompleted(object sender, RunWorkerCompletedEventArgs e)
         {
+            // A load started while the window closed ends after it is gone: there is no list left to show.
+            if (IsDisposed)
+            {
+                return;
+            }
             if (e.Error != null)
             {
                 MessageBox.Show(string.Format("An error occurred: {0}", e.Error.Message), Utility.APPLICATION_NAME);
@@ -1951,7 +1956,7 @@ namespace MelmeTia
         private List<RecordingInfoEventArgs> BuildSaveAllRecordingList()
         {
             List<RecordingInfoEventArgs> recordingsToSave = new List<RecordingInfoEventArgs>();
-            foreach (RecordingInfoControl infoControl in stackPanelRecordings.Controls)
+            foreach (RecordingInfoControl infoControl in stackPanelRecordings.Controls.OfType<RecordingInfoControl>())
             {
                 recordingsToSave.Add(new RecordingInfoEventArgs(infoControl.TrackingNumber, string.Empty, infoControl.RecordingFilePath, string.Empty, string.Empty, false, null) { IsSaved = infoControl.IsSaved });
             }
@@ -2267,8 +2272,8 @@ namespace MelmeTia
             {
                 try
                 {
-                    RecordingInfoControl infoControl = (RecordingInfoControl)control;
-                    if (infoControl.IsSaved)
+                    RecordingInfoControl infoControl = control as RecordingInfoControl;
+                    if (infoControl != null && infoControl.IsSaved)
                     {
                         foreach (FileInfo savedFile in UserManager.GetUserWorkingFolder(FormUserObj.CurrentUser.UserID).GetFiles("*" + infoControl.TrackingNumber + "*"))
                         {

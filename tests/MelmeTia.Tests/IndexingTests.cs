@@ -33,6 +33,9 @@ namespace MelmeTia.Tests
                 var grid = Find<RadGridView>(results, "searchResultsGridView");
                 Assert.Equal(2, grid.Rows.Count);
                 Assert.NotNull(grid.Columns["HL7Icon"]);
+                // The settings made after binding hold once the results are on screen.
+                Assert.False(grid.Columns["VisitID"].IsVisible);
+                Assert.Equal("Last", grid.Columns["LastName"].HeaderText);
 
                 grid.ClearSelection();
                 grid.Rows[0].Selected = true;
@@ -99,12 +102,46 @@ namespace MelmeTia.Tests
                     Get<RadMenuItem>(main, "radMenuItemPhone").PerformClick();
                     Assert.Equal("USB_P2PC", Setting(UserSettingsEnum.RecordingSource));
                     Assert.True(Get<RadMenuItem>(main, "radMenuItemPhone").IsChecked);
+                    Assert.False(Get<bool>(Get<object>(main.recordingControl, "AudioUtility"), "DefaultedToInputDeviceZero"));
                 }
                 finally
                 {
                     Environment.SetEnvironmentVariable("USBLIB_DEVICES", null);
                 }
             });
+        }
+    }
+
+    /// <summary>The phone unplugged while auto-recording, and plugged in again (the device list in a file, as a user unplugs it).</summary>
+    public class UnplugTests
+    {
+        [Fact]
+        public void UnpluggingThePhoneAlertsAndAutoRecordingStartsAgainOncePluggedIn()
+        {
+            const string phone = "USB Audio Device|USB_P2PC Adapter";
+            string devices = Path.Combine(Path.GetTempPath(), "melmetia-usb.txt");
+            File.WriteAllText(devices, phone);
+            Environment.SetEnvironmentVariable("USBLIB_DEVICES_FILE", devices);
+            try
+            {
+                Sta(() =>
+                {
+                    Settings(UserSettingsEnum.RecordingSource, "USB_P2PC");
+                    OnMessage = text => { if (text.Contains("unplugged")) { File.WriteAllText(devices, phone); } };
+                    TraceVoiceMain main = Start("asmith", "a long enough pass phrase");
+                    WaitFor(() => main.recordingControl.CurrentRecordingState != Recordings.RecordingStateEnum.Stopped);
+                    string first = main.recordingControl.TrackingNumber;
+
+                    File.WriteAllText(devices, string.Empty);
+                    WaitFor(() => main.recordingControl.TrackingNumber != first);
+                    Assert.Contains("unplugged", string.Join(";", Messages));
+                    Assert.NotEqual(Recordings.RecordingStateEnum.Stopped, main.recordingControl.CurrentRecordingState);
+                });
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("USBLIB_DEVICES_FILE", null);
+            }
         }
     }
 

@@ -61,6 +61,8 @@ namespace MelmeTia.Tests
             Sta(() =>
             {
                 Settings(UserSettingsEnum.PlayDisclaimerAutomatically, "True");
+                // A first start: the disclaimer is not yet in the Disclaimers folder.
+                File.Delete(Path.Combine(Utility.DisclaimerDirectory.FullName, Disclaimer.DEFAULT_DISCLAIMER_FILE));
                 TraceVoiceMain main = Start(User, Passphrase);
                 var editor = Get<AudioSoundEditor.AudioSoundEditor>(main.recordingControl, "audioSoundEditor1");
                 Find<Button>(main.recordingControl, "recordButton").PerformClick();
@@ -151,6 +153,57 @@ namespace MelmeTia.Tests
                 {
                     Get<RadMenuItem>(main, "radMenuItemSaveAll").PerformClick();
                     WaitFor(() => Listed(main, first) != null && Listed(main, first).IsSaved && Listed(main, second) != null && Listed(main, second).IsSaved);
+                }
+            });
+        }
+
+        [Fact]
+        public void WithNoRecordingsSaveAllReturnsToTheListAndClosingStillRemovesOldArchives()
+        {
+            Sta(() =>
+            {
+                Settings();
+                TraceVoiceMain main = Start(User, Passphrase);
+                Assert.Empty(main.recordingInfoControlsCollection);
+                Get<RadMenuItem>(main, "radMenuItemSaveAll").PerformClick();
+                WaitFor(() => !Get<Panel>(main, "bottomControlsPanel").Controls.Contains(Get<Control>(main, "loadingControl")));
+                Assert.DoesNotContain("An error occurred", string.Join(";", Messages));
+
+                string oldArchive = Path.Combine(Utility.ArchiveDirectory.FullName, "old_1.enc");
+                File.WriteAllText(oldArchive, "old");
+                File.SetCreationTime(oldArchive, System.DateTime.Now.AddDays(-31));
+                File.SetLastWriteTime(oldArchive, System.DateTime.Now.AddDays(-31));
+                main.Close();
+                Assert.False(File.Exists(oldArchive));
+            });
+        }
+
+        [Fact]
+        public void ExitWhileRecordingKeepsTheTakeAndLeavesNothingBehind()
+        {
+            Sta(() =>
+            {
+                Settings();
+                // Many recent archive files slow the close cleanup, so the list reload ends after the window is gone.
+                string[] recent = Enumerable.Range(0, 3000).Select(i => Path.Combine(Utility.ArchiveDirectory.FullName, "recent" + i + ".enc")).ToArray();
+                foreach (string file in recent) { File.WriteAllText(file, string.Empty); }
+                try
+                {
+                    TraceVoiceMain main = Start(User, Passphrase);
+                    Record(main);
+                    Find<Button>(main.recordingControl, "recordButton").PerformClick();
+                    string trackingNumber = main.recordingControl.TrackingNumber;
+                    Pump(3000);
+                    Get<RadMenuItem>(main, "radMenuItemExit").PerformClick();
+                    Assert.True(main.IsDisposed);
+                    Pump(3000);
+                    Assert.Contains("You are currently recording", string.Join(";", Messages));
+                    Assert.DoesNotContain("An error occurred", string.Join(";", Messages));
+                    Assert.True(File.Exists(Working(trackingNumber + "_1.enc")));
+                }
+                finally
+                {
+                    foreach (string file in recent) { File.Delete(file); }
                 }
             });
         }

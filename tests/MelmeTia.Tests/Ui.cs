@@ -35,6 +35,8 @@ namespace MelmeTia.Tests
         public static readonly string DataFolder = Environment.GetEnvironmentVariable("TRACESERVICE_DATA")
             ?? Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/TraceService/site/App_Data"));
         public static readonly List<string> Messages = new List<string>();
+        /// <summary>Called with the text of each message box before it is answered (reset by Settings).</summary>
+        public static Action<string> OnMessage;
         private const BindingFlags All = BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Static;
 
         static Ui()
@@ -48,6 +50,10 @@ namespace MelmeTia.Tests
                     Process.Start(new ProcessStartInfo("bash", "\"" + Path.Combine(stub, "stop.sh") + "\"") { UseShellExecute = false }).WaitForExit();
             }
 
+            // On a first start the program copies disclaimer.wav from beside the running exe, here the test runner.
+            string shipped = Path.Combine(Application.StartupPath, "disclaimer.wav");
+            if (!File.Exists(shipped)) { File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "disclaimer.wav"), shipped); }
+
             // Under Mono the first web-service proxy puts System.Web's configuration in place of the test domain's
             // .config (the program finds its own exe config either way): the test domain's is put back.
             FieldInfo configSystem = typeof(System.Configuration.ConfigurationManager).GetField("configSystem", BindingFlags.NonPublic | BindingFlags.Static);
@@ -60,6 +66,7 @@ namespace MelmeTia.Tests
         public static void Settings(params object[] nameValues)
         {
             Messages.Clear();
+            OnMessage = null;
             var settings = new XElement("settings", new XElement("LEGACY_SETTINGS_IMPORTED", 1), new XElement("LocalWebServiceUrl", Url));
             for (int i = 0; i < nameValues.Length; i += 2)
             {
@@ -147,7 +154,7 @@ namespace MelmeTia.Tests
             return (T)root.Controls.Find(name, true)[0];
         }
 
-        /// <summary>Answers every message box (Yes, else OK) and keeps its text in Messages; other forms go to the handler.</summary>
+        /// <summary>Answers every message box (Yes, else OK) and keeps its text in Messages (OnMessage sees it first); other forms go to the handler.</summary>
         public static System.Windows.Forms.Timer AnswerDialogs(Action<Form> other = null)
         {
             var timer = new System.Windows.Forms.Timer { Interval = 100 };
@@ -158,6 +165,7 @@ namespace MelmeTia.Tests
                     if (form.GetType().Name == "MessageBoxForm" && other == null)
                     {
                         Messages.Add(string.Join("|", form.GetType().GetFields(All).Where(f => f.FieldType == typeof(string)).Select(f => f.GetValue(form))));
+                        OnMessage?.Invoke(Messages.Last());
                         List<Button> buttons = form.Controls.OfType<Button>().ToList();
                         (buttons.FirstOrDefault(b => b.Text.Replace("&", "") == "Yes") ?? buttons.First()).PerformClick();
                     }
@@ -175,8 +183,6 @@ namespace MelmeTia.Tests
         public static TraceVoiceMain Start(string user, string passphrase, Action<TraceVoiceMain> beforeShow = null, bool clean = true)
         {
             foreach (FileInfo file in UserManager.GetUserWorkingFolder(user).GetFiles().Where(f => clean)) { file.Delete(); }
-            string disclaimer = Path.Combine(Utility.DisclaimerDirectory.FullName, "disclaimer.wav");
-            if (!File.Exists(disclaimer)) { File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "disclaimer.wav"), disclaimer); }
             typeof(TraceVoiceMain).GetField("splashForm", All).SetValue(null, null);
             var main = new TraceVoiceMain();
             beforeShow?.Invoke(main);

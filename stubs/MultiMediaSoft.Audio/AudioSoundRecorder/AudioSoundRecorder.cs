@@ -1,6 +1,8 @@
 // Stand-in for the MultiMedia Soft AudioSoundRecorder control (no registry serves it). There is no
-// sound card here: the one input device "hears" a steady 440 Hz tone, and Stop writes a PCM WAV file
-// (whatever the file's extension) as long as the time spent recording, pauses left out. The events
+// sound card here: the input devices are a microphone and the USB sound devices that the USBLib stand-in
+// reports as connected (by product name); each "hears" a steady 440 Hz tone, and Stop writes a PCM WAV file
+// (whatever the file's extension) as long as the time spent recording, pauses left out; a recording whose
+// device is unplugged stops as Stop stops it. The events
 // come in the order a device gives them: InputFormatsAvailable, RecordingStarted, RecordingAudibleData
 // / RecordingSilentData and RecordingDuration while recording, RecordingPaused / RecordingResumed,
 // RecordingStopped, RecordingFinalizationDone.
@@ -8,6 +10,7 @@ using System;
 using System.Diagnostics;
 using System.Globalization;
 using System.IO;
+using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
 using MultiMediaSoft.Audio;
@@ -32,7 +35,11 @@ namespace AudioSoundRecorder
         public event RecordingDurationEventHandler RecordingDuration;
         public event RecordingFinalizationDoneEventHandler RecordingFinalizationDone;
 
-        private static readonly string[] InputDevices = { "Microphone (stand-in)" };
+        private static string[] InputDevices
+        {
+            get { return new[] { "Microphone (stand-in)" }.Concat(USBLib.USB.GetConnectedDevices().Select(device => device.Product)).ToArray(); }
+        }
+
         private static readonly string[] OutputDevices = { "Speakers (stand-in)" };
         private static readonly string[] InputFormats = { "8000 Hz, Mono, 8 bits", "11025 Hz, Mono, 8 bits", "22050 Hz, Mono, 8 bits", "22050 Hz, Mono, 16 bits", "44100 Hz, Stereo, 16 bits" };
         private const double ToneFrequency = 440.0;
@@ -44,6 +51,7 @@ namespace AudioSoundRecorder
         private bool initialized;
         private short inputFormatIndex;
         private string outputPath;
+        private string recordingDevice;
         private bool hearingAudio;
         private long silentSinceMs;
 
@@ -183,6 +191,7 @@ namespace AudioSoundRecorder
                 return enumErrorCodes.ERR_INVALID_PATH;
             }
             outputPath = strOutputPathname;
+            recordingDevice = InputDevices[nInputDevice];
             hearingAudio = false;
             silentSinceMs = 0;
             RecordedSound.DurationMs = 0;
@@ -266,6 +275,12 @@ namespace AudioSoundRecorder
 
         private void levelTimer_Tick(object sender, EventArgs e)
         {
+            if (!InputDevices.Contains(recordingDevice))
+            {
+                // The device was unplugged: the recording ends there, as Stop ends it.
+                Stop();
+                return;
+            }
             long nowMs = recordingClock.ElapsedMilliseconds;
             bool audible = ToneLevel * 100 > SilenceThreshold;
             if (audible && !hearingAudio)

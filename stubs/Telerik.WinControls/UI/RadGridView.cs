@@ -1,12 +1,13 @@
 // Stand-in for Telerik WinControls' RadGridView (not served by any registry), built on a Windows Forms
 // DataGridView: columns are generated from the DataSource, rows are selected whole, CellFormatting
 // sets the images of image columns, ViewRowFormatting colours the header and data rows, and
-// ScreenTipNeeded gives the tooltip of the cell under the mouse.
+// ScreenTipNeeded gives the tooltip of the cell under the mouse. Column settings made after binding stay.
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
+using System.Linq;
 using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 
@@ -67,6 +68,25 @@ namespace Telerik.WinControls.UI
             {
                 base.BackColor = value;
                 BackgroundColor = value;
+            }
+        }
+
+        /// <summary>
+        /// The DataGridView binds anew when its window is made, building its columns again: the settings
+        /// its caller made on them (shown, header, width) are kept, as RadGridView keeps them.
+        /// </summary>
+        protected override void OnHandleCreated(EventArgs e)
+        {
+            var kept = base.Columns.Cast<DataGridViewColumn>().ToDictionary(c => c.Name, c => new { c.Visible, c.HeaderText, c.Width });
+            base.OnHandleCreated(e);
+            foreach (DataGridViewColumn column in base.Columns)
+            {
+                if (kept.TryGetValue(column.Name, out var settings))
+                {
+                    column.Visible = settings.Visible;
+                    column.HeaderText = settings.HeaderText;
+                    column.Width = settings.Width;
+                }
             }
         }
 
