@@ -39,13 +39,7 @@ Public Class CaptureTests
         Dim trackNo As Integer = dialog.SkateItem.TrackNo
         Assert.True(trackNo > 0)
 
-        dialog.txtPatLastName.Text = "Rivera"
-        dialog.txtPatFirstName.Text = "Maria"
-        FillRequiredCustomFields(dialog)
-        Using answer = DialogAnswerer.Press(DialogResult.OK)
-            dialog.tsbtnSavePatient.PerformClick()
-            dialog.tsbtnSave.PerformClick()
-        End Using
+        SendWithPatient(dialog)
 
         Dim stored As SkateLib.SkatePackage = StoredPackage(trackNo.ToString())
         Assert.Equal("Rivera", stored.PatientList.Item(0).LastName)
@@ -65,12 +59,7 @@ Public Class CaptureTests
 
         Assert.Same(dialog, gobjDiagForm)
         Assert.Equal("2", dialog.tslblDocCount.Text)
-        dialog.txtPatLastName.Text = "Rivera"
-        FillRequiredCustomFields(dialog)
-        Using answer = DialogAnswerer.Press(DialogResult.OK)
-            dialog.tsbtnSavePatient.PerformClick()
-            dialog.tsbtnSave.PerformClick()
-        End Using
+        SendWithPatient(dialog)
 
         ' Each document is uploaded in a file of its own, in parallel; the server keeps both.
         Assert.Equal(0, StoredPackage(trackNo.ToString()).DocumentOrdPosition)
@@ -256,6 +245,17 @@ Public Class CaptureTests
             Dim box = TryCast(pDialog.CustomFields.Item(i).FieldControl, TextBox)
             If box IsNot Nothing Then box.Text = "42"
         Next
+    End Sub
+
+    ''' <summary>Enters patient Maria Rivera and the required fields, saves the patient and sends the capture.</summary>
+    Private Shared Sub SendWithPatient(ByVal pDialog As frmDialog)
+        pDialog.txtPatLastName.Text = "Rivera"
+        pDialog.txtPatFirstName.Text = "Maria"
+        FillRequiredCustomFields(pDialog)
+        Using answer = DialogAnswerer.Press(DialogResult.OK)
+            pDialog.tsbtnSavePatient.PerformClick()
+            pDialog.tsbtnSave.PerformClick()
+        End Using
     End Sub
 
     Private Shared Sub CancelDialog(ByVal pDialog As frmDialog)
