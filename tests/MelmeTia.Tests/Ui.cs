@@ -27,7 +27,7 @@ namespace MelmeTia.Tests
 
     /// <summary>
     /// Drives 010's windows on an STA thread against the TraceService stand-in (TRACESERVICE_URL, default port 8091;
-    /// its data folder TRACESERVICE_DATA, default stubs/TraceService/site/App_Data).
+    /// its data folder TRACESERVICE_DATA, default stubs/TraceService/site/App_Data; a copy of that when the tests start it).
     /// </summary>
     internal static class Ui
     {
@@ -41,11 +41,16 @@ namespace MelmeTia.Tests
 
         static Ui()
         {
-            // Without a server named in TRACESERVICE_URL, the stand-in (and its FTP host) runs for this test run.
+            // Without a server named in TRACESERVICE_URL, the stand-in (and its FTP host) runs for this test run,
+            // over a copy of its data folder.
             if (Environment.GetEnvironmentVariable("TRACESERVICE_URL") == null)
             {
                 string stub = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/TraceService"));
-                Process.Start(new ProcessStartInfo("bash", "\"" + Path.Combine(stub, "start.sh") + "\"") { UseShellExecute = false, RedirectStandardOutput = true }).WaitForExit();
+                string shippedData = DataFolder;
+                DataFolder = Path.Combine(Path.GetTempPath(), "tracevoice-tests-" + Process.GetCurrentProcess().Id);
+                Directory.CreateDirectory(DataFolder);
+                foreach (string file in Directory.GetFiles(shippedData)) { File.Copy(file, Path.Combine(DataFolder, Path.GetFileName(file))); }
+                Process.Start(new ProcessStartInfo("bash", "\"" + Path.Combine(stub, "start.sh") + "\" \"" + DataFolder + "\"") { UseShellExecute = false, RedirectStandardOutput = true }).WaitForExit();
                 AppDomain.CurrentDomain.DomainUnload += (sender, e) =>
                     Process.Start(new ProcessStartInfo("bash", "\"" + Path.Combine(stub, "stop.sh") + "\"") { UseShellExecute = false }).WaitForExit();
             }
