@@ -149,10 +149,9 @@ namespace LandaRen.TraceVoice.Lib
         /// <param name="serverID">the Server we will send to</param>
         public static FileSystemInfo[] GetUserWorkingEncryptedTransactionFiles(string userID, int serverID)
         {
-            // The server ID sits between wildcards, so it can match anywhere in the name. For
-            // example, server 3 matches both 1001_3.enc and 1003_5.enc, and the pattern also
-            // covers _data.enc files.
-            return GetUserWorkingFolder(userID).GetFileSystemInfos(string.Format("*{0}*.enc", serverID));
+            // The server ID is anchored after the underscore and before the extension. For
+            // example, server 3 matches 1001_3.enc but not 1003_5.enc or _data.enc files.
+            return GetUserWorkingFolder(userID).GetFileSystemInfos(string.Format("*_{0}.enc", serverID));
         }
 
         /// <summary>
@@ -177,7 +176,7 @@ namespace LandaRen.TraceVoice.Lib
         {
             // Results are ordered newest first by creation time. An empty folder gives an empty
             // array.
-            return GetUserWorkingFolder(userID).GetFileSystemInfos(string.Format("*{0}_data.enc", serverID)).OrderByDescending(fi => fi.CreationTime).ToArray<FileSystemInfo>();
+            return GetUserWorkingFolder(userID).GetFileSystemInfos(string.Format("*_{0}_data.enc", serverID)).OrderByDescending(fi => fi.CreationTime).ToArray<FileSystemInfo>();
         }
 
         /// <summary>
@@ -190,7 +189,7 @@ namespace LandaRen.TraceVoice.Lib
         {
             // Take keeps the first numberToDisplay of the newest-first list. Zero or a negative
             // count gives an empty array, and a count above the total returns every file.
-            return GetUserWorkingFolder(userID).GetFileSystemInfos(string.Format("*{0}_data.enc", serverID)).OrderByDescending(fi => fi.CreationTime).Take(numberToDisplay).ToArray<FileSystemInfo>();
+            return GetUserWorkingFolder(userID).GetFileSystemInfos(string.Format("*_{0}_data.enc", serverID)).OrderByDescending(fi => fi.CreationTime).Take(numberToDisplay).ToArray<FileSystemInfo>();
         }
 
 

@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Net.Sockets;
 using System.Threading;
 using System.Xml;
@@ -69,6 +70,27 @@ namespace LandaRen.TraceVoice.Lib.Tests
         }
 
         [Fact]
+        public void UserManager_ListsOnlyTheServersOwnTransactionAndDataFiles()
+        {
+            string userID = "test-" + Guid.NewGuid().ToString("N");
+            try
+            {
+                DirectoryInfo working = UserManager.GetUserWorkingFolder(userID);
+                foreach (string name in new[] { "1001_3.enc", "1001_3_data.enc", "1003_5.enc", "1003_5_data.enc", "1004_13.enc", "1004_13_data.enc" })
+                {
+                    File.WriteAllText(Path.Combine(working.FullName, name), name);
+                }
+
+                Assert.Equal(new[] { "1001_3.enc" }, UserManager.GetUserWorkingEncryptedTransactionFiles(userID, 3).Select(file => file.Name));
+                Assert.Equal(new[] { "1001_3_data.enc" }, UserManager.GetUserWorkingEncryptedDataFiles(userID, 3).Select(file => file.Name));
+            }
+            finally
+            {
+                Directory.Delete(Path.Combine(UserManager.UserDirectory.FullName, userID), true);
+            }
+        }
+
+        [Fact]
         public void Logging_WritesTheDiagnosticsFileOnlyWhenEnabled()
         {
             string logPath = Path.Combine(tempDir, "diagnostics.txt");
@@ -110,23 +132,38 @@ namespace LandaRen.TraceVoice.Lib.Tests
         }
 
         [Fact]
+        public void Encryption_FileRoundTripReplacesLongerFiles()
+        {
+            string recording = Path.Combine(tempDir, "1001_3.wma");
+            string encrypted = Path.Combine(tempDir, "1001_3.enc");
+            string decrypted = Path.Combine(tempDir, "1001_3_back.wma");
+            File.WriteAllText(recording, "short recording");
+            File.WriteAllText(encrypted, new string('x', 1000));
+            File.WriteAllText(decrypted, new string('y', 1000));
+
+            Encryption.EncryptFile(recording, encrypted);
+            Encryption.DecryptFile(encrypted, decrypted);
+            Assert.Equal("short recording", File.ReadAllText(decrypted));
+        }
+
+        [Fact]
         public void FTPHelper_UploadsAFileToTheFtpServer()
         {
-            // An FTP server on 127.0.0.1:21 (Debian's python3-pyftpdlib), serving tempDir to one user.
+            // An FTP server on 127.0.0.1:2121 (Debian's python3-pyftpdlib), serving tempDir to one user.
             string root = Path.Combine(tempDir, "ftproot");
             Directory.CreateDirectory(Path.Combine(root, "PCCall"));
             string file = Path.Combine(tempDir, "1001_3.enc");
             File.WriteAllText(file, "recording");
 
             using (Process server = Process.Start(new ProcessStartInfo("/usr/bin/python3",
-                "-m pyftpdlib -i 127.0.0.1 -p 21 -w -u tvuser -P tvpass -d \"" + root + "\"") { UseShellExecute = false, RedirectStandardError = true }))
+                "-m pyftpdlib -i 127.0.0.1 -p 2121 -w -u tvuser -P tvpass -d \"" + root + "\"") { UseShellExecute = false, RedirectStandardError = true }))
             {
                 server.ErrorDataReceived += (s, e) => { };
                 server.BeginErrorReadLine();
                 try
                 {
-                    WaitForPort(21);
-                    FTPHelper.FTPFile(file, "127.0.0.1", "tvuser", "tvpass", 21);
+                    WaitForPort(2121);
+                    FTPHelper.FTPFile(file, "127.0.0.1", "tvuser", "tvpass", 2121);
                     Assert.Equal("recording", File.ReadAllText(Path.Combine(root, "PCCall", "1001_3.enc")));
                 }
                 finally
