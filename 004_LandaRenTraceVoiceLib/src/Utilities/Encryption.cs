@@ -66,7 +66,7 @@ namespace LandaRen.TraceVoice.Lib.Utilities
     {
       using (FileStream fsIn = new FileStream(fileIn, FileMode.Open, FileAccess.Read))
       {
-        using (FileStream fsOut = new FileStream(fileOut, FileMode.OpenOrCreate, FileAccess.Write))
+        using (FileStream fsOut = new FileStream(fileOut, FileMode.Create, FileAccess.Write))
         {
           Rijndael alg = GetKey();
           SetPaddingModeIfNeeded(alg);
@@ -143,8 +143,11 @@ namespace LandaRen.TraceVoice.Lib.Utilities
       {
         using (CryptoStream cs = new CryptoStream(ms, decryptor, CryptoStreamMode.Read))
         {
-          decryptedBytes = new Byte[encryptedBytes.Length];
-          cs.Read(decryptedBytes, 0, decryptedBytes.Length);
+          using (MemoryStream plain = new MemoryStream())
+          {
+            cs.CopyTo(plain);
+            decryptedBytes = plain.ToArray();
+          }
           cs.Close();
         }
         ms.Close();
@@ -157,7 +160,7 @@ namespace LandaRen.TraceVoice.Lib.Utilities
     {
       using (FileStream fsIn = new FileStream(fileIn, FileMode.Open, FileAccess.Read))
       {
-        using (FileStream fsOut = new FileStream(fileOut, FileMode.OpenOrCreate, FileAccess.Write))
+        using (FileStream fsOut = new FileStream(fileOut, FileMode.Create, FileAccess.Write))
         {
           Rijndael alg = GetKey();
           SetPaddingModeIfNeeded(alg);
