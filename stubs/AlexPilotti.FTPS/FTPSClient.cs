@@ -1,6 +1,6 @@
 // Stand-in for AlexPilotti.FTPS.Client.FTPSClient (FTP/FTPS client library, not served by any registry).
-// Hands each transfer on to FluentFTP (NuGet). Connect takes no port, so the mode chooses it as the callers
-// do: ClearText is plain FTP on port 21; All is FTP over TLS from the first byte (implicit) on port 990.
+// Hands each transfer on to FluentFTP (NuGet). ClearText is plain FTP, on the port given or else 21; All is FTP
+// over TLS from the first byte (implicit) on port 990.
 using System;
 using System.Net;
 using System.Net.Security;
@@ -23,11 +23,23 @@ namespace AlexPilotti.FTPS.Client
             Connect(hostname, credential, sslSupportMode, null);
         }
 
+        public void Connect(string hostname, int port, NetworkCredential credential, ESSLSupportMode sslSupportMode)
+        {
+            Connect(hostname, port, credential, sslSupportMode, null);
+        }
+
         public void Connect(string hostname, NetworkCredential credential, ESSLSupportMode sslSupportMode,
             RemoteCertificateValidationCallback userValidateServerCertificate)
         {
+            Connect(hostname, sslSupportMode == ESSLSupportMode.All ? 990 : 21, credential, sslSupportMode,
+                userValidateServerCertificate);
+        }
+
+        private void Connect(string hostname, int port, NetworkCredential credential, ESSLSupportMode sslSupportMode,
+            RemoteCertificateValidationCallback userValidateServerCertificate)
+        {
             bool implicitSsl = sslSupportMode == ESSLSupportMode.All;
-            client = new FtpClient(hostname, credential.UserName, credential.Password, implicitSsl ? 990 : 21);
+            client = new FtpClient(hostname, credential.UserName, credential.Password, port);
             client.Config.EncryptionMode = implicitSsl ? FtpEncryptionMode.Implicit : FtpEncryptionMode.None;
             if (userValidateServerCertificate != null)
             {

@@ -30,7 +30,7 @@ namespace LandaRen.TraceVoice.Lib.Utilities
         }
         else
         {
-          ftpsClient.Connect(ftpIPAddress, new System.Net.NetworkCredential(ftpUserName, ftpPassword),
+          ftpsClient.Connect(ftpIPAddress, ftpPort, new System.Net.NetworkCredential(ftpUserName, ftpPassword),
           ESSLSupportMode.ClearText);
         }
         ftpsClient.PutFile(fileToFTP, ftpFilePath);
