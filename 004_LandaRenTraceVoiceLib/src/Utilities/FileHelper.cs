@@ -46,7 +46,7 @@ namespace LandaRen.TraceVoice.Lib.Utilities
         return null;
       }
 
-      using (Stream fs = new FileStream(filePath, FileMode.Open))
+      using (Stream fs = new FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.Read))
       {
         var fileLength = (int)fs.Length;
 
