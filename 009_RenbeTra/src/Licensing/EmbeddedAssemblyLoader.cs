@@ -14,7 +14,7 @@ namespace Licensing
 	internal class EmbeddedAssemblyLoader
 	{
 		/// <summary>
-		/// loadedAssemblies caches loaded assemblies by requested name; assemblyResources maps an
+		/// loadedAssemblies caches loaded assemblies by table key; assemblyResources maps an
 		/// assembly name to its resource name.
 		/// </summary>
 		static readonly Hashtable	loadedAssemblies	=	new Hashtable(),
@@ -81,7 +81,8 @@ namespace Licensing
 			Assembly	assembly	=	null;
 
 			string	requestedName	=	args.Name,
-                resourceName	=	string.Empty;
+                resourceName	=	string.Empty,
+                matchedKey	=	string.Empty;
 
 			// The first key that starts with the requested name is used.
 			foreach(string key in assemblyResources.Keys)
@@ -91,6 +92,7 @@ namespace Licensing
 						return		assembly;
 
 					resourceName	=	assemblyResources[key] as string;
+					matchedKey	=	key;
 
 					break;
 				}
@@ -154,7 +156,7 @@ namespace Licensing
 				else
 					assembly	=	Assembly.Load(rawAssembly);
 
-				loadedAssemblies[requestedName]	=	assembly;
+				loadedAssemblies[matchedKey]	=	assembly;
 
 				return	assembly;
 			}
