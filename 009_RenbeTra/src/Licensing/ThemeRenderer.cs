@@ -386,6 +386,7 @@ namespace Licensing {
             System.Drawing.Rectangle bounds,
             System.Drawing.Rectangle clipRect,
             AccessFlags flags) {
+            if (IsThemeSupported)
             using (ThemeHandle theme = new ThemeHandle(this)) {
                 if (theme.IsValid) {
                     // With this flag set, both rectangles are shifted by twice the window origin
