@@ -115,7 +115,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 									int frame = (int)(time % TimeSpan.TicksPerSecond);
 									
 									// calculation of the frame
-									int Frame = (int)Math.Round(frame * (double)f.FramesPerSecond / TimeSpan.TicksPerSecond);
+									int Frame = Math.Min((int)Math.Round(frame * (double)f.FramesPerSecond / TimeSpan.TicksPerSecond), f.MaxValue);
 									
 									// Frame number = sub-second ticks × fps / ticks per second,
 									// rounded. At 25 fps, 0.5 s (5,000,000 ticks) gives frame 13

@@ -351,8 +351,8 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
                         long ticks = value.Ticks % 864000000000;
                         int nbSecondTicks = (int)(ticks % 10000000);
                         // The sub-second ticks scaled to a frame index. With 5,000,000 ticks at 30
-                        // fps this rounds 15.0 to frame 15.
-                        f.Value = (int)Math.Round((double)nbSecondTicks * ff.FramesPerSecond / 10000000);
+                        // fps this rounds 15.0 to frame 15; the last frame is the most it gives.
+                        f.Value = Math.Min((int)Math.Round((double)nbSecondTicks * ff.FramesPerSecond / 10000000), ff.MaxValue);
                     }
                 }
 
