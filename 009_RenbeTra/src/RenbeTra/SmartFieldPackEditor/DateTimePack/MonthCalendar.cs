@@ -26,7 +26,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
         //----------------------------
         // Some properties backers
         //----------------------------
-        private BorderStyle borderStyle;
+        private BorderStyle borderStyle = BorderStyle.FixedSingle;
         private int rowGapHeight = 0;
         private Rectangle headerRect;
         private Rectangle monthNameRect;
@@ -1515,7 +1515,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
                 // The grid has 42 cells (6 rows of 7). Row and column are already past the last
                 // day of the month here, so this loop fills the remaining cells. The catch below
                 // ends the fill quietly if AddDays leaves the DateTime range.
-                for (var tmpDate = lastDayOfMonth.AddDays(1); count < 42 - row * 7 + column; tmpDate = tmpDate.AddDays(1), count++)
+                for (var tmpDate = lastDayOfMonth.AddDays(1); count <= 42 - (row * 7 + column); tmpDate = tmpDate.AddDays(1), count++)
                 {
                     this.drawManager.DrawCalendarDayNumber(
                         pe.Graphics,
@@ -1920,8 +1920,11 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
             else if (m.Msg == 0x83 /*WM_NCCALCSIZE*/ )
             {
                 #region Non client area size
-                Win32Calls.NCCALCSIZE_PARAMS ncSize =
-                    (Win32Calls.NCCALCSIZE_PARAMS)Marshal.PtrToStructure(m.LParam, typeof(Win32Calls.NCCALCSIZE_PARAMS));
+                Win32Calls.NCCALCSIZE_PARAMS ncSize = new Win32Calls.NCCALCSIZE_PARAMS();
+                if (m.WParam != IntPtr.Zero)
+                    ncSize = (Win32Calls.NCCALCSIZE_PARAMS)Marshal.PtrToStructure(m.LParam, typeof(Win32Calls.NCCALCSIZE_PARAMS));
+                else
+                    ncSize.rgrc0 = (Win32Calls.RECT)Marshal.PtrToStructure(m.LParam, typeof(Win32Calls.RECT));
                 Rectangle proposed = new Rectangle(ncSize.rgrc0.Left, ncSize.rgrc0.Top,
                     ncSize.rgrc0.Right - ncSize.rgrc0.Left, ncSize.rgrc0.Bottom - ncSize.rgrc0.Top);
                 // The draw manager shrinks the proposed client rectangle by its border. The result
@@ -1933,7 +1936,10 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
                 ncSize.rgrc0.Top = proposed.Y;
                 ncSize.rgrc0.Bottom = proposed.Y + proposed.Height;
 
-                Marshal.StructureToPtr(ncSize, m.LParam, false);
+                if (m.WParam != IntPtr.Zero)
+                    Marshal.StructureToPtr(ncSize, m.LParam, false);
+                else
+                    Marshal.StructureToPtr(ncSize.rgrc0, m.LParam, false);
                 #endregion
             }
 
