@@ -59,7 +59,7 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
 			DataGridViewTimeSpanEditor editor = DataGridView.EditingControl as DataGridViewTimeSpanEditor;
 			// The editing control is reused across cells, so an empty cell resets PreviousValue
 			// instead of keeping the one left by the last edited cell.
-			if (Value == System.DBNull.Value)
+			if (Value == System.DBNull.Value || Value == null)
 			{
 				editor.Value = null;
 				editor.GetFieldPack(TimeSpanFieldPack.FieldPackName).PreviousValue = TimeSpan.Zero;
