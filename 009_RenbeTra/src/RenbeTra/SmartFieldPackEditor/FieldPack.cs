@@ -138,7 +138,7 @@ namespace RenbeTra.SmartFieldPackEditor
         /// Specifies whether this control is tabable.
         /// </summary>
         private bool mTabable = true;
-        public virtual bool Tabable { get { return mTabable; } set { mTabable = true; } }
+        public virtual bool Tabable { get { return mTabable; } set { mTabable = value; } }
 
         /// <summary>
         /// To be declared for each fieldpack, used when Value is set to nul, is used to format the output of the Text
