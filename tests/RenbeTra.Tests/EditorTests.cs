@@ -59,6 +59,10 @@ namespace RenbeTra.Tests
 				editor.GetAddress(out a, out b, out c, out d);
 				Assert.Equal(new byte[] { 192, 168, 1, 20 }, new[] { a, b, c, d });
 				Assert.Equal(0xC0A80114u, editor.GetAddress());
+
+				Assert.Throws<OverflowException>(() => editor.Text = "10.0.0.99999999999");
+				editor.Text = "10.0.0.1";
+				Assert.Equal(0x0A000001u, editor.GetAddress());
 			}
 		}
 	}

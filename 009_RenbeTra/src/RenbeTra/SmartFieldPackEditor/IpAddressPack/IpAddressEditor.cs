@@ -371,6 +371,11 @@ namespace RenbeTra.SmartFieldPackEditor.IpAddressPack
 
 				m_editingTextValue = true;
 
+				try
+				{
+				if(value == null)
+					value = string.Empty;
+
 				// Empty or null text clears the value and keeps the raw text, then still falls
 				// through to the pattern match below, which fails and sets null again.
 				if(value.Length == 0 || value.Equals(NullString))
@@ -396,10 +401,10 @@ namespace RenbeTra.SmartFieldPackEditor.IpAddressPack
 					UInt32		ipv4;
 
 					ipv4 = 0;
-					ipv4 += Convert.ToUInt32(matchCollectionIp[0].Groups[1].Value) << 24;
-					ipv4 += Convert.ToUInt32(matchCollectionIp[0].Groups[2].Value) << 16;
-					ipv4 += Convert.ToUInt32(matchCollectionIp[0].Groups[3].Value) << 8;
-					ipv4 += Convert.ToUInt32(matchCollectionIp[0].Groups[4].Value);
+					ipv4 += (UInt32)Convert.ToByte(matchCollectionIp[0].Groups[1].Value) << 24;
+					ipv4 += (UInt32)Convert.ToByte(matchCollectionIp[0].Groups[2].Value) << 16;
+					ipv4 += (UInt32)Convert.ToByte(matchCollectionIp[0].Groups[3].Value) << 8;
+					ipv4 += (UInt32)Convert.ToByte(matchCollectionIp[0].Groups[4].Value);
 
 					Value = ipv4;
 
@@ -414,8 +419,11 @@ namespace RenbeTra.SmartFieldPackEditor.IpAddressPack
 
 				if(!m_editingValue)
 					m_editingValueByValue = true;
-
-				m_editingTextValue = false;
+				}
+				finally
+				{
+					m_editingTextValue = false;
+				}
 			}
 		}
 
