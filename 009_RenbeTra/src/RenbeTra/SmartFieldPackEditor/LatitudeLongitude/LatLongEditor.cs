@@ -429,7 +429,7 @@ namespace RenbeTra.SmartFieldPackEditor.LatitudeLongitude {
 					// An empty string, the null string or DBNull all mean "no value" and are
 					// stored as null.
 					if (tmpValue is string) {
-						if (latitudePack.NullString.Equals(tmpValue) || ((tmpValue as string).Length == 0))
+						if (latitudeNullString.Equals(tmpValue) || ((tmpValue as string).Length == 0))
 							tmpValue = null;
 					} else if (tmpValue == DBNull.Value)
 						tmpValue = null;
@@ -496,7 +496,7 @@ namespace RenbeTra.SmartFieldPackEditor.LatitudeLongitude {
 					}
 
 					if (tmpValue is string) {
-						if (longitudePack.NullString.Equals(tmpValue) || ((tmpValue as string).Length == 0))
+						if (longitudeNullString.Equals(tmpValue) || ((tmpValue as string).Length == 0))
 							tmpValue = null;
 					} else if (tmpValue == DBNull.Value)
 						tmpValue = null;
