@@ -259,7 +259,7 @@ namespace MelmeTia.Controls
                         {
                             if (controlsInTable is TableLayoutPanel)
                             {
-                                for (int controls = 0; controls < controlsInTable.Controls.Count; controls++)
+                                for (int controls = controlsInTable.Controls.Count - 1; controls >= 0; controls--)
                                 {
                                     if (controlsInTable.Controls[0] != null)
                                     {
@@ -569,10 +569,10 @@ namespace MelmeTia.Controls
                 catch (Exception Ex)
                 {
                     // If the service call, the cache read or the cache write throws, the cached
-                    // file is read again whatever its age. The exception is logged only after that
-                    // read, so if this read also throws, the outer handler logs that exception
-                    // instead.
-                    payer = (string[])Utility.GetObjectFromFile(insuranceValuesCacheFile);
+                    // file, if present, is read again whatever its age; otherwise the list is
+                    // empty. The exception is logged only after that read, so if this read also
+                    // throws, the outer handler logs that exception instead.
+                    payer = File.Exists(insuranceValuesCacheFile) ? (string[])Utility.GetObjectFromFile(insuranceValuesCacheFile) : new string[0];
                     Utility.AddToDiagnosticsLog("ERROR in ReloadIndexingForm method:" + Ex.ToString());
                 }
                 
