@@ -224,13 +224,17 @@ namespace TraceServiceStub
         {
             XElement user = FindKnownUser(Encryption.DecryptString(userID));
             var response = new NotificationResponse();
-            foreach (XElement group in Load("notifications.xml").Elements("group"))
+            XElement notifications = Load("notifications.xml");
+            foreach (XElement group in notifications.Elements("group"))
             {
                 var item = new NotificationItem("", Attr(group, "name"), Attr(group, "id"), Attr(user, "homeTeam"), "");
                 foreach (XElement member in group.Elements("user"))
                     item.GroupUsers.Add(new NotificationItem(Attr(member, "id"), Attr(member, "name"), "", Attr(user, "homeTeam"), ""));
                 response.NotificationsList.Add(item);
             }
+            // Users who can be notified on their own follow the groups.
+            foreach (XElement member in notifications.Elements("user"))
+                response.NotificationsList.Add(new NotificationItem(Attr(member, "id"), Attr(member, "name"), "", Attr(user, "homeTeam"), ""));
             return Encryption.EncryptBytes(Encryption.SerializeObject(response));
         }
 

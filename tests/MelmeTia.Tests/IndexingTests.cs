@@ -79,12 +79,16 @@ namespace MelmeTia.Tests
                 Select(main, trackingNumber);
                 Call(main, "notifyLinkLabel_LinkClicked", null, null);
                 var tree = Find<TreeView>(Get<NotificationControl>(main, "notificationControl"), "tvNotifyList");
-                Assert.Equal(new[] { "Cardiology Nurses", "Billing" }, tree.Nodes.Cast<TreeNode>().Select(node => node.Text));
+                Assert.Equal(new[] { "Cardiology Nurses", "Billing", "Ann Smith" }, tree.Nodes.Cast<TreeNode>().Select(node => node.Text));
 
                 tree.Nodes[0].Checked = true;
+                tree.Nodes[2].Checked = true;
                 Call(Listed(main, trackingNumber), "saveLocalPictureBox_Click", null, null);
                 var data = (localhost.RecordingData)Utility.GetObjectFromFile(UserManager.GetUserWorkingEncryptedData(User, trackingNumber, 1).FullName);
-                Assert.Equal(new object[] { "7|S" }, data.NotificationItems);
+                Assert.Equal(new object[] { "7|S", "asmith|R" }, data.NotificationItems);
+
+                Call(main, "notifyLinkLabel_LinkClicked", null, null);
+                Assert.Equal(new[] { true, false, true }, tree.Nodes.Cast<TreeNode>().Select(node => node.Checked));
             });
         }
 

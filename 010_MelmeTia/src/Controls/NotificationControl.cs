@@ -104,12 +104,12 @@ namespace MelmeTia.Controls
 
                 this.tvNotifyList.Nodes.Clear();
 
-                // Only entries with a non-empty SecGroupID get a node. The Tag keeps the item so
+                // Only entries with a non-empty SecGroupID or UserID get a node. The Tag keeps the item so
                 // checked nodes can be mapped back to ids.
                 for (int x = 0; x < response.NotificationsList.Count; x++)
                 {
                     NotificationItem ni = (NotificationItem)response.NotificationsList[x];
-                    if (!String.IsNullOrEmpty(ni.SecGroupID))
+                    if (!String.IsNullOrEmpty(ni.SecGroupID) || !String.IsNullOrEmpty(ni.UserID))
                     {
                         newGroupNode = this.tvNotifyList.Nodes.Add(ni.ItemName);
                         newGroupNode.Tag = ni;
