@@ -393,10 +393,10 @@ namespace MelmeTia.Controls {
 
         public void StopRecording() {
             TimeSpan duration = DateTime.Now.Subtract(beginCallTime);
-            // A stop that arrives less than 500 ms after recording began is ignored entirely: the
-            // recorder keeps running and neither completion event is raised.
+            // A stop that arrives less than 500 ms after recording began waits until 500 ms have
+            // passed before the recorder is stopped.
             if (duration.TotalMilliseconds < 500) {
-                return;
+                Thread.Sleep(500 - (int)duration.TotalMilliseconds);
             }
             reminderTimer.Stop();
             Recording.Stop();
@@ -631,6 +631,9 @@ namespace MelmeTia.Controls {
         public void StartAutoRecord() {
             Utility.AddToDiagnosticsLog("Entered StartAutoRecord method");
             Record();
+            if (Recording.CurrentState == RecordingStateEnum.Stopped) {
+                return;
+            }
             // A short minimum silence length while listening, so silence is detected quickly until
             // audible data raises it.
             audioSoundRecorder1.SilenceMinLength = 10;
