@@ -135,7 +135,7 @@ namespace MelmeTia.Controls
 
             // Hidden fields still appear in the cell tooltip.
             searchResultsGridView.Columns["VisitID"].IsVisible = false;
-            searchResultsGridView.Columns["HL7VisitID"].IsVisible = false;
+            searchResultsGridView.Columns["Hl7VisitID"].IsVisible = false;
             searchResultsGridView.Columns["AccountNumber"].IsVisible = false;
             searchResultsGridView.Columns["MedicalRecordNumber"].IsVisible = false;
             searchResultsGridView.Columns["InsuranceProvider"].IsVisible = false;
@@ -226,6 +226,10 @@ namespace MelmeTia.Controls
                     if (!string.IsNullOrEmpty(item.Hl7VisitID))
                     {
                         e.CellElement.Image = Resources.HL7icon;
+                    }
+                    else
+                    {
+                        e.CellElement.Image = null;
                     }
                 }
             }
