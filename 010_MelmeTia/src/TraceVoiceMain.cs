@@ -1108,7 +1108,7 @@ namespace MelmeTia
                 for (int i = 0; i < transactionFiles.Length; i++)
                 {
                     FileSystemInfo file = transactionFiles[i];
-                    if (recordings.Where(row => !file.Name.Contains(row.TrackNo) && file.CreationTime < 30.Days().Ago()).Any())
+                    if (!recordings.Any(row => file.Name.Contains(row.TrackNo)) && file.CreationTime < 30.Days().Ago())
                     {
                         string archivePath = Path.Combine(UserManager.GetUserArchiveFolder(FormUserObj.CurrentUser.UserID).FullName, file.Name);
                         if (!File.Exists(archivePath))
@@ -1817,7 +1817,7 @@ namespace MelmeTia
             try
             {
                 int appendExportMode = new SettingsManager(SettingsManager.AppSettingsPath).GetSetting(UserSettingsEnum.AppendMode.ToString(), 0);
-                string encryptedPath = AppendFirstFilePath.Substring(0, AppendFirstFilePath.IndexOf(".")) + ".enc";
+                string encryptedPath = AppendFirstFilePath.Substring(0, AppendFirstFilePath.LastIndexOf(".")) + ".enc";
                 if (appendExportMode > 0)
                 {
                     if (File.Exists(AppendFirstFilePath))
@@ -2275,7 +2275,7 @@ namespace MelmeTia
                     RecordingInfoControl infoControl = control as RecordingInfoControl;
                     if (infoControl != null && infoControl.IsSaved)
                     {
-                        foreach (FileInfo savedFile in UserManager.GetUserWorkingFolder(FormUserObj.CurrentUser.UserID).GetFiles("*" + infoControl.TrackingNumber + "*"))
+                        foreach (FileInfo savedFile in UserManager.GetUserWorkingFolder(FormUserObj.CurrentUser.UserID).GetFiles(infoControl.TrackingNumber + "_*"))
                         {
                             try
                             {
@@ -2304,7 +2304,7 @@ namespace MelmeTia
 
                             if (recordingData.SavedToServer)
                             {
-                                foreach (FileInfo relatedFile in UserManager.GetUserWorkingFolder(FormUserObj.CurrentUser.UserID).GetFiles("*" + dataFile.Name.Substring(0, dataFile.Name.IndexOf("_")) + "*"))
+                                foreach (FileInfo relatedFile in UserManager.GetUserWorkingFolder(FormUserObj.CurrentUser.UserID).GetFiles(dataFile.Name.Substring(0, dataFile.Name.IndexOf("_")) + "_*"))
                                 {
                                     try
                                     {
