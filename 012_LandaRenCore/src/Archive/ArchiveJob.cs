@@ -83,8 +83,9 @@ namespace LandaRen.Core.Archive
             {
                 Log.LogEvent("ArvhieJob.ArchiveTransaction", string.Format("Tracking Number: {0}; Archive Folder: {1} Error: {2}",trackingNumber.ToString(), archiveFolder, ExceptionHelper.ExceptionAsText(ex)), "General", 1, 500, TraceEventType.Error);
                 // This also runs after the hold rejection, since TransactionArchiveData is already
-                // loaded then, so a held transaction also gets NO_FILES.
-                if (TransactionArchiveData != null)
+                // loaded then, but a held transaction keeps its HOLD status.
+                if (TransactionArchiveData != null
+                    && (overrideHold || !string.Equals(TransactionArchiveData.ArchiveDateString, "HOLD", StringComparison.OrdinalIgnoreCase)))
                 {
                     TransactionArchiveData.SetArchiveDateStatusValue("NO_FILES", currentServer.VoicertDb);
                 }
