@@ -158,7 +158,7 @@ namespace LandaRen.Core.Communication
 			ftpWebRequest.Credentials = new NetworkCredential(ftpUsernameValue, ftpPasswordValue);
 			ftpWebRequest.UseBinary = true;
 			ftpWebRequest.UsePassive = true;
-			ftpWebRequest.Method = WebRequestMethods.Ftp.MakeDirectory;
+			ftpWebRequest.Method = WebRequestMethods.Ftp.ListDirectory;
             ftpWebRequest.KeepAlive = false;
 			FtpWebResponse response = null;
 			Stream ftpStream = null;
@@ -180,7 +180,7 @@ namespace LandaRen.Core.Communication
                 {
                     case FtpStatusCode.ActionNotTakenFileUnavailable:
                         ftpResponse.Close();
-                        return true;
+                        return false;
                     case FtpStatusCode.CantOpenData:
                     default:
                         ftpResponse.Close();
@@ -394,9 +394,9 @@ namespace LandaRen.Core.Communication
 
 			using (var ftpResponse = (FtpWebResponse) ftpWebRequest.GetResponse())
 			{
-                // The result is true only when the status text is exactly "OK"; any other text
-                // gives false.
-                if (ftpResponse.StatusDescription == "OK")
+                // The result is true only when the status code reports the path as created; any
+                // other code gives false.
+                if (ftpResponse.StatusCode == FtpStatusCode.PathnameCreated)
                 {
                     returnValue = true;
                 }
