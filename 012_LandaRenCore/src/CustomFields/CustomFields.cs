@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
+using System.Data;
 using System.Linq;
 using System.Web;
 using System.Web.Caching;
@@ -67,18 +68,20 @@ namespace LandaRen.Core.CustomFields
 		{
 			// Outside a web request (HttpContext.Current is null) the list is always loaded from
 			// the database and never cached.
+			DataTable dataTable = null;
 			if(HttpContext.Current != null && HttpContext.Current.Cache[CUSTOM_FIELD_LISTING + userID] != null)
 			{
-				// The cached list object itself is reused, so loading values into FieldList
-				// entries changes the entries every other request for this user sees until the
-				// cache item expires.
-				fieldListValue = (List<CustomFieldEntry>)HttpContext.Current.Cache[CUSTOM_FIELD_LISTING + userID];
-				return;
+				// Only the field definitions are cached; each instance builds its own entries, so
+				// values loaded into FieldList are not seen by other requests.
+				dataTable = HttpContext.Current.Cache[CUSTOM_FIELD_LISTING + userID] as DataTable;
 			}
 
-			var customFieldsDataAccess = new CustomFieldsDataAccess(Server.VoicertDb);
+			if(dataTable == null)
+			{
+				var customFieldsDataAccess = new CustomFieldsDataAccess(Server.VoicertDb);
 
-			var dataTable = customFieldsDataAccess.GetFieldList(userID).UserCustomFields;
+				dataTable = customFieldsDataAccess.GetFieldList(userID).UserCustomFields;
+			}
 			foreach(CustomFieldsDataSet.UserCustomFieldsRow userCustomFields in dataTable.Rows)
 			{
 				var entry = new CustomFieldEntry
@@ -101,7 +104,7 @@ namespace LandaRen.Core.CustomFields
 				// Absolute expiry of ten minutes with no sliding, so changes to a user's field
 				// definitions show up at most ten minutes late. Cache.Add keeps an existing item
 				// if two requests race.
-				HttpContext.Current.Cache.Add(CUSTOM_FIELD_LISTING + userID, fieldListValue, null, System.DateTime.Now.AddMinutes(CUSTOM_FIELD_CACHE_TIME_MINUTES), Cache.NoSlidingExpiration, CacheItemPriority.Normal, null);
+				HttpContext.Current.Cache.Add(CUSTOM_FIELD_LISTING + userID, dataTable, null, System.DateTime.Now.AddMinutes(CUSTOM_FIELD_CACHE_TIME_MINUTES), Cache.NoSlidingExpiration, CacheItemPriority.Normal, null);
 			}
 		}
 		/// <summary>
@@ -111,6 +114,7 @@ namespace LandaRen.Core.CustomFields
 		public void SetEntryValue(ref CustomFieldEntry entry, int trackingNumber, int patientNumber)
 		{
 			var customFieldsDataAccess = new CustomFieldsDataAccess(Server.VoicertDb);
+			entry.IsFieldBlank = false;
 			switch(entry.FieldType)
 			{
 				case FieldTypeEnum.Boolean:
