@@ -101,7 +101,8 @@ namespace LandaRen.Core.Data
             return this.sqlConnection.BeginTransaction();
         }
 		/// <summary>
-		/// The connection is closed after every call, even when the call throws.
+		/// The connection is closed after every call, even when the call throws, unless the
+		/// command runs in a transaction.
 		/// </summary>
 		protected int ExecuteNonQuery(SqlCommand command)
 		{
@@ -116,7 +117,10 @@ namespace LandaRen.Core.Data
 			} 
 			finally 
 			{
-				command.Connection.Close();
+				if (command.Transaction == null)
+				{
+					command.Connection.Close();
+				}
 			}
 				
 		}
@@ -133,13 +137,17 @@ namespace LandaRen.Core.Data
 			} 
 			finally 
 			{
-				command.Connection.Close();
+				if (command.Transaction == null)
+				{
+					command.Connection.Close();
+				}
 			}
 				
 		}
 		/// <summary>
 		/// A null dataset is replaced with a new one, which the caller gets back through ref. The
-		/// connection is closed afterwards even if Fill throws.
+		/// connection is closed afterwards even if Fill throws, unless the command runs in a
+		/// transaction.
 		/// </summary>
 		protected void FillDataSet(SqlCommand command, ref DataSet dataset)
 		{
@@ -155,7 +163,10 @@ namespace LandaRen.Core.Data
 			}
 			finally 
 			{
-				command.Connection.Close();
+				if (command.Transaction == null)
+				{
+					command.Connection.Close();
+				}
 			}
 		}
 		/// <summary>
@@ -197,7 +208,8 @@ namespace LandaRen.Core.Data
 				return true;
 			}
 			SqlDataAdapter adapter = new SqlDataAdapter();
-			SqlTransaction transaction = sqlConnection.BeginTransaction();
+			SqlTransaction transaction = BuildTransaction();
+			adapter.AcceptChangesDuringUpdate = false;
 
 			adapter.InsertCommand = insertCommand;
 			adapter.UpdateCommand = updateCommand;
@@ -226,18 +238,34 @@ namespace LandaRen.Core.Data
 			}
 			catch(SqlException sqlEx)
 			{
-				// A deadlock is retried once after 100 ms in the same transaction. A second
+				// A deadlock is retried once after 100 ms in a new transaction. A second
 				// failure rolls back and rethrows.
 				if (sqlEx.Message.IndexOf("was deadlocked on lock resources") > 0)
 				{
 					try
 					{
 						Thread.Sleep(100);
+						transaction = BuildTransaction();
+						if (adapter.InsertCommand != null)
+						{
+							adapter.InsertCommand.Transaction = transaction;
+						}
+						if (adapter.UpdateCommand != null)
+						{
+							adapter.UpdateCommand.Transaction = transaction;
+						}
+						if (adapter.DeleteCommand != null)
+						{
+							adapter.DeleteCommand.Transaction = transaction;
+						}
 						adapter.Update(dataset.Tables[tableName]);
 					}
 					catch(Exception) // rollback
 					{
-						transaction.Rollback();
+						if (transaction.Connection != null)
+						{
+							transaction.Rollback();
+						}
 						throw;
 					}
 				}
