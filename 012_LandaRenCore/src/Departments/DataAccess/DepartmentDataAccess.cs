@@ -196,7 +196,7 @@ END
 					db.AddInParameter(cmd, "NewDepartmentName", DbType.String, updatedDepartmentName);
 					db.AddInParameter(cmd, "NewHospitalID", DbType.String, updatedHospitalID);
 					db.AddOutParameter(cmd, "IsSuccess", DbType.Boolean, 1);
-					db.ExecuteNonQuery(cmd);
+					db.ExecuteNonQuery(cmd, trans);
 					bool isSuccess = (bool)db.GetParameterValue(cmd, "IsSuccess");
 					// A clash returns false before teams and flags are touched, so they still
 					// point at the unchanged department.
@@ -216,7 +216,7 @@ WHERE DepartmentID = @DepartmentID
 ");
 					db.AddInParameter(teamCmd, "DepartmentID", DbType.String, departmentID);
 					db.AddInParameter(teamCmd, "NewDepartmentID", DbType.String, updatedDepartmentID);
-					db.ExecuteNonQuery(teamCmd);
+					db.ExecuteNonQuery(teamCmd, trans);
 					//
 					// Update Flags
 					//
@@ -228,7 +228,7 @@ WHERE DepartmentID = @DepartmentID
 ");
 					db.AddInParameter(flagCmd, "DepartmentID", DbType.String, departmentID);
 					db.AddInParameter(flagCmd, "NewDepartmentID", DbType.String, updatedDepartmentID);
-					db.ExecuteNonQuery(flagCmd);
+					db.ExecuteNonQuery(flagCmd, trans);
 
 					trans.Commit();
 					return true;
@@ -257,7 +257,7 @@ WHERE DepartmentID = @DepartmentID
 				{
 					DbCommand cmd = db.GetSqlStringCommand("DELETE FROM DepartmentMaster WHERE DepartmentID = @DepartmentID");
 					db.AddInParameter(cmd, "DepartmentID", DbType.String, departmentID);
-					db.ExecuteNonQuery(cmd);
+					db.ExecuteNonQuery(cmd, trans);
 					//
 					// Update Team
 					//
@@ -267,7 +267,7 @@ UPDATE TeamMaster
 	LastUpdate = getdate()
 WHERE DepartmentID = @DepartmentID");
 					db.AddInParameter(teamCmd, "DepartmentID", DbType.String, departmentID);
-					db.ExecuteNonQuery(teamCmd);
+					db.ExecuteNonQuery(teamCmd, trans);
 					trans.Commit();
 				}
 				catch
