@@ -216,8 +216,7 @@ namespace LandaRen.Core.Fax.DataAccess
             var isCoversheet = false;
 
             // The cover sheet flag is true only for a non-null sheet with IsCoversheetSelected
-            // set. A null sheet still fails further down, because the loop reads its fields for
-            // every number.
+            // set. A null sheet sends null cover sheet fields for every number.
             if (coverSheet != null)
             {
                 if (coverSheet.IsCoversheetSelected)
@@ -254,14 +253,14 @@ namespace LandaRen.Core.Fax.DataAccess
                 // "jsmith" and number "5551234" give "jsmith#5551234".
                 db.AddInParameter(command, "DialString", DbType.String, String.Format("{0}#{1}", userID, number));
                 db.AddInParameter(command, "PageString", DbType.String, pageCount);
-                db.AddInParameter(command, "CoverSheetTo", DbType.String, coverSheet.FaxDestination);
-                db.AddInParameter(command, "CoverSheetFrom", DbType.String, coverSheet.FaxSender);
-                db.AddInParameter(command, "CoverSheetSubject", DbType.String, coverSheet.Subject);
-                db.AddInParameter(command, "CoverSheetCompany", DbType.String, coverSheet.Company);
+                db.AddInParameter(command, "CoverSheetTo", DbType.String, coverSheet != null ? coverSheet.FaxDestination : null);
+                db.AddInParameter(command, "CoverSheetFrom", DbType.String, coverSheet != null ? coverSheet.FaxSender : null);
+                db.AddInParameter(command, "CoverSheetSubject", DbType.String, coverSheet != null ? coverSheet.Subject : null);
+                db.AddInParameter(command, "CoverSheetCompany", DbType.String, coverSheet != null ? coverSheet.Company : null);
                 // The current local time is sent as the cover sheet date, typed as a string. Each
                 // destination gets its own timestamp at the moment its row is built.
                 db.AddInParameter(command, "CoverSheetDate", DbType.String, DateTime.Now);
-                db.AddInParameter(command, "CoverSheetNote", DbType.String, coverSheet.Notes);
+                db.AddInParameter(command, "CoverSheetNote", DbType.String, coverSheet != null ? coverSheet.Notes : null);
                 db.AddInParameter(command, "IsCoversheet", DbType.Boolean, isCoversheet);
                 // When no command is given, the default is "FC-FORWARD", so a call without a
                 // command is treated as a forward.
@@ -759,10 +758,10 @@ namespace LandaRen.Core.Fax.DataAccess
             var command = db.GetStoredProcCommand("FC_CreateFaxcert");
 
             db.AddInParameter(command, "TrackNo", DbType.Int32, faxTransaction.TrackingNumber);
-            // CmdTrackNo and GroupFirstTrackNo are both filled from the transaction's own tracking
-            // number. The cmdTrackingNumber and groupFirstTrackingNumber arguments are not sent.
-            db.AddInParameter(command, "CmdTrackNo", DbType.Int32, faxTransaction.TrackingNumber);
-            db.AddInParameter(command, "GroupFirstTrackNo", DbType.Int32, faxTransaction.TrackingNumber);
+            // CmdTrackNo and GroupFirstTrackNo are filled from the cmdTrackingNumber and
+            // groupFirstTrackingNumber arguments.
+            db.AddInParameter(command, "CmdTrackNo", DbType.Int32, cmdTrackingNumber);
+            db.AddInParameter(command, "GroupFirstTrackNo", DbType.Int32, groupFirstTrackingNumber);
             db.AddInParameter(command, "DtmfString", DbType.String, faxTransaction.DtmfString);
             db.AddInParameter(command, "UserID", DbType.String, userID);
             // When both name parts are null, this gives a single space.
