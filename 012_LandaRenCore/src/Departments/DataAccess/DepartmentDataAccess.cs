@@ -273,6 +273,7 @@ WHERE DepartmentID = @DepartmentID");
 				catch
 				{
 					trans.Rollback();
+					throw;
 				}
 			}
 		}

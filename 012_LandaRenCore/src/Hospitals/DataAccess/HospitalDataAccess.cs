@@ -245,9 +245,10 @@ WHERE HospitalID = @HospitalID");
                 }
                 catch (Exception ex)
                 {
-                    // The error is rolled back and not rethrown, so the caller gets no sign that
-                    // the delete failed.
+                    // The error is rolled back and rethrown, so the caller learns that the delete
+                    // failed.
                     tx.Rollback();
+                    throw;
                 }
             }
         }
