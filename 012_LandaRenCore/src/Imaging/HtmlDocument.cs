@@ -75,7 +75,12 @@ namespace LandaRen.Core.Imaging
                 // from a byte order mark and otherwise reads UTF-8.
                 String data = File.ReadAllText(sourcePath);
 
-                doc.AddHtml(data);
+                Int32 id = doc.AddHtml(data);
+                while (doc.Chainable(id))
+                {
+                    doc.Page = doc.AddPage();
+                    id = doc.AddHtml("", id);
+                }
                 doc.Save(targetPath);
                 doc.Clear();
             }
