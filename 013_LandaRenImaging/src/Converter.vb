@@ -120,6 +120,7 @@ Public Class Converter
             For iPage = 1 To iPages
 
                 ' Each page is rendered over its crop box area.
+                oDoc.PageNumber = iPage
                 oDoc.Rect.String = oDoc.CropBox.String
                 ' 204 by 196 dpi is the fax fine resolution.
                 oDoc.Rendering.DotsPerInchX = 204
@@ -130,7 +131,6 @@ Public Class Converter
                 oDoc.Rendering.BitsPerChannel = 1
                 oDoc.Rendering.ColorSpace = "gray"
                 oDoc.SetInfo(0, "renderfaxabletiff", "1")
-                oDoc.PageNumber = iPage
                 ' Page 1 creates the file and later pages are appended as further frames. The
                 ' target was deleted above, so page 1 starts a fresh file.
                 oDoc.Rendering.SaveAppend = IIf(iPage = 1, False, True)

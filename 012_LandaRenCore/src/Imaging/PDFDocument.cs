@@ -60,7 +60,7 @@ namespace LandaRen.Core.Imaging
                 {
                     // The static renderer returns null for indexes it will not render, and null is
                     // not cached, so such a page is tried again on every call.
-                    pages[page] = GetPageAsBitmap(pdfDoc, page);
+                    pages[page] = GetPageAsBitmap(pdfDoc, page + 1);
                 }
             }
             catch
@@ -191,8 +191,8 @@ namespace LandaRen.Core.Imaging
                     for (int page = 1; page <= pageCount; page++)
                     {
                         // Each page is rendered from its own crop box, so this must be set after
-                        // the page is selected. The value read here is taken before PageNumber
-                        // changes on this pass.
+                        // the page is selected.
+                        doc.PageNumber = page;
                         doc.Rect.String = doc.CropBox.String;
                         doc.Rendering.DotsPerInchX = 204;
                         doc.Rendering.DotsPerInchY = 196;
@@ -200,7 +200,6 @@ namespace LandaRen.Core.Imaging
                         doc.Rendering.BitsPerChannel = 1;
                         doc.Rendering.ColorSpace = XRendering.ColorSpaceType.Gray;
                         doc.SetInfo(0, "renderfaxabletiff", "1");
-                        doc.PageNumber = page;
                         // The first page creates or overwrites the file and every later page is
                         // appended. This depends on pages being visited from 1 upward.
                         doc.Rendering.SaveAppend = !(page == 1);
@@ -285,10 +284,9 @@ namespace LandaRen.Core.Imaging
 
                 case PageRotation.Degrees180:
 
-                    // Both format items use index 0, so the height argument is never used and the
-                    // y offset is the width too. For a 612 x 792 page that gives "-1 0 0 -1 612
-                    // 612".
-                    stream = String.Format("-1 0 0 -1 {0:0.####} {0:0.####}", width, height);
+                    // Matrix [-1 0 0 -1 w h] maps (x, y) to (w - x, h - y). For a 612 x 792 page
+                    // that gives "-1 0 0 -1 612 792".
+                    stream = String.Format("-1 0 0 -1 {0:0.####} {1:0.####}", width, height);
                     break;
 
                 case PageRotation.Degrees270:
@@ -405,9 +403,8 @@ namespace LandaRen.Core.Imaging
         }
 
         /// <summary>
-        /// Renders one page at 125 dpi through an in-memory JPEG. Only page &lt; PageCount is
-        /// rendered, so with 1-based ABCpdf numbering the last page and everything past it give
-        /// null.
+        /// Renders one page at 125 dpi through an in-memory JPEG. Only page &lt;= PageCount is
+        /// rendered, so with 1-based ABCpdf numbering everything past the last page gives null.
         /// </summary>
         public static Image GetPageAsBitmap(Doc doc, int page)
         {
@@ -417,7 +414,7 @@ namespace LandaRen.Core.Imaging
 
             doc.Rendering.DotsPerInch = 125;
 
-            if (page < doc.PageCount)
+            if (page <= doc.PageCount)
             {
                 doc.PageNumber = page;
                 doc.Rect.String = doc.CropBox.String;
@@ -566,9 +563,8 @@ namespace LandaRen.Core.Imaging
                     throw new Exceptions.InvalidSourceFileTypeException();
                 }
 
-                // This comparison is case-sensitive, unlike the other source/target checks. A
-                // source named like the target but with different letter case is not caught.
-                if (String.Compare(fileSpec, targetPath) == 0)
+                // The comparison ignores case, like the other source/target checks.
+                if (String.Compare(fileSpec, targetPath, true) == 0)
                 {
                     throw new Exceptions.InvalidTargetFilePathException();
                 }
