@@ -98,11 +98,11 @@ Public Class TiffPrinter
             Dim printableArea As RectangleF = e.PageSettings.PrintableArea
             If printableArea.IsEmpty Then printableArea = e.PageBounds
             Dim printSize As RectangleF
-            ' A page wider than tall gets the full printable width but keeps its pixel height. Any
-            ' other page is stretched to fill the whole printable area.
+            ' A page wider than tall gets the full printable width and the height that keeps its
+            ' proportions. Any other page is stretched to fill the whole printable area.
             If tiffBounds.Width > tiffBounds.Height Then
                 printSize = New RectangleF(0, 0, printableArea.Width, _
-                    tiffBounds.Height)
+                    printableArea.Width * tiffBounds.Height / tiffBounds.Width)
             Else
                 printSize = New RectangleF(0, 0, printableArea.Width, _
            printableArea.Height)

@@ -104,7 +104,7 @@ namespace LandaRen.Core.Imaging
             if (imgRect.Width > imgRect.Height)
             {
                 // landscape orientation
-                destRect = new Rectangle(0, 0, (int)e.PageSettings.PrintableArea.Width, imgRect.Height);
+                destRect = new Rectangle(0, 0, (int)e.PageSettings.PrintableArea.Width, (int)(e.PageSettings.PrintableArea.Width * imgRect.Height / imgRect.Width));
             }
             else
             {
