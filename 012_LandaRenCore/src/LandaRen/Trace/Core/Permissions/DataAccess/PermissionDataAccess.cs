@@ -130,9 +130,9 @@ IF @SecGroupCount = 0
             }
             else
             {
-                // An empty command marks the automated-call case so the execute step below is
-                // skipped.
+                // Automated calls need no command, so nothing is built or executed.
                 sqlCommand = "";
+                return;
             }
 
             DbCommand cmd = db.GetSqlStringCommand(sqlCommand);
@@ -140,8 +140,7 @@ IF @SecGroupCount = 0
             db.AddInParameter(cmd, "SecGroupID", DbType.AnsiString, secGroupID);
             db.AddInParameter(cmd, "TrackingNumber", DbType.Int32, trackingNumber);
 
-            // The command is still built and parameterised when empty, but only a non-empty one is
-            // sent to the database.
+            // Only a non-empty command is sent to the database.
             if (!string.IsNullOrEmpty(sqlCommand))
                 db.ExecuteNonQuery(cmd);
         }
