@@ -12,8 +12,8 @@ namespace LandaRen.Core.Servers.DataAccess
     {
         #region Properites
         public string ConnectionString { get; set; }
-        private const string ASA_USERNAME = "supportreader";
-        private const string ASA_PASSWORD = "<asa-password>";
+        private static readonly string ASA_USERNAME = Environment.GetEnvironmentVariable("ASA_USERNAME") ?? "supportreader";
+        private static readonly string ASA_PASSWORD = Environment.GetEnvironmentVariable("ASA_PASSWORD") ?? "<asa-password>";
         #endregion
 
         #region Constructor
