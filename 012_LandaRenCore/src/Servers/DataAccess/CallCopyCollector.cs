@@ -126,7 +126,7 @@ namespace LandaRen.Core.Servers.DataAccess
 								,SQLPort
 								,SQLInstance
 								,SQLUserID
-								,ISNULL(CONVERT(VARCHAR,DecryptByPassPhrase('PASSPHRASE_PLACEHOLDER',[SQLPassword])),'') as SQLPassword      
+								,ISNULL(CONVERT(VARCHAR(8000),DecryptByPassPhrase('PASSPHRASE_PLACEHOLDER',[SQLPassword])),'') as SQLPassword      
 							FROM CallCopyCollectors";
 
 				return con.Query<CallCopyCollector>( query ).ToList();
@@ -145,7 +145,7 @@ namespace LandaRen.Core.Servers.DataAccess
 								,SQLPort
 								,SQLInstance
 								,SQLUserID
-								,ISNULL(CONVERT(VARCHAR,DecryptByPassPhrase('PASSPHRASE_PLACEHOLDER',[SQLPassword])),'') as SQLPassword      
+								,ISNULL(CONVERT(VARCHAR(8000),DecryptByPassPhrase('PASSPHRASE_PLACEHOLDER',[SQLPassword])),'') as SQLPassword      
 							FROM 
 								CallCopyCollectors
 							WHERE
@@ -165,7 +165,7 @@ namespace LandaRen.Core.Servers.DataAccess
 				string query = @"declare @SecretPhrase varchar(40)
 						set @SecretPhrase = 'PASSPHRASE_PLACEHOLDER'
 
-						declare @EncryptedValue varbinary(80)
+						declare @EncryptedValue varbinary(8000)
 						set @EncryptedValue = EncryptByPassPhrase(@SecretPhrase,CONVERT(varchar(8000), @SQLPassword) )
 
 						UPDATE 
@@ -203,7 +203,7 @@ namespace LandaRen.Core.Servers.DataAccess
 				string query = @"DECLARE @SecretPhrase varchar(40)
 							SET @SecretPhrase = 'PASSPHRASE_PLACEHOLDER'
 
-							DECLARE @EncryptedValue varbinary(80)
+							DECLARE @EncryptedValue varbinary(8000)
 							SET @EncryptedValue = EncryptByPassPhrase(@SecretPhrase,CONVERT(varchar(8000), @SQLPassword) )
 
 							INSERT INTO 
