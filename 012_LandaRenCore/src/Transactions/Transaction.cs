@@ -1308,21 +1308,21 @@ namespace LandaRen.Core.Transactions
 				// "D:\Media\12000" becomes "DRoot/Media/12000". Only these two drives are mapped,
 				// and Replace acts anywhere in the string, not just at the start.
 				trackingSubFolder = trackingSubFolder.Replace("D:", "DRoot").Replace("C:", "CRoot").Replace("d:", "DRoot").Replace("c:", "CRoot").Replace("\\", "/");
-				// At most one folder level is created per call. The thousands folder is created
-				// when it is absent; otherwise the tracking-number folder is created when that is
-				// absent.
+				// The thousands folder is created when it is absent, and then the tracking-number
+				// folder is created when that is absent.
 				if (!ftp.DirExists(string.Format("ftp://{0}/{1}", ftp.IPAddress, trackingSubFolder)))
 				{
 					ftp.CreateDirectory(trackingSubFolder);
 				}
-				else if (!ftp.DirExists(string.Format("ftp://{0}/{1}/{2}", ftp.IPAddress, trackingSubFolder, trackingNumber)))
+				if (!ftp.DirExists(string.Format("ftp://{0}/{1}/{2}", ftp.IPAddress, trackingSubFolder, trackingNumber)))
 				{
 					ftp.CreateDirectory(string.Format("{0}/{1}", trackingSubFolder, trackingNumber));
 				}
 
 				var ftpDestFile = string.Format("ftp://{0}/{1}/{2}/{3}{4}", ftp.IPAddress, trackingSubFolder, trackingNumber, trackingNumber, extension);
 				// The upload is tried up to seven times, one second apart. Any exception leads to
-				// another attempt, and the first success ends the loop.
+				// another attempt, the exception from the seventh attempt is rethrown, and the
+				// first success ends the loop.
 				for (var attempt = 0; attempt < 7; attempt++)
 				{
 					try
@@ -1331,6 +1331,10 @@ namespace LandaRen.Core.Transactions
 					}
 					catch
 					{
+						if (attempt == 6)
+						{
+							throw;
+						}
 						System.Threading.Thread.Sleep(1000);
 						continue;
 					}
