@@ -699,11 +699,23 @@ namespace LandaRen.Core.UI.Web.Controls.Contact
       {
         // This snapshot of the static name lets GetNameData return it on postback, since no text
         // boxes are rendered in this mode.
-        ViewState["_spn_FirstName"] = nd.FirstName;
-        ViewState["_spn_MiddleName"] = nd.MiddleName;
-        ViewState["_spn_LastName"] = nd.LastName;
-        ViewState["_spn_Prefix"] = nd.Prefix;
-        ViewState["_spn_Suffix"] = nd.Suffix;
+        if (useDataSource || ViewState["_spn_FirstName"] == null)
+        {
+          ViewState["_spn_FirstName"] = nd.FirstName;
+          ViewState["_spn_MiddleName"] = nd.MiddleName;
+          ViewState["_spn_LastName"] = nd.LastName;
+          ViewState["_spn_Prefix"] = nd.Prefix;
+          ViewState["_spn_Suffix"] = nd.Suffix;
+        }
+        else
+        {
+          // Without a data bind the saved snapshot is the source of the displayed name.
+          nd.FirstName = (string)ViewState["_spn_FirstName"];
+          nd.MiddleName = (string)ViewState["_spn_MiddleName"];
+          nd.LastName = (string)ViewState["_spn_LastName"];
+          nd.Prefix = (string)ViewState["_spn_Prefix"];
+          nd.Suffix = (string)ViewState["_spn_Suffix"];
+        }
 
         string strNameDisplayPlain = nd.ToString();
 
