@@ -46,7 +46,7 @@ namespace LandaRen.Core.Users
                         return true; //Valid email login, AD login confirmed and userID recovered
                     return false; //Invalid email login
                 }
-                if (id == -1 && !isADLoginEnabled) //If the login method is normal, don't manipulate the userID
+                if (id == -1 && (!isADLoginEnabled || !String.IsNullOrEmpty(RhaID))) //Map the e-mail login to the userID
                 {
                     //Allow login with email as normal username
                     userID = RhaID;
@@ -81,6 +81,8 @@ namespace LandaRen.Core.Users
         /// <returns>Returns <see cref="true"/> if the account is verified , returns <see cref="false"/> if the account is not..</returns>
         public static bool IsValidActiveDirectoryLogin(string userID, string password, string domainName)
         {
+            if (String.IsNullOrEmpty(password))
+                return false;
             using(DirectoryEntry entry = new DirectoryEntry("LDAP://" + domainName, userID, password))
             {
                 try
