@@ -187,7 +187,12 @@ namespace LandaRen.Core.Utilities
                     using (CryptoStream cryptoStream = new CryptoStream(memoryStream, decryptor, CryptoStreamMode.Read))
                     {
                         // Decrypt our ciphertext. The result may be shorter than the buffer.
-                        byteCount = cryptoStream.Read(plainTextBytes, 0, plainTextBytes.Length);
+                        byteCount = 0;
+                        int bytesRead;
+                        while ((bytesRead = cryptoStream.Read(plainTextBytes, byteCount, plainTextBytes.Length - byteCount)) > 0)
+                        {
+                            byteCount += bytesRead;
+                        }
 
                         memoryStream.Close();
                         cryptoStream.Close();
