@@ -15,6 +15,8 @@ namespace LandaRenCore.Tests
             Assert.Equal(7, "seven".ToInt(7));
             Assert.Equal(-1, "".ToInt(-1));
             Assert.Equal("5551234567", "(555) 123-4567".ToNumeric());
+            Assert.False(Change.ToBool((object)false));
+            Assert.True(Change.ToBool((object)1, false));
         }
 
         [Fact]

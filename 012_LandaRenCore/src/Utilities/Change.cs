@@ -117,7 +117,7 @@ namespace LandaRen.Core.Utilities
 			if (o == DBNull.Value)
 				return true;
 
-			return ToBool(o as string, true);
+			return ToBool(Convert.ToString(o), true);
 		}
 
         /// <summary>
@@ -156,7 +156,7 @@ namespace LandaRen.Core.Utilities
 			if (o == DBNull.Value)
 				return defaultValue;
 
-			return ToBool(o as string, defaultValue);
+			return ToBool(Convert.ToString(o), defaultValue);
 		}
 		/// <summary>
 		/// Converts a string to a boolean without throwing an exception.
