@@ -57,6 +57,7 @@ namespace LandaRen.Core.Utilities
         /// <returns>String representation of DateTime that is XML compliant</returns>
         public static string DateTimeToXmlString(DateTime time)
         {
+            if (time.Kind == DateTimeKind.Local) time = time.ToUniversalTime();
             StringBuilder dateString = new StringBuilder();
             dateString.Append(time.Year.ToString("0000"));
             dateString.Append("-");
