@@ -253,7 +253,7 @@ namespace LandaRen.Core.Communication
 		public void Upload(string filePath, string destinationFilePath)
 		{
 			// The opened file is handed over, and the stream overload disposes it.
-			var fileStream = new FileStream(filePath, FileMode.Open);
+			var fileStream = new FileStream(filePath, FileMode.Open, FileAccess.Read);
 			Upload(fileStream, destinationFilePath);
 		}
 
@@ -303,7 +303,7 @@ namespace LandaRen.Core.Communication
 		
 		public static void Upload(string filePath, string destinationFilePath, string userID, string password)
 		{
-			var fileStream = new FileStream(filePath, FileMode.Open);
+			var fileStream = new FileStream(filePath, FileMode.Open, FileAccess.Read);
 			Upload(fileStream, destinationFilePath, userID, password);
 		}
 

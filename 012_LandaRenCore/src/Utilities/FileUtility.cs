@@ -120,7 +120,7 @@ namespace LandaRen.Core.Utilities
             if (!File.Exists(filePath))
                 return null;
 
-            using (Stream stream = new FileStream(filePath, FileMode.Open))
+            using (Stream stream = new FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
             {
                 Int32 length = (Int32)stream.Length;
                 Byte[] fileBytes = new Byte[length];
