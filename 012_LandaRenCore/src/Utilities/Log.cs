@@ -98,7 +98,8 @@ namespace LandaRen.Core.Utilities
                     cmd.Parameters["@LogText"].Value = message;
                     break;
                 default:
-                    break;
+                    LogEvent("WriteLog", action + " : " + result + " : " + message);
+                    return;
             }
 
             cmd.Connection.Open();
