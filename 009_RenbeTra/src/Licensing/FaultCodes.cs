@@ -4,7 +4,7 @@ namespace Licensing
     /// Each family owns a block of 256 codes that starts at its Base, so the group offsets must
     /// stay between 1 and 255 to keep families from overlapping.
     /// </summary>
-    internal partial class FaultCodes
+    internal class FaultCodes
     {
         /// <summary>
         /// Base 256 gives this family codes 257 and up.
@@ -49,5 +49,8 @@ namespace Licensing
         public static readonly ThemeRenderer Entry3 = new ThemeRenderer((Base + GroupA3));
         public static readonly ThemeRenderer Entry4 = new ThemeRenderer((Base + GroupA4));
         public static readonly ThemeRenderer Entry5 = new ThemeRenderer((Base + GroupA5));
+        // Theme part names CustomDrawManager reads.
+        public static ThemeRenderer PushButton { get { return Entry1; } }
+        public static ThemeRenderer CheckBox { get { return Entry3; } }
     }
 }

@@ -3,7 +3,7 @@ namespace Licensing
     /// <summary>
     /// Base 3584 gives entries 3585 to 3588.
     /// </summary>
-    internal partial class FlagCodes
+    internal class FlagCodes
     {
         private const int Base = 3584;
         public const int GroupA1 = 1;
@@ -17,5 +17,8 @@ namespace Licensing
         /// </summary>
         public static readonly ThemeRenderer Entry3 = new ThemeRenderer((Base + 3));
         public static readonly ThemeRenderer Entry4 = new ThemeRenderer((Base + 4));
+        // Theme part names CustomDrawManager reads.
+        public static ThemeRenderer SpinUp { get { return Entry1; } }
+        public static ThemeRenderer SpinDown { get { return Entry2; } }
     }
 }

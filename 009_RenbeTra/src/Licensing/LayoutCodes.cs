@@ -3,7 +3,7 @@ namespace Licensing
     /// <summary>
     /// Base 3328 holds group A (16 offsets), group B (4) and group C (2), all counting from 1.
     /// </summary>
-    internal partial class LayoutCodes
+    internal class LayoutCodes
     {
         private const int Base = 3328;
         public const int GroupA1 = 1;
@@ -45,5 +45,7 @@ namespace Licensing
         /// Entry10 is 3338. Group A offsets 11 to 16 and groups B and C have no entry.
         /// </summary>
         public static readonly ThemeRenderer Entry10 = new ThemeRenderer((Base + GroupA10));
+        // Theme part names CustomDrawManager reads.
+        public static ThemeRenderer ScrollBar { get { return Entry1; } }
     }
 }

@@ -3,7 +3,7 @@ namespace Licensing
     /// <summary>
     /// Entries run past the seven group offsets.
     /// </summary>
-    internal partial class RequestCodes
+    internal class RequestCodes
     {
         /// <summary>
         /// Base 1024 with entries written as literals, so the literals have to move if Base
@@ -35,5 +35,7 @@ namespace Licensing
         /// </summary>
         public static readonly ThemeRenderer Entry8 = new ThemeRenderer(1032);
         public static readonly ThemeRenderer Entry9 = new ThemeRenderer(1033);
+        // Theme part names CustomDrawManager reads.
+        public static ThemeRenderer Edit { get { return Entry1; } }
     }
 }

@@ -5,8 +5,10 @@ using System.ComponentModel;
 
 namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 {
-   public partial class DateTimeFieldPack : FieldPack
+   public class DateTimeFieldPack : FieldPack
    {
+      /// <summary>Custom format of the abbreviated month name.</summary>
+      public const string CustomValueMMM = "MMM";
 
       #region Private Variables
 

@@ -4,11 +4,20 @@ using System.Windows.Forms;
 
 namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 {
-	public partial class SecondFractionField : DateTimeField
+	public class SecondFractionField : DateTimeField
 	{
 		public static readonly string FieldName = "SecondFraction";
 		private int currentPos = -1;
 		private int currentValue;
+
+		/// <summary>
+		/// The format is "f".."fffffff" or "F".."FFFFFFF" (a single letter comes as "%f"); its
+		/// length gives the number of digits.
+		/// </summary>
+		public SecondFractionField(string customFormat)
+			: base(FieldName, customFormat.TrimStart('%'), customFormat.TrimStart('%').Length, 0, (int)System.Math.Pow(10, customFormat.TrimStart('%').Length) - 1)
+		{
+		}
 
 		#region method overrides
 

@@ -8,9 +8,15 @@ namespace RenbeTra.SmartFieldPackEditor.LatitudeLongitude
 	/// Degree part of a latitude or longitude. Whether the maximum degree is allowed depends on
 	/// whether the pack value has a fraction.
 	/// </summary>
-	public partial class LatLongDegreeField:NumericField
+	public class LatLongDegreeField:NumericField
 	{
 		public static readonly string FieldName=Resource.GetString("LatLongDegreeField_FieldName");
+
+		/// <summary>Degrees from 0 to maxDegrees (90 for a latitude, 180 for a longitude).</summary>
+		public LatLongDegreeField(int maxDegrees)
+			: base(FieldName, maxDegrees.ToString().Length, 0, maxDegrees)
+		{
+		}
 
 		/// <summary>
 		/// Returns the absolute fraction of the pack value. For example, -12.75 gives 0.75. A
