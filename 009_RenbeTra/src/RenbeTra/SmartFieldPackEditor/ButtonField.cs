@@ -68,7 +68,7 @@ namespace RenbeTra.SmartFieldPackEditor {
 		}
 
 		public override void Draw(Graphics graphics, Rectangle rect, bool selected) {
-			rect = TranformRectIfRTL(rect);
+			rect = TransformRectIfRTL(rect);
 			OwnerFieldPack.OwnerEditor.DrawButton(graphics, rect, buttonPressed, buttonFocused, OwnerFieldPack.OwnerEditor.Enabled, OwnerFieldPack.Enabled);
 			if (image != null) {
 				// Centers the image inside the padding; e.g. width 24 and image 16 themed: 4 +

@@ -82,7 +82,7 @@ namespace RenbeTra.SmartFieldPackEditor
 			// Centres a square box vertically, using the width as the side length.
 			rect.Y = (rect.Height - rect.Width) / 2;
 			rect.Height = rect.Width;
-			rect = TranformRectIfRTL(rect);
+			rect = TransformRectIfRTL(rect);
 
 			OwnerFieldPack.OwnerEditor.DrawCheckBox(this, graphics, rect, mPressed, mMouseOn, selected);
 		}

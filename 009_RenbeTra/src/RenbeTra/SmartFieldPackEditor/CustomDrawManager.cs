@@ -682,16 +682,16 @@ namespace RenbeTra.SmartFieldPackEditor
             // 0.6 / 3 = 0.8.
             slightlyLighterBackColor= HSLtoRGB(H, S, L + 2 * (1 - L)/ 3);
 
-            Color slightlyDarkerTrailingForeColor;
+            Color outOfRangeForeColor;
             RGBtoHSL(Calendar.TrailingForeColor, out H, out S, out L);
             // Raises lightness halfway toward white. Lightness 0.5 becomes 0.75. This colour is
             // used for dates outside the allowed range.
-            slightlyDarkerTrailingForeColor= HSLtoRGB(H, S, L + (1 - L)/ 2);
+            outOfRangeForeColor= HSLtoRGB(H, S, L + (1 - L)/ 2);
 
             Color foreColor;
             // Out-of-range dates keep their own colour even when selected or under the mouse.
             if (!isEnabled)
-                foreColor= slightlyDarkerTrailingForeColor;
+                foreColor= outOfRangeForeColor;
             else if (mouseOver || selected)
                 foreColor= Calendar.SelectedDateForeColor;
             else if (!isTrailing)

@@ -34,7 +34,7 @@ namespace RenbeTra.SmartFieldPackEditor
 
 		public override void Draw(Graphics graphics, Rectangle rect, bool selected)
 		{
-			rect = TranformRectIfRTL(rect);
+			rect = TransformRectIfRTL(rect);
 			FieldPackEditor editor = OwnerFieldPack.OwnerEditor;
 			editor.DrawManager.DrawDropDownButton(graphics, rect, mPressed || editor.IsDropDownOpen, mMouseOn || editor.IsDropDownOpen, editor.Enabled, OwnerFieldPack.Enabled);
 		}

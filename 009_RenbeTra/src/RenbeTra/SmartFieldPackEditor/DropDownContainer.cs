@@ -222,11 +222,10 @@ namespace RenbeTra.SmartFieldPackEditor
 				content.Height);
 			// compute the drop down's box location
 			Rectangle screenWorkingArea = Screen.FromPoint(Control.MousePosition).WorkingArea;
-			FieldPackEditor editorControl	= editor;
 			// The border offsets are half the difference between outer and client size, which
 			// assumes equal borders on each side; the final -1 overlaps the editor's bottom edge
 			// by one pixel.
-			Point screenLoc = editorControl.PointToScreen(
+			Point screenLoc = editor.PointToScreen(
 				new Point(editor.IsRightToLeft ? 0 : editor.Width -
 				(editor.Width-editor.ClientSize.Width)/2-this.Width,
 				editor.ClientSize.Height

@@ -23,7 +23,7 @@ namespace RenbeTra.SmartFieldPackEditor
 		private Rectangle rectangle = Rectangle.Empty;
 		private char[] editionBuffer;
 		private FieldPack ownerFieldPack;
-		private int separatorWitdh = 1;
+		private int separatorWidth = 1;
 		private bool selectable = true;
 		private bool typeable = true;
 		private bool actionable = false;
@@ -100,7 +100,7 @@ namespace RenbeTra.SmartFieldPackEditor
 				// Font changes on the pack clear the cached MaxSize of this field.
 				this.ownerFieldPack.FontChanged += new RenbeTra.SmartFieldPackEditor.FieldPack.FontChangedEventHandler(this.FieldPack_FontChanged);
 
-				this.separatorWitdh = ownerFieldPack.FieldSeparatorWidth;
+				this.separatorWidth = ownerFieldPack.FieldSeparatorWidth;
 			}
 		}
 		
@@ -161,10 +161,10 @@ namespace RenbeTra.SmartFieldPackEditor
 		}
 		public int SeparatorWidth
 		{
-			get { return separatorWitdh; }
+			get { return separatorWidth; }
 			set
 			{
-				separatorWitdh = value;
+				separatorWidth = value;
 				if (OwnerFieldPack != null && OwnerFieldPack.OwnerEditor != null)
 					OwnerFieldPack.OwnerEditor.Invalidate();
 			}
@@ -406,7 +406,7 @@ namespace RenbeTra.SmartFieldPackEditor
 		{
 			ownerFieldPack.OwnerEditor.LostFocus			+= new EventHandler(this.OnEditorLostFocus);
 		}
-		protected System.Drawing.Rectangle TranformRectIfRTL(System.Drawing.Rectangle rect)
+		protected System.Drawing.Rectangle TransformRectIfRTL(System.Drawing.Rectangle rect)
 		{
 			return OwnerFieldPack.OwnerEditor.TransformRectangleIfRTL(rect);
 		}
@@ -425,7 +425,7 @@ namespace RenbeTra.SmartFieldPackEditor
 				{
 					using (Brush brush = new SolidBrush(SystemColors.Highlight))
 					{
-						graphics.FillRectangle(brush, TranformRectIfRTL(backgroundRect));
+						graphics.FillRectangle(brush, TransformRectIfRTL(backgroundRect));
 					}
 				}
 			}
@@ -459,7 +459,7 @@ namespace RenbeTra.SmartFieldPackEditor
 					format = Win32Calls.DT_LEFT;
 			}
 
-			Rectangle textRect = TranformRectIfRTL(rect);
+			Rectangle textRect = TransformRectIfRTL(rect);
 
 			Win32Calls.DrawText(graphics, Text, ref textRect, Font, color, format | Win32Calls.DT_VCENTER | Win32Calls.DT_SINGLELINE | (OwnerFieldPack.OwnerEditor.IsRightToLeft ? Win32Calls.DT_RTLREADING : 0));
 		}

@@ -282,7 +282,7 @@ namespace RenbeTra.SmartFieldPackEditor
             OwnerEditor.SelectedField.OnMouseWheel(e);
         }
 
-		// ClearFields : calls automatic the Dispose method of each field and clear the collection	
+		// ClearFields : clears the collection	
         protected void ClearFields()
         {
             // Only the list is emptied; the fields are not disposed here and their event handlers

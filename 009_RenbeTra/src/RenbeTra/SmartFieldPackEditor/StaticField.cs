@@ -50,7 +50,7 @@ namespace RenbeTra.SmartFieldPackEditor
 			}
 			// The rectangle is transformed for right-to-left layout before drawing, and the
 			// reading order is set to match the editor.
-			Rectangle textRect=TranformRectIfRTL(rect);
+			Rectangle textRect=TransformRectIfRTL(rect);
 			Win32Calls.DrawText(graphics,Text,ref textRect,OwnerFieldPack.Font,
 				col,
 				Win32Calls.DT_CENTER|Win32Calls.DT_VCENTER|Win32Calls.DT_SINGLELINE |

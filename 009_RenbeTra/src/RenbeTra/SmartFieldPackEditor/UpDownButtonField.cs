@@ -46,7 +46,7 @@ namespace RenbeTra.SmartFieldPackEditor
 
 		public override void Draw(Graphics graphics, Rectangle rect, bool selected)
 		{
-			rect = TranformRectIfRTL(rect);
+			rect = TransformRectIfRTL(rect);
 			OwnerFieldPack.OwnerEditor.DrawUpDownButton(graphics, rect, mouseDown, mouseOver, OwnerFieldPack.OwnerEditor.Enabled, OwnerFieldPack.Enabled);
 		}
 

@@ -112,15 +112,15 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 									// Effective time in 100 nanosec
 									long time = dt.Ticks % TimeSpan.TicksPerDay;
 									// Rest in 100 nanosec
-									int frame = (int)(time % TimeSpan.TicksPerSecond);
+									int ticksInSecond = (int)(time % TimeSpan.TicksPerSecond);
 									
 									// calculation of the frame
-									int Frame = Math.Min((int)Math.Round(frame * (double)f.FramesPerSecond / TimeSpan.TicksPerSecond), f.MaxValue);
+									int frameNumber = Math.Min((int)Math.Round(ticksInSecond * f.FramesPerSecond / TimeSpan.TicksPerSecond), f.MaxValue);
 									
 									// Frame number = sub-second ticks × fps / ticks per second,
-									// rounded. At 25 fps, 0.5 s (5,000,000 ticks) gives frame 13
-									// (12.5 rounds to even, 12); 0.52 s gives 13.
-									str = str.Replace((field as FrameField).CustomFormat, f.GetText(Frame));
+									// rounded. At 25 fps, 0.5 s (5,000,000 ticks) gives frame 12
+									// (12.5 rounds to even); 0.52 s gives 13.
+									str = str.Replace(f.CustomFormat, f.GetText(frameNumber));
 								}
 							}
 						}

@@ -348,13 +348,13 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
                     else if (f.Name == FrameField.FieldName)
                     {
                         FrameField ff = f as FrameField;
-                        // 864000000000 is the tick count of one day, so this is the time of day;
+                        // Ticks modulo one day's ticks give the time of day;
                         // the next step keeps only the part below one second (10^7 ticks).
-                        long ticks = value.Ticks % 864000000000;
-                        int nbSecondTicks = (int)(ticks % 10000000);
+                        long ticks = value.Ticks % TimeSpan.TicksPerDay;
+                        int nbSecondTicks = (int)(ticks % TimeSpan.TicksPerSecond);
                         // The sub-second ticks scaled to a frame index. With 5,000,000 ticks at 30
                         // fps this rounds 15.0 to frame 15; the last frame is the most it gives.
-                        f.Value = Math.Min((int)Math.Round((double)nbSecondTicks * ff.FramesPerSecond / 10000000), ff.MaxValue);
+                        f.Value = Math.Min((int)Math.Round((double)nbSecondTicks * ff.FramesPerSecond / TimeSpan.TicksPerSecond), ff.MaxValue);
                     }
                 }
 
@@ -415,11 +415,11 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
             DateTime lastDate = (DateTime)Value;
 
             // Get Start date, extract Time Of Day part !
-            long ticks = lastDate.Ticks % 864000000000;
+            long ticks = lastDate.Ticks % TimeSpan.TicksPerDay;
             // Sub-second ticks of the current value. The DateTime constructors below take whole
             // seconds only, so this remainder is added back to keep the fraction when another part
             // is edited.
-            int nbSecondTicks = (int)(ticks % 10000000);
+            int nbSecondTicks = (int)(ticks % TimeSpan.TicksPerSecond);
 
             // Compute new date time for careting the ValueChanging event
             object newValueCustomDate = null;
@@ -467,7 +467,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
                     DateTime date = new DateTime(lastDate.Year, lastDate.Month, lastDate.Day, lastDate.Hour, lastDate.Minute, lastDate.Second);
                     // Frame number to ticks. At 25 frames per second, frame 10 gives 10 / 25 *
                     // 10^7 = 4,000,000 ticks, or 0.4 s.
-                    newValueCustomDate = date + new TimeSpan((long)((double)(int)value / ((FrameField)editedField).FramesPerSecond * 10000000));
+                    newValueCustomDate = date + new TimeSpan((long)((double)(int)value / ((FrameField)editedField).FramesPerSecond * TimeSpan.TicksPerSecond));
                 }
 
                 if (newValueCustomDate != null)

@@ -29,7 +29,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 		private bool _showCalendarTodayButton = false;
 		private bool _showCalendarClearButton = false;		
 		private bool _looselyChanged = false;
-		private bool _dropDownVisisble = false;
+		private bool _dropDownVisible = false;
 
 		private	Color _CalendarForeColor = SystemColors.ControlText;
 		private	Color _CalendarMonthBackground = SystemColors.Window;
@@ -883,13 +883,13 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 		{
 			get
 			{
-				return this._dropDownVisisble;
+				return this._dropDownVisible;
 			}
 		}
 		
 		protected override void OnCloseUp(DropDownEventArgs eventargs)
 		{
-			_dropDownVisisble = false;
+			_dropDownVisible = false;
 			base.OnCloseUp(eventargs);
 		}
 		
@@ -904,7 +904,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 			else
 				(content as MonthCalendarDropDown).RightToLeft = RightToLeft.No;			
 
-			_dropDownVisisble = true;
+			_dropDownVisible = true;
 			base.OnDropDown(eventargs);
 		}
 

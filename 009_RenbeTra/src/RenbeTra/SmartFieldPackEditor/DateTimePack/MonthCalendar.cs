@@ -277,7 +277,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
         public DateTime? Date
         {
             get { return date; }
-            set { this.Value = (object)value; }
+            set { this.Value = value; }
         }
 
         /// <summary>
@@ -412,12 +412,12 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
                 CreateParams cp = base.CreateParams;
                 bool windowsXPStyleRequested;
 
-                // Reads Application.UseVisualStyles by reflection. When visual styles are on, a 3D
+                // Whether visual styles are on. When they are, a 3D
                 // border is drawn as a single border rather than WS_EX_CLIENTEDGE.
                 if (Environment.Version.Major == 1)
                     windowsXPStyleRequested = ThemeRenderer.IsAppThemed;
                 else
-                    windowsXPStyleRequested = Application.RenderWithVisualStyles; // the internal UseVisualStyles is not public, so reflection found nothing
+                    windowsXPStyleRequested = Application.RenderWithVisualStyles;
 
 
                 switch (this.borderStyle)
@@ -1059,7 +1059,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 
                     // The enum hash code is the day index 0 to 6 (Sunday is 0). It rotates
                     // AbbreviatedDayNames so column 0 is the culture's first day of the week.
-                    int firstWeekodDay = this.cultureInfo.DateTimeFormat.FirstDayOfWeek.GetHashCode();
+                    int firstDayOfWeek = this.cultureInfo.DateTimeFormat.FirstDayOfWeek.GetHashCode();
 
                     int maxNameWidth = 0;
 
@@ -1068,7 +1068,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 
                     for (int column = 0; column < 7; column++)
                     {
-                        string dayName = dayNames[(column + firstWeekodDay) % 7];
+                        string dayName = dayNames[(column + firstDayOfWeek) % 7];
                         Size textSize = Win32Calls.GetTextExtent(g, dayName, this.Font);
 
                         int curNameWidth = Math.Max(textSize.Width, sampleTextWidth);
@@ -1162,14 +1162,14 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
                         // Today rectangle:
                         Size textSize = Win32Calls.GetTextExtent(g, this.TodayLabel, this.Font);
                         int todaysTextWidth = textSize.Width;
-                        // Despite its name this is the button width: the text width plus one font
-                        // height of horizontal padding.
-                        int todaysTextHeight = todaysTextWidth + this.Font.Height;
+                        // The button width: the text width plus one font height of horizontal
+                        // padding.
+                        int todayButtonWidth = todaysTextWidth + this.Font.Height;
 
                         this.todayButtonRect = new Rectangle(
-                            (this.headerRect.Width - todaysTextHeight) / 2,
+                            (this.headerRect.Width - todayButtonWidth) / 2,
                             this.dayRects[5, 0].Bottom + this.FontHeight / 3,
-                            todaysTextHeight,
+                            todayButtonWidth,
                             labelRectHeight);
                     }
 
@@ -1178,11 +1178,11 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
                         Size textSize = Win32Calls.GetTextExtent(g, this.ClearLabel, this.Font);
                         int clearTextWidth = textSize.Width;
 
-                        int clearTextHeight = clearTextWidth + this.Font.Height;
+                        int clearButtonWidth = clearTextWidth + this.Font.Height;
                         this.clearButtonRect = new Rectangle(
-                            (this.headerRect.Width - clearTextHeight) / 2,
+                            (this.headerRect.Width - clearButtonWidth) / 2,
                             this.dayRects[5, 0].Bottom + this.FontHeight / 3,
-                            clearTextHeight,
+                            clearButtonWidth,
                             labelRectHeight);
                     }
 
@@ -1413,12 +1413,12 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 
             this.drawManager.DrawCalendarDayNamesBackground(pe.Graphics, this.MirrorRectangle(this.dayNamesRect), this.MirrorRectangle(dayNamesBounds));
 
-            int firstWeekodDay = this.cultureInfo.DateTimeFormat.FirstDayOfWeek.GetHashCode();
+            int firstDayOfWeek = this.cultureInfo.DateTimeFormat.FirstDayOfWeek.GetHashCode();
             string[] dayNames = this.cultureInfo.DateTimeFormat.AbbreviatedDayNames;
 
             for (int dayIndex = 0; dayIndex < 7; dayIndex++)
             {
-                string dayName = dayNames[(dayIndex + firstWeekodDay) % 7];
+                string dayName = dayNames[(dayIndex + firstDayOfWeek) % 7];
                 Rectangle r = this.MirrorRectangle(this.dayNameRects[dayIndex]);
                 this.drawManager.DrawCalendarDayName(pe.Graphics, dayName, r);
             }

@@ -558,8 +558,7 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
         /// </summary>
         private bool ShouldSerializeValue()
         {
-            TimeSpan zero = TimeSpan.Zero;
-            return !zero.Equals(Value);
+            return !TimeSpan.Zero.Equals(Value);
         }
 	}
 }

@@ -129,8 +129,7 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
 			if (editor.Value == null) return DBNull.Value;
 			if (ValueType == typeof(double))
 			{
-				TimeSpan fieldContent = (TimeSpan)editor.Value;
-				return fieldContent.TotalSeconds;
+				return ((TimeSpan)editor.Value).TotalSeconds;
 			}
 			if (ValueType == typeof(long))
 				return ((TimeSpan)editor.Value).Ticks;

@@ -456,18 +456,18 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
                 {
                     // Frames replace the whole sub-second part, e.g. frame 10 at 25 fps gives 0.4
                     // s.
-                    TimeSpan widthoutMilli = new TimeSpan(ts.Days, ts.Hours, ts.Minutes, ts.Seconds);
+                    TimeSpan wholeSeconds = new TimeSpan(ts.Days, ts.Hours, ts.Minutes, ts.Seconds);
 
-                    Value = widthoutMilli + new TimeSpan((long)((int)value /
+                    Value = wholeSeconds + new TimeSpan((long)((int)value /
                         (editedField as TimeSpanFrameField).FramesPerSecond
                         * TimeSpan.TicksPerSecond));
                 }
                 else if (editedField is TimeSpanPrecisionField)
                 {
-                    TimeSpan widthoutMilli = new TimeSpan(ts.Days, ts.Hours, ts.Minutes, ts.Seconds);
+                    TimeSpan wholeSeconds = new TimeSpan(ts.Days, ts.Hours, ts.Minutes, ts.Seconds);
                     // Entered digits are scaled back to ticks, e.g. 123 in a 3-digit field gives
                     // 1230000 ticks.
-                    Value = widthoutMilli + TimeSpan.FromTicks(
+                    Value = wholeSeconds + TimeSpan.FromTicks(
                         (int)value * (long)Math.Pow(10.0, (double)(7 - TimeSpanPrecisionFieldMaximumLength)));
                 }
                 else if (editedField is TimeSpanSecondField)

@@ -122,12 +122,12 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
                     // One frame lasts 10^7 / FramesPerSecond ticks, e.g. 25 fps gives 400000 ticks
                     // (40 ms). The carry only happens when the span is longer than one frame, so
                     // it never goes below zero.
-                    if ((TimeSpan)OwnerFieldPack.Value > new TimeSpan((long)(1.0/FramesPerSecond*1E7)))
+                    if ((TimeSpan)OwnerFieldPack.Value > new TimeSpan((long)(1.0/FramesPerSecond*TimeSpan.TicksPerSecond)))
                     {
                         TimeSpan ts = (TimeSpan)OwnerFieldPack.Value;
                         // Subtracting one frame from the whole second lands on the last frame of
                         // the previous second.
-                        ts = new TimeSpan(ts.Days, ts.Hours, ts.Minutes, ts.Seconds) - new TimeSpan((long)(1.0/FramesPerSecond*1E7));
+                        ts = new TimeSpan(ts.Days, ts.Hours, ts.Minutes, ts.Seconds) - new TimeSpan((long)(1.0/FramesPerSecond*TimeSpan.TicksPerSecond));
                         OwnerFieldPack.Value = ts;
                         return;
                     }

@@ -6,7 +6,7 @@ using System.ComponentModel.Design;
 namespace RenbeTra.SmartFieldPackEditor.IpAddressPack
 {
 	/// <summary>
-	/// TextBox-derrived control for IP address edition.
+	/// Field-pack editor control for IP address edition.
 	/// </summary>
 	[LicenseProvider(typeof(Licensing.EditorLicenseProvider))]
 	public class IpAddressEditor : FieldPackEditor
