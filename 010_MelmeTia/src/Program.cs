@@ -78,9 +78,6 @@ namespace MelmeTia
                     // Add the event handler for handling non-UI thread exceptions to the event. 
                     AppDomain.CurrentDomain.UnhandledException += new UnhandledExceptionEventHandler(CurrentDomain_UnhandledException);
 
-                    var log = new EventLog();
-                    log.Source = "TraceVoice";
-
                     // These two calls must come before the form is created, because
                     // SetCompatibleTextRenderingDefault throws once any window exists.
                     Application.EnableVisualStyles();

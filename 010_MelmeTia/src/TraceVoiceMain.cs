@@ -894,7 +894,7 @@ namespace MelmeTia
                     loadRecordingDataWorker.RunWorkerCompleted += new RunWorkerCompletedEventHandler(loadRecordingDataWorker_RunWorkerCompleted);
                     loadRecordingDataWorker.RunWorkerAsync(e);
 
-                    SetTrackingNumber(Convert.ToString(e.TrackingNumber));
+                    SetTrackingNumber(e.TrackingNumber);
                     notificationLinkLabel.Enabled = true;
                 }
             }
@@ -1363,18 +1363,18 @@ namespace MelmeTia
                 {
                     switch (field.FieldID)
                     {
-                        case 1:
-                        case 2:
-                        case 3:
-                        case 4:
-                        case 6:
-                        case 7:
+                        case (int)StandardFieldEnum.PatientLastName:
+                        case (int)StandardFieldEnum.PatientFirstName:
+                        case (int)StandardFieldEnum.AccountNumber:
+                        case (int)StandardFieldEnum.MedicalRecordNumber:
+                        case (int)StandardFieldEnum.Payer:
+                        case (int)StandardFieldEnum.PatientInsuranceID:
                             if (!string.IsNullOrEmpty(field.SavedValue))
                             {
                                 hasSearchValue = true;
                             }
                             break;
-                        case 5:
+                        case (int)StandardFieldEnum.DateOfBirth:
                             if (!string.IsNullOrEmpty(field.SavedValue) && DateTime.Parse(field.SavedValue) > new DateTime(1900, 1, 1))
                             {
                                 hasSearchValue = true;
@@ -1511,35 +1511,35 @@ namespace MelmeTia
             {
                 switch (field.FieldID)
                 {
-                    case 1:
+                    case (int)StandardFieldEnum.PatientLastName:
                         field.SavedValue = indexingPanel.Controls.Find("patientLastNameTextBox", true)[0].Text;
                         if (field.Required && string.IsNullOrEmpty(field.SavedValue))
                         {
                             standardFields.MissingRequiredFields = true;
                         }
                         break;
-                    case 2:
+                    case (int)StandardFieldEnum.PatientFirstName:
                         field.SavedValue = indexingPanel.Controls.Find("patientFirstNameTextBox", true)[0].Text;
                         if (field.Required && string.IsNullOrEmpty(field.SavedValue))
                         {
                             standardFields.MissingRequiredFields = true;
                         }
                         break;
-                    case 3:
+                    case (int)StandardFieldEnum.AccountNumber:
                         field.SavedValue = indexingPanel.Controls.Find("accountNumberTextBox", true)[0].Text;
                         if (field.Required && string.IsNullOrEmpty(field.SavedValue))
                         {
                             standardFields.MissingRequiredFields = true;
                         }
                         break;
-                    case 4:
+                    case (int)StandardFieldEnum.MedicalRecordNumber:
                         field.SavedValue = indexingPanel.Controls.Find("medicalRecordNumberTextBox", true)[0].Text;
                         if (field.Required && string.IsNullOrEmpty(field.SavedValue))
                         {
                             standardFields.MissingRequiredFields = true;
                         }
                         break;
-                    case 5:
+                    case (int)StandardFieldEnum.DateOfBirth:
                         {
                             SmartDateTimePicker dateOfBirthPicker = (SmartDateTimePicker)indexingPanel.Controls.Find("dateOfBirth", true)[0];
                             if (Convert.ToDateTime(dateOfBirthPicker.Value) > DateTime.Now.AddDays(1d))
@@ -1563,21 +1563,21 @@ namespace MelmeTia
                             }
                         }
                         break;
-                    case 6:
+                    case (int)StandardFieldEnum.Payer:
                         field.SavedValue = Convert.ToString(((ComboBox)indexingPanel.Controls.Find("payerComboBox", true)[0]).SelectedItem);
                         if (field.Required && string.IsNullOrEmpty(field.SavedValue))
                         {
                             standardFields.MissingRequiredFields = true;
                         }
                         break;
-                    case 7:
+                    case (int)StandardFieldEnum.PatientInsuranceID:
                         field.SavedValue = indexingPanel.Controls.Find("insuranceIDTextBox", true)[0].Text;
                         if (field.Required && string.IsNullOrEmpty(field.SavedValue))
                         {
                             standardFields.MissingRequiredFields = true;
                         }
                         break;
-                    case 8:
+                    case (int)StandardFieldEnum.AdmitDate:
                         field.SavedValue = Convert.ToString(((SmartDateTimePicker)indexingPanel.Controls.Find("admitDate", true)[0]).Value);
                         if (field.Required && string.IsNullOrEmpty(field.SavedValue))
                         {
@@ -1855,13 +1855,13 @@ namespace MelmeTia
         {
             switch (new SettingsManager(SettingsManager.AppSettingsPath).GetSetting(ApplicationSettingsEnum.ViewMode.ToString(), 0))
             {
-                case 0:
+                case (int)ViewMode.FullMode:
                     SetViewMode(ViewMode.FullMode);
                     break;
-                case 1:
+                case (int)ViewMode.IndexingMode:
                     SetViewMode(ViewMode.IndexingMode);
                     break;
-                case 2:
+                case (int)ViewMode.MiniMode:
                     SetViewMode(ViewMode.MiniMode);
                     break;
                 default:
@@ -2394,7 +2394,7 @@ namespace MelmeTia
             {
                 string sessionToken = Encryption.DecryptString(traceService.GetUserSession(Encryption.EncryptString(formUserObj.CurrentUser.UserID)));
                 Utility.AddToDiagnosticsLog("Inside radMenuItemViewHelp_Click method encryptedResponse received from web service at:" + traceService.Url);
-                System.Diagnostics.Process.Start(Uri.EscapeUriString(string.Format("http://support.example/MyTrace?Token={0}&SID={1}", sessionToken.ToString().Replace("{", string.Empty).Replace("}", string.Empty), formUserObj.CurrentServer.ServerID.ToString())));
+                System.Diagnostics.Process.Start(Uri.EscapeUriString(string.Format("http://support.example/MyTrace?Token={0}&SID={1}", sessionToken.Replace("{", string.Empty).Replace("}", string.Empty), formUserObj.CurrentServer.ServerID.ToString())));
             }
             catch (Exception ex)
             {

@@ -122,7 +122,7 @@ namespace MelmeTia
         {
             var diagnosticLogFilePath = Path.Combine(AppDirectory.FullName, "diagnostics.txt");
 
-            var logger = new Logging(diagnosticLogFilePath);
+            new Logging(diagnosticLogFilePath);
 
             Logging.AddToDiagnosticLog(textToLog);
         }
@@ -344,9 +344,9 @@ namespace MelmeTia
                     setAsDefaultProxy = false;
                 }
 
-                string appFolder = Path.Combine(AppDirectory.FullName, "tracevoice.dat");
+                string clientDataFilePath = Path.Combine(AppDirectory.FullName, "tracevoice.dat");
                 AutoLib.Utilities.CreateClientDataFile(remoteFileUrl, serverID, proxyServer, userName, password,
-                                        setAsDefaultProxy, appFolder);
+                                        setAsDefaultProxy, clientDataFilePath);
 
             }
             catch (Exception exception)

@@ -44,7 +44,7 @@ namespace MelmeTia
             {
                 // CurrentUser must be set when no FormUrl is given, or this throws. The encrypted
                 // id is URL-encoded so it arrives as one query value.
-                FormUrl = string.Format("http://www.feedback-portal.example/feedback/index.cfm?data={0}", HttpUtility.UrlEncode(Encryption.Encrypt(CurrentUser.UserID.ToString(), "FEEDBACK_ENCRYPTION_KEY_PLACEHOLDER", true)));
+                FormUrl = string.Format("http://www.feedback-portal.example/feedback/index.cfm?data={0}", HttpUtility.UrlEncode(Encryption.Encrypt(CurrentUser.UserID, "FEEDBACK_ENCRYPTION_KEY_PLACEHOLDER", true)));
                 webBrowser.Navigate(FormUrl);
             }
             else if (FormUrl.Contains("TVTemp"))

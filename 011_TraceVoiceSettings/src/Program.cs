@@ -34,7 +34,7 @@ namespace TraceVoiceSettings
             // The instance is created only for its constructor, which is given the diagnostics
             // file path in the application folder; the static AddToDiagnosticLog call that follows
             // relies on that setup.
-            Logging tempdummyToSetSettingsManager = new Logging(System.IO.Path.Combine(SettingsManager.AppDirectory.FullName, "diagnostics.txt"));
+            new Logging(System.IO.Path.Combine(SettingsManager.AppDirectory.FullName, "diagnostics.txt"));
             Logging.AddToDiagnosticLog(textToLog);
         }
     }

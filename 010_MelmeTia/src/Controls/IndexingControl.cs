@@ -19,7 +19,7 @@ namespace MelmeTia.Controls
 {
     /// <summary>
     /// Patient indexing panel whose rows are built from scratch on each ReloadIndexingForm call:
-    /// seven standard fields, then custom fields, then a comment.
+    /// eight standard fields, then custom fields, then a comment.
     /// </summary>
     public class IndexingControl : UserControl
     {
@@ -327,23 +327,23 @@ namespace MelmeTia.Controls
                     {
                         if (controlTables is TableLayoutPanel)
                         {
-                            for (int Controls = 0; Controls < controlTables.Controls.Count; Controls++)
+                            for (int index = 0; index < controlTables.Controls.Count; index++)
                             {
-                                if (controlTables.Controls[Controls] is RadTextBox) 
+                                if (controlTables.Controls[index] is RadTextBox) 
                                 {
                                     // Clearing the last name, first name and account boxes raises
                                     // NameChanged through their TextChanged handlers.
-                                    controlTables.Controls[Controls].Text = string.Empty;
+                                    controlTables.Controls[index].Text = string.Empty;
                                 }
 
-                                if (controlTables.Controls[Controls] is DateTimePicker) 
+                                if (controlTables.Controls[index] is DateTimePicker) 
                                 {
-                                    ((DateTimePicker)controlTables.Controls[Controls]).Value = null;
+                                    ((DateTimePicker)controlTables.Controls[index]).Value = null;
                                 }
 
-                                if (controlTables.Controls[Controls] is ComboBox)
+                                if (controlTables.Controls[index] is ComboBox)
                                 {
-                                    controlTables.Controls[Controls].Text = string.Empty;
+                                    controlTables.Controls[index].Text = string.Empty;
                                 }
                             }
                         }
@@ -733,7 +733,7 @@ namespace MelmeTia.Controls
                                 var comboValues = new ArrayList();
                                 for (var i = 0; i < customField.ComboItems.Length; i++)
                                 {
-                                    comboValues.Add(customField.ComboItems[i].ToString());
+                                    comboValues.Add(customField.ComboItems[i]);
                                 }
 
                                 ComboBox customFieldCombo = BuildComboBox(customField.FieldType + customField.FieldID, comboValues);
@@ -771,9 +771,8 @@ namespace MelmeTia.Controls
                                 customFieldCheckBox.Name = customField.FieldType + customField.FieldID;
 
                                 customFieldCheckBox.Text = customField.FieldName;
-                                var checkBox = customFieldCheckBox;
-                                checkBox.TextAlign = ContentAlignment.TopLeft;
-                                checkBox.Font = new Font(LABEL_FONT, LABEL_FONT_SIZE);
+                                customFieldCheckBox.TextAlign = ContentAlignment.TopLeft;
+                                customFieldCheckBox.Font = new Font(LABEL_FONT, LABEL_FONT_SIZE);
 
                                 if (!string.IsNullOrEmpty(customField.DefaultValue))
                                 {
@@ -781,7 +780,7 @@ namespace MelmeTia.Controls
                                     // letter case. Other text, such as "1", throws
                                     // FormatException, which ends the whole rebuild because
                                     // nothing here catches it.
-                                    checkBox.Checked = Convert.ToBoolean(customField.DefaultValue.Trim());
+                                    customFieldCheckBox.Checked = Convert.ToBoolean(customField.DefaultValue.Trim());
                                 }
 
                                 // A saved value is applied after the default, so it wins whenever
@@ -789,7 +788,7 @@ namespace MelmeTia.Controls
                                 // type.
                                 if (!string.IsNullOrEmpty(customField.SavedValue))
                                 {
-                                    checkBox.Checked = Convert.ToBoolean(customField.SavedValue.Trim());
+                                    customFieldCheckBox.Checked = Convert.ToBoolean(customField.SavedValue.Trim());
                                 }
 
                                 Label customFieldBooleanLabel = BuildStandardLabel(customField.FieldName);

@@ -139,18 +139,18 @@ namespace MelmeTia.Controls {
             pauseButton.Image = Properties.Resources.Pause;
             pauseButton.Text = "Pause";
 
-            var silentTimeout = new SettingsManager(
+            var pauseTimeoutSeconds = new SettingsManager(
                 SettingsManager.AppSettingsPath
                 ).GetSetting(UserSettingsEnum.PauseTimeoutSeconds.ToString(), 0);
 
             //enable pause credit billing
-            if (silentTimeout > 1) {
+            if (pauseTimeoutSeconds > 1) {
                 pauseButton.Image = Properties.Resources.Pausedollar;
                 pauseButton.Text = "Credit";
                 // Each call creates a new timer; PushPause relies on this having run with the same
                 // setting, since it starts this timer.
                 pauseTimeoutTimer = new Timer();
-                pauseTimeoutTimer.Interval = silentTimeout * 1000;
+                pauseTimeoutTimer.Interval = pauseTimeoutSeconds * 1000;
                 pauseTimeoutTimer.Tick += new EventHandler(pauseTimeoutTimer_Tick);
             }
 
@@ -292,7 +292,7 @@ namespace MelmeTia.Controls {
 
         private void SetControlButtonState() {
 
-            var silentTimeout = new SettingsManager(
+            var pauseTimeoutSeconds = new SettingsManager(
                 SettingsManager.AppSettingsPath
                 ).GetSetting(UserSettingsEnum.PauseTimeoutSeconds.ToString(), 0);
             
@@ -301,14 +301,14 @@ namespace MelmeTia.Controls {
                     pauseButton.Image = Properties.Resources.Pause;
                     pauseButton.Text = "Pause";
                         
-                    if (silentTimeout > 1) {
+                    if (pauseTimeoutSeconds > 1) {
                         pauseButton.Image = Properties.Resources.Pausedollar;
                         pauseButton.Text = "Credit";
                     }
 
                     // Pause is enabled in manual mode, in auto-record without auto-save, or in
                     // credit mode; otherwise it keeps its previous state.
-                    if (!AutoRecordEnabled || (AutoRecordEnabled && !AutoRecordAutoSaveEnabled) || silentTimeout > 1) {
+                    if (!AutoRecordEnabled || (AutoRecordEnabled && !AutoRecordAutoSaveEnabled) || pauseTimeoutSeconds > 1) {
                         pauseButton.Enabled = true;
                         pauseButton.ButtonElement.ButtonFillElement.BackColor = Utility.TraceBlue;
                     }
@@ -328,13 +328,13 @@ namespace MelmeTia.Controls {
                     pauseButton.Image = Properties.Resources.Pause;
                     pauseButton.Text = "Pause";
                         
-                    if( silentTimeout > 1)
+                    if( pauseTimeoutSeconds > 1)
                     {
                         pauseButton.Image = Properties.Resources.Pausedollar;
                         pauseButton.Text = "Credit";
                     }
 
-                    if (!AutoRecordEnabled || (AutoRecordEnabled && !AutoRecordAutoSaveEnabled) || silentTimeout > 1) {
+                    if (!AutoRecordEnabled || (AutoRecordEnabled && !AutoRecordAutoSaveEnabled) || pauseTimeoutSeconds > 1) {
                         pauseButton.Enabled = true;
                         pauseButton.ButtonElement.ButtonFillElement.BackColor = Utility.TraceBlue;
                     }
@@ -352,7 +352,7 @@ namespace MelmeTia.Controls {
                     pauseButton.Image = Properties.Resources.Pause;
                     pauseButton.Text = "Resume";
                     
-                    if( silentTimeout > 1)
+                    if( pauseTimeoutSeconds > 1)
                     {
                         pauseButton.Image = Properties.Resources.Pauseddollar;
                         pauseButton.Text = "Credit";
@@ -371,7 +371,7 @@ namespace MelmeTia.Controls {
                     pauseButton.Image = Properties.Resources.Pause;
                     pauseButton.Text = "Pause";
                     
-                    if( silentTimeout > 1)
+                    if( pauseTimeoutSeconds > 1)
                     {
                         pauseButton.Image = Properties.Resources.Pausedollar;
                         pauseButton.Text = "Credit";
@@ -593,12 +593,12 @@ namespace MelmeTia.Controls {
         /// </summary>
         internal void PushPause() {
             Recording.Pause();
-            var silentTimeout = new SettingsManager(
+            var pauseTimeoutSeconds = new SettingsManager(
                 SettingsManager.AppSettingsPath
                 ).GetSetting(UserSettingsEnum.PauseTimeoutSeconds.ToString(), 0);
             // Must match the check in SetPauseButton, which is the only place the timeout timer is
             // created.
-            if (silentTimeout > 1) {
+            if (pauseTimeoutSeconds > 1) {
                 pauseTimeoutTimer.Start();
             }
             SetControlButtonState();

@@ -3,6 +3,7 @@ using System.Windows.Forms;
 using Telerik.WinControls;
 using Telerik.WinControls.UI;
 using System.Drawing;
+using LandaRen.TraceVoice.Lib;
 using LandaRen.TraceVoice.Lib.ServiceObjects;
 using LandaRen.TraceVoice.Lib.Utilities;
 using MelmeTia.localhost;
@@ -43,25 +44,25 @@ namespace MelmeTia.Controls
             {
                 switch (field.FieldID)
                 {
-                    case 1:
+                    case (int)StandardFieldEnum.PatientLastName:
                         lastName = field.SavedValue;
                         break;
-                    case 2:
+                    case (int)StandardFieldEnum.PatientFirstName:
                         firstName = field.SavedValue;
                         break;
-                    case 3:
+                    case (int)StandardFieldEnum.AccountNumber:
                         accountNumber = field.SavedValue;
                         break;
-                    case 4:
+                    case (int)StandardFieldEnum.MedicalRecordNumber:
                         mrn = field.SavedValue;
                         break;
-                    case 5:
+                    case (int)StandardFieldEnum.DateOfBirth:
                         dateOfBirth = field.SavedValue;
                         break;
-                    case 6:
+                    case (int)StandardFieldEnum.Payer:
                         payer = field.SavedValue;
                         break;
-                    case 7:
+                    case (int)StandardFieldEnum.PatientInsuranceID:
                         insuranceNumber = field.SavedValue;
                         break;
                 }
@@ -107,7 +108,7 @@ namespace MelmeTia.Controls
                 return;
             }
 
-            #region TraceVoice11161
+            #region Column layout
 
             // One row with an interface visit ID is enough to show the icon column for the whole
             // result set.
@@ -233,9 +234,8 @@ namespace MelmeTia.Controls
                     }
                 }
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ex.Message.ToString();
                 // A bare throw rethrows the exception with its original stack trace.
                 throw;
             }
