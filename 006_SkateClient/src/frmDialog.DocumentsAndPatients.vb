@@ -7,7 +7,7 @@ Imports Gnostice.PDFOne
 Imports RenbeTra.SmartFieldPackEditor.DateTimePack
 Imports LandaRen.GaltaTec
 '**************************************************************************************************
-'*  frmDialog (part 7)
+'*  frmDialog (documents and patients)
 '*      This file contains subrutines that handle all operation related to the captured document
 '*      list and the patient frames list.
 '**************************************************************************************************
