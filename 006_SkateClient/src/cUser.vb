@@ -92,7 +92,7 @@ Public MustInherit Class cUser
     Private ELEMENT_ALLOWFAILOVER As String = "AllowFailover"
     Private ELEMENT_SALESDEMO As String = "SalesDemo"
     Private ELEMENT_ALLOWHOMEMODE As String = "AllowHomeMode"
-    Private ELELMENT_ALLOWEXPORT As String = "AllowExport"
+    Private ELEMENT_ALLOWEXPORT As String = "AllowExport"
     Private ELEMENT_XRES As String = "XRes"
     Private ELEMENT_YRES As String = "YRes"
     Private ELEMENT_PASSPHRASE As String = "PassPhrase"
@@ -881,7 +881,7 @@ Public MustInherit Class cUser
             xw.WriteWhitespace(vbCrLf)
             xw.WriteElementString(ELEMENT_ALLOWHOMEMODE, AllowHomeMode.ToString)
             xw.WriteWhitespace(vbCrLf)
-            xw.WriteElementString(ELELMENT_ALLOWEXPORT, AllowExport.ToString)
+            xw.WriteElementString(ELEMENT_ALLOWEXPORT, AllowExport.ToString)
             xw.WriteWhitespace(vbCrLf)
             xw.WriteElementString(ELEMENT_XRES, XRes.ToString)
             xw.WriteWhitespace(vbCrLf)
@@ -1307,8 +1307,8 @@ Public MustInherit Class cUser
         Dim strTeamHospital As String = ""
         Dim strTeamDepartment As String = ""
         Dim intTeamServerID As Integer = 0
-        Dim flgIsDefaultTeam As Boolean = False
         Dim flgFaxCertEquippedTeam As Boolean = False
+        Dim flgIsDefaultTeam As Boolean = False
 
         Dim xnlNotifyRecips As Xml.XmlNodeList
         Dim xnNotifyRecip As Xml.XmlNode
@@ -1589,12 +1589,12 @@ Public MustInherit Class cUser
                     strValue = Utilities.GetNodeValue(xnTeam, 4)
                     intTeamServerID = Utilities.StringToInt(strValue)
                     strValue = Utilities.GetNodeValue(xnTeam, 5)
-                    flgIsDefaultTeam = Utilities.StringToBool(strValue)
-                    strValue = Utilities.GetNodeValue(xnTeam, 6)
                     flgFaxCertEquippedTeam = Utilities.StringToBool(strValue)
+                    strValue = Utilities.GetNodeValue(xnTeam, 6)
+                    flgIsDefaultTeam = Utilities.StringToBool(strValue)
 
                     'Addthe Team to the Server's TeamList.
-                    objServer.TeamList.Add(strTeamId, strTeamDescription, strTeamHospital, strTeamDepartment, intTeamServerID, flgIsDefaultTeam, flgFaxCertEquippedTeam)
+                    objServer.TeamList.Add(strTeamId, strTeamDescription, strTeamHospital, strTeamDepartment, intTeamServerID, flgFaxCertEquippedTeam, flgIsDefaultTeam)
                 Next
 
                 'Set of NotifyRecips for the current Server.

@@ -775,15 +775,15 @@ Partial Public Class frmDialog
         ' needed.
         CurrentDoc.DocumentLabel = tstxtDocLabel.Text
     End Sub
-    Private g As Boolean = False
+    Private mflgResolvingDocLabel As Boolean = False
     Private Sub ResolveDocLabelEdit()
         Dim blnIsVisible As Boolean
 
         ' Guards against re-entry. Hiding tstxtDocLabel while it has focus raises its Leave event,
-        ' which calls this method again. Because g stays True until the end, that nested call
+        ' which calls this method again. Because mflgResolvingDocLabel stays True until the end, that nested call
         ' returns at once instead of toggling the view back.
-        If g Then Exit Sub
-        g = True
+        If mflgResolvingDocLabel Then Exit Sub
+        mflgResolvingDocLabel = True
 
         blnIsVisible = tstxtDocLabel.Visible
 
@@ -803,7 +803,7 @@ Partial Public Class frmDialog
             tstxtDocLabel.SelectAll()
         End If
 
-        g = False
+        mflgResolvingDocLabel = False
     End Sub
 
     Private Sub txtMessage_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtMessage.KeyPress

@@ -396,7 +396,7 @@ Partial Public Class frmDialog
                     'Create the label that indicates that the field is required
                     pobjRequiredLabel = New Label
                     pobjRequiredLabel.AutoSize = False
-                    pobjRequiredLabel.Width = TB_BTN_HELP
+                    pobjRequiredLabel.Width = 10
                     pobjRequiredLabel.ForeColor = Color.Red
                     pobjRequiredLabel.BackColor = Color.Transparent
                     pobjRequiredLabel.Font = lblLNameReq.Font

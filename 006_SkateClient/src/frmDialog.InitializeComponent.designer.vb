@@ -182,7 +182,7 @@ Partial Class frmDialog
         Me.Panel1.Location = New System.Drawing.Point(0, 24)
         Me.Panel1.Name = "Panel1"
         Me.Panel1.Size = New System.Drawing.Size(397, 557)
-        Me.Panel1.TabIndex = TB_BTN_CLEAR
+        Me.Panel1.TabIndex = 11
         '
         'ToolStrip1
         '
@@ -295,7 +295,7 @@ Partial Class frmDialog
         Me.tabMain.Controls.Add(Me.tabNotify)
         Me.tabMain.HotTrack = True
         Me.tabMain.ImeMode = System.Windows.Forms.ImeMode.NoControl
-        Me.tabMain.Location = New System.Drawing.Point(TB_BTN_HELP, 40)
+        Me.tabMain.Location = New System.Drawing.Point(10, 40)
         Me.tabMain.Margin = New System.Windows.Forms.Padding(0)
         Me.tabMain.Multiline = True
         Me.tabMain.Name = "tabMain"
@@ -366,7 +366,7 @@ Partial Class frmDialog
         Me.cmdChange.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.cmdChange.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.cmdChange.ForeColor = System.Drawing.Color.White
-        Me.cmdChange.Location = New System.Drawing.Point(267, TB_BTN_CLEAR)
+        Me.cmdChange.Location = New System.Drawing.Point(267, 11)
         Me.cmdChange.Name = "cmdChange"
         Me.cmdChange.Size = New System.Drawing.Size(61, 23)
         Me.cmdChange.TabIndex = 77
@@ -470,10 +470,10 @@ Partial Class frmDialog
         Me.cmdSearch.BackColor = System.Drawing.Color.FromArgb(CType(CType(94, Byte), Integer), CType(CType(147, Byte), Integer), CType(CType(201, Byte), Integer))
         Me.cmdSearch.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.cmdSearch.ForeColor = System.Drawing.Color.White
-        Me.cmdSearch.Location = New System.Drawing.Point(267, TB_BTN_CLEAR)
+        Me.cmdSearch.Location = New System.Drawing.Point(267, 11)
         Me.cmdSearch.Name = "cmdSearch"
         Me.cmdSearch.Size = New System.Drawing.Size(61, 23)
-        Me.cmdSearch.TabIndex = TB_BTN_CLEAR
+        Me.cmdSearch.TabIndex = 11
         Me.cmdSearch.Text = "Search"
         Me.cmdSearch.UseVisualStyleBackColor = False
         '
@@ -559,7 +559,7 @@ Partial Class frmDialog
         Me.lblAdmitDateReq.ForeColor = System.Drawing.Color.Red
         Me.lblAdmitDateReq.Location = New System.Drawing.Point(242, 189)
         Me.lblAdmitDateReq.Name = "lblAdmitDateReq"
-        Me.lblAdmitDateReq.Size = New System.Drawing.Size(TB_BTN_HELP, 16)
+        Me.lblAdmitDateReq.Size = New System.Drawing.Size(10, 16)
         Me.lblAdmitDateReq.TabIndex = 61
         Me.lblAdmitDateReq.Text = "*"
         Me.lblAdmitDateReq.Visible = False
@@ -570,7 +570,7 @@ Partial Class frmDialog
         Me.lblInsIDReq.ForeColor = System.Drawing.Color.Red
         Me.lblInsIDReq.Location = New System.Drawing.Point(242, 137)
         Me.lblInsIDReq.Name = "lblInsIDReq"
-        Me.lblInsIDReq.Size = New System.Drawing.Size(TB_BTN_HELP, 16)
+        Me.lblInsIDReq.Size = New System.Drawing.Size(10, 16)
         Me.lblInsIDReq.TabIndex = 54
         Me.lblInsIDReq.Text = "*"
         Me.lblInsIDReq.Visible = False
@@ -581,7 +581,7 @@ Partial Class frmDialog
         Me.lblMRNReq.ForeColor = System.Drawing.Color.Red
         Me.lblMRNReq.Location = New System.Drawing.Point(242, 87)
         Me.lblMRNReq.Name = "lblMRNReq"
-        Me.lblMRNReq.Size = New System.Drawing.Size(TB_BTN_HELP, 16)
+        Me.lblMRNReq.Size = New System.Drawing.Size(10, 16)
         Me.lblMRNReq.TabIndex = 53
         Me.lblMRNReq.Text = "*"
         Me.lblMRNReq.Visible = False
@@ -592,7 +592,7 @@ Partial Class frmDialog
         Me.lblFNameReq.ForeColor = System.Drawing.Color.Red
         Me.lblFNameReq.Location = New System.Drawing.Point(242, 38)
         Me.lblFNameReq.Name = "lblFNameReq"
-        Me.lblFNameReq.Size = New System.Drawing.Size(TB_BTN_HELP, 16)
+        Me.lblFNameReq.Size = New System.Drawing.Size(10, 16)
         Me.lblFNameReq.TabIndex = 52
         Me.lblFNameReq.Text = "*"
         Me.lblFNameReq.Visible = False
@@ -662,7 +662,7 @@ Partial Class frmDialog
         Me.txtComments.Name = "txtComments"
         Me.txtComments.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         Me.txtComments.Size = New System.Drawing.Size(320, 84)
-        Me.txtComments.TabIndex = TB_BTN_HELP
+        Me.txtComments.TabIndex = 10
         '
         'txtPatInsID
         '
@@ -700,7 +700,7 @@ Partial Class frmDialog
         '
         Me.pnlPatientList.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.pnlPatientList.Controls.Add(Me.patientListView)
-        Me.pnlPatientList.Location = New System.Drawing.Point(TB_BTN_CLEAR, 48)
+        Me.pnlPatientList.Location = New System.Drawing.Point(11, 48)
         Me.pnlPatientList.Name = "pnlPatientList"
         Me.pnlPatientList.Size = New System.Drawing.Size(327, 376)
         Me.pnlPatientList.TabIndex = 49
@@ -924,7 +924,7 @@ Partial Class frmDialog
         'lblFaxNumber
         '
         Me.lblFaxNumber.AutoSize = True
-        Me.lblFaxNumber.Location = New System.Drawing.Point(TB_BTN_HELP, 258)
+        Me.lblFaxNumber.Location = New System.Drawing.Point(10, 258)
         Me.lblFaxNumber.Name = "lblFaxNumber"
         Me.lblFaxNumber.Size = New System.Drawing.Size(144, 13)
         Me.lblFaxNumber.TabIndex = 12
@@ -950,7 +950,7 @@ Partial Class frmDialog
         Me.gbCoversheet.Location = New System.Drawing.Point(13, 31)
         Me.gbCoversheet.Name = "gbCoversheet"
         Me.gbCoversheet.Size = New System.Drawing.Size(338, 266)
-        Me.gbCoversheet.TabIndex = TB_BTN_HELP
+        Me.gbCoversheet.TabIndex = 10
         Me.gbCoversheet.TabStop = False
         Me.gbCoversheet.Text = "Cover Sheet Details"
         Me.gbCoversheet.Visible = False
@@ -1009,7 +1009,7 @@ Partial Class frmDialog
         Me.lblMessage.Location = New System.Drawing.Point(20, 165)
         Me.lblMessage.Name = "lblMessage"
         Me.lblMessage.Size = New System.Drawing.Size(38, 13)
-        Me.lblMessage.TabIndex = TB_BTN_HELP
+        Me.lblMessage.TabIndex = 10
         Me.lblMessage.Text = "Notes:"
         '
         'lblCompany
@@ -1158,7 +1158,7 @@ Partial Class frmDialog
         Me.lblNotifyMsg.AutoSize = True
         Me.lblNotifyMsg.BackColor = System.Drawing.Color.Transparent
         Me.lblNotifyMsg.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.lblNotifyMsg.Location = New System.Drawing.Point(TB_BTN_CLEAR, 277)
+        Me.lblNotifyMsg.Location = New System.Drawing.Point(11, 277)
         Me.lblNotifyMsg.Name = "lblNotifyMsg"
         Me.lblNotifyMsg.Size = New System.Drawing.Size(99, 13)
         Me.lblNotifyMsg.TabIndex = 32
@@ -1457,7 +1457,7 @@ Partial Class frmDialog
         'pdfViewer
         '
         Me.pdfViewer.BackColor = System.Drawing.Color.FromArgb(CType(CType(238, Byte), Integer), CType(CType(238, Byte), Integer), CType(CType(238, Byte), Integer))
-        Me.pdfViewer.BorderWidth = TB_BTN_HELP
+        Me.pdfViewer.BorderWidth = 10
         Me.pdfViewer.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pdfViewer.Document = Nothing
         Me.pdfViewer.HScrollBar = Gnostice.PDFOne.Windows.PDFViewer.ScrollBarVisibility.Never

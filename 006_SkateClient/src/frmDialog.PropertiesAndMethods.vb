@@ -323,9 +323,9 @@ Partial Public Class frmDialog
             Activate()
             Me.BringToFront()
 
-            ' ResolveButtonState(0) returns True whether or not a user is logged in. The login and
+            ' ResolveButtonState(TB_BTN_SAVE) returns True whether or not a user is logged in. The login and
             ' document checks are enforced in Save, not by this button state.
-            tsbtnSave.Enabled = ResolveButtonState(0)
+            tsbtnSave.Enabled = ResolveButtonState(TB_BTN_SAVE)
 
         Catch ex As Exception
             gobjLog.WriteEntry(ex)
@@ -382,8 +382,8 @@ Partial Public Class frmDialog
             tsbtnLogin.Visible = gobjSettings.CommunalMode
             tsbtnSep4.Visible = gobjSettings.CommunalMode
 
-            tsbtnCancel.Enabled = ResolveButtonState(1)
-            tsbtnLogin.Enabled = ResolveButtonState(8)
+            tsbtnCancel.Enabled = ResolveButtonState(TB_BTN_CANCEL)
+            tsbtnLogin.Enabled = ResolveButtonState(TB_BTN_LOGIN)
             tsbtnHelp.Enabled = ResolveButtonState(TB_BTN_HELP)
 
             ' load login default so cancel button is accessible
@@ -569,8 +569,8 @@ Partial Public Class frmDialog
 
         If gobjCurrentUser.LoggedIn = False Then
             Select Case tbButtonIndex
-                ' Logged out, only new job (0), cancel (1), login (8) and help are allowed.
-                Case 0, 1, 8, TB_BTN_HELP
+                ' Logged out, only save, cancel, login and help are allowed.
+                Case TB_BTN_SAVE, TB_BTN_CANCEL, TB_BTN_LOGIN, TB_BTN_HELP
                     Return True
                 Case Else
                     Return False
@@ -579,15 +579,15 @@ Partial Public Class frmDialog
             ' When logged in, an index not listed falls through and the function returns False,
             ' the Boolean default.
             Select Case tbButtonIndex
-                Case 0 ' new job
+                Case TB_BTN_SAVE
                     Return True
-                Case 1 ' cancel
+                Case TB_BTN_CANCEL
                     Return True
-                Case 8 ' login (login)
+                Case TB_BTN_LOGIN
                     ' When logged in, the login button only stays usable in communal mode, where
                     ' it changes users.
                     Return gobjSettings.CommunalMode
-                Case 10 ' page control
+                Case TB_BTN_HELP
                     Return True
             End Select
         End If
@@ -771,13 +771,13 @@ Partial Public Class frmDialog
             lsbOutput.Append(vbCrLf)
             lsbOutput.Append("Memory:")
             lsbOutput.Append(vbCrLf)
-            lsbOutput.Append(vbTab & "Total Physical: " & GetSystemMemory(0).ToString)
+            lsbOutput.Append(vbTab & "Total Physical: " & GetSystemMemory(MEMORY_PHYSICALTOTAL).ToString)
             lsbOutput.Append(vbCrLf)
-            lsbOutput.Append(vbTab & "Available Physical: " & GetSystemMemory(1).ToString)
+            lsbOutput.Append(vbTab & "Available Physical: " & GetSystemMemory(MEMORY_PHYSICALAVAILABLE).ToString)
             lsbOutput.Append(vbCrLf)
-            lsbOutput.Append(vbTab & "Total Virtual: " & GetSystemMemory(2).ToString)
+            lsbOutput.Append(vbTab & "Total Virtual: " & GetSystemMemory(MEMORY_VIRTUALTOTAL).ToString)
             lsbOutput.Append(vbCrLf)
-            lsbOutput.Append(vbTab & "Available Virtual: " & GetSystemMemory(3).ToString)
+            lsbOutput.Append(vbTab & "Available Virtual: " & GetSystemMemory(MEMORY_VIRTUALAVAILABLE).ToString)
             lsbOutput.Append(vbCrLf)
             lsbOutput.Append("Last Profile Update: ")
             If ValidDate(gdtDateUserPolled) Then

@@ -785,7 +785,7 @@ Public Class frmMain
                     '  Bring up selection dialog.
                     If lflgSourceMatch = False Then
                         lobjDialogPick = New frmScanners
-                        lobjDialogPick.Initialize(1)
+                        lobjDialogPick.Initialize(TWAIN_CAMERA)
                         lobjDialogPick.ShowDialog(Me)
 
                         If lobjDialogPick.Cancelled = False Then
@@ -1219,7 +1219,7 @@ Public Class frmMain
 
             ' GetOSVersion values 3 and 4 base the camera item on DirectShow cameras. Every other
             ' value bases it on the TWAIN count.
-            If lintOSVersion = 3 Or lintOSVersion = 4 Then
+            If lintOSVersion = WIN_VISTA Or lintOSVersion = WIN_7 Then
                 mMenuItems(MENUITEM_CAMERA).Enabled = (lintCameras > 0)
             Else
                 ' This code branch uses the twain device

@@ -38,8 +38,8 @@ Public Class frmScanners
         'Set the title
         Select Case pDeviceType
             ' Any other value keeps the designer title and lists TWAIN sources.
-            Case 0 : Me.Text = "Trace GaltaTec - Choose a Scanner"
-            Case 1 : Me.Text = "Trace GaltaTec - Choose a Camera"
+            Case TWAIN_SCANNER : Me.Text = "Trace GaltaTec - Choose a Scanner"
+            Case TWAIN_CAMERA : Me.Text = "Trace GaltaTec - Choose a Camera"
         End Select
 
         'Set the default
@@ -50,7 +50,7 @@ Public Class frmScanners
 
 
         ' Cameras are not TWAIN sources, so type 1 lists DirectShow video input devices instead.
-        If (pDeviceType = 1) Then
+        If (pDeviceType = TWAIN_CAMERA) Then
             PopulateNonTWAINList()
             Exit Sub
         End If

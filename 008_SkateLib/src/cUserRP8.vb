@@ -57,7 +57,7 @@ Public Class cUserRP8
     Private ELEMENT_ALLOWFAILOVER As String = "AllowFailover"
     Private ELEMENT_SALESDEMO As String = "SalesDemo"
     Private ELEMENT_ALLOWHOMEMODE As String = "AllowHomeMode"
-    Private ELELMENT_ALLOWEXPORT As String = "AllowExport"
+    Private ELEMENT_ALLOWEXPORT As String = "AllowExport"
     Private ELEMENT_PASSPHRASE As String = "PassPhrase"
     Private ELEMENT_ACTIVE As String = "Active"
     Private ELEMENT_ISMANUALFAXENTRYENABLED As String = "IsManualFaxEntryEnabled"
@@ -663,7 +663,7 @@ Public Class cUserRP8
             .WriteElementString(ELEMENT_ALLOWHOMEMODE, AllowHomeMode.ToString)
             .WriteWhitespace(vbCrLf)
 
-            .WriteElementString(ELELMENT_ALLOWEXPORT, AllowExport.ToString)
+            .WriteElementString(ELEMENT_ALLOWEXPORT, AllowExport.ToString)
             .WriteWhitespace(vbCrLf)
 
             ' The pass phrase is written only after passing through basPrivate.Encrypt, never as
