@@ -599,16 +599,16 @@ Public Class Patient
 
 
         ' Output
-        Dim Array() As Byte
+        Dim bytOutput() As Byte
         ' ReDim takes the upper bound, so Length - 1 gives exactly Length bytes, e.g. a 512-byte
-        ' stream gives Array(511).
-        ReDim Array(CInt(pMemoryStream.Length - 1))
+        ' stream gives bytOutput(511).
+        ReDim bytOutput(CInt(pMemoryStream.Length - 1))
         ' The writer leaves the position at the end of the stream, so it must be rewound before
         ' Read.
         pMemoryStream.Seek(0, System.IO.SeekOrigin.Begin)
-        pMemoryStream.Read(Array, 0, CType(pMemoryStream.Length, Integer))
+        pMemoryStream.Read(bytOutput, 0, CType(pMemoryStream.Length, Integer))
 
-        pXML = System.Text.Encoding.ASCII.GetString(Array, 0, Array.Length)
+        pXML = System.Text.Encoding.ASCII.GetString(bytOutput, 0, bytOutput.Length)
 
         ' Closing the writer also closes the MemoryStream, so the bytes have to be copied out
         ' before this line.

@@ -321,7 +321,7 @@ Public Class cUser
         pXML.WriteStartElement(ELEMENT_USER)
 
         pXML.WriteWhitespace(ControlChars.NewLine)
-        pXML.WriteElementString(ELEMENT_LOGINNAME, "")  ' special case for SK-83. Back end will assume 1234567,1234567
+        pXML.WriteElementString(ELEMENT_LOGINNAME, "")  ' LoginName is always sent empty; the back end will assume 1234567,1234567
 
         pXML.WriteWhitespace(ControlChars.NewLine)
         pXML.WriteElementString(ELEMENT_RHAID, RHAID)

@@ -304,7 +304,7 @@ Public Class cUserHDT
         If mobjServerList.Count > 0 Then
             For intIndex1 = 0 To mobjServerList.Count - 1
                 mobjServer = mobjServerList.Item(intIndex1)
-                '26349 - Determine if fax cert has real-time code installed on a per
+                'Determine if fax cert has real-time code installed on a per
                 'server basis.
                 mobjServer.ResolveFaxCertStatus(mobjDBConn)
                 ' Destination codes are loaded only for fax-equipped servers. For the rest, the
@@ -446,7 +446,7 @@ Public Class cUserHDT
                                 mobjXMLWriter.WriteWhitespace(vbCrLf)
                             Next
                         End If
-                        ' This closes TeamList, the next call closes Server, and 413, 416 and 419
+                        ' This closes TeamList, the next call closes Server, and the three after it
                         ' close ServerList, User and Payload. They must stay in this order to
                         ' match the start elements.
                         mobjXMLWriter.WriteEndElement()
