@@ -18,9 +18,9 @@ namespace LandaRen.Core.Archive
     {
         private Server currentServer;
 
-        public ArchiveJob(ArchiveProfile archiveProflie, Server currentserver)
+        public ArchiveJob(ArchiveProfile archiveProfile, Server currentserver)
         {
-            this.JobArchiveProfile = archiveProflie;
+            this.JobArchiveProfile = archiveProfile;
             currentServer = currentserver;
         }
 

@@ -54,9 +54,9 @@ namespace LandaRen.Core.Archive
        /// </summary>
        public void SaveProfile(string updatedBy, string connectionString)
         {
-            if (ArchiveDataAccess.ProflieExists(this.ProfileID, connectionString))
+            if (ArchiveDataAccess.ProfileExists(this.ProfileID, connectionString))
             {
-                ArchiveDataAccess.UpdateProflie(this.ProfileID, this.ProfileTeam, this.RootDirectory, this.AgeThreshold,updatedBy, connectionString);
+                ArchiveDataAccess.UpdateProfile(this.ProfileID, this.ProfileTeam, this.RootDirectory, this.AgeThreshold,updatedBy, connectionString);
             }
             else
             {
@@ -111,7 +111,7 @@ namespace LandaRen.Core.Archive
 
         public static bool ProfileExists(int profileId, string connectionString)
         {
-            return ArchiveDataAccess.ProflieExists(profileId, connectionString);
+            return ArchiveDataAccess.ProfileExists(profileId, connectionString);
         }
 
         public static bool ProfileExistsForTeam(string teamId, string connectionString)

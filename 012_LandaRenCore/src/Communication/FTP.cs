@@ -211,9 +211,9 @@ namespace LandaRen.Core.Communication
 			{
 				using (var ftpresp = (FtpWebResponse)ftpWebRequest.GetResponse())
 				{
-					long sd = ftpresp.ContentLength;
+					long fileSize = ftpresp.ContentLength;
 					ftpresp.Close();
-					if (sd > 0) return true;
+					if (fileSize > 0) return true;
 				}
 			}
 			catch

@@ -365,8 +365,7 @@ namespace LandaRen.Core.Data
 				return null;
             else 
 			{
-				DateTime result = (DateTime)o; 
-				return result; 
+				return (DateTime)o; 
             }
         }
 		

@@ -87,7 +87,7 @@ namespace LandaRen.Core.Notifications
 
             // The data layer fills the dataset passed by reference. A fresh dataset is used each
             // time, so results from earlier calls never mix in.
-            notification.GetListOfPeopleToNofify(rhaID, ref notificationsRecipients);
+            notification.GetListOfPeopleToNotify(rhaID, ref notificationsRecipients);
 
             return notificationsRecipients;
         }
@@ -488,8 +488,8 @@ namespace LandaRen.Core.Notifications
                     mailRow.ViewedDateTime = row.Viewed;
                 }
 
-                // Rows built here are always given mailbox type 2.
-                mailRow.MailboxType = 2;
+                // Rows built here always go to the Sent mailbox.
+                mailRow.MailboxType = (int)NotificationMailboxEnum.Sent;
                 // A row counts as a group only when both IsGroup is set and GroupName is present.
                 // A group row with no name is treated as an individual one.
                 mailRow.IsGroup = row.IsGroupNameNull() || !row.IsGroup ? false : true;

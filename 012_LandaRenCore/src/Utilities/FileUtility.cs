@@ -104,8 +104,7 @@ namespace LandaRen.Core.Utilities
         {
             if (File.Exists(filePath))
             {
-                string sFileContents = File.ReadAllText(filePath);
-                return sFileContents;
+                return File.ReadAllText(filePath);
             }
             else
                 return string.Empty;

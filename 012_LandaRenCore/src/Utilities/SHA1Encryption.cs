@@ -8,12 +8,12 @@ namespace LandaRen.Core.Utilities
         public static byte[] GetHash(string input)
         {
             // ASCII encoding turns each non-ASCII character into '?' before hashing.
-            ASCIIEncoding AE = new ASCIIEncoding();
-            byte[] arrBytes = AE.GetBytes(input);
+            ASCIIEncoding asciiEncoding = new ASCIIEncoding();
+            byte[] inputBytes = asciiEncoding.GetBytes(input);
 
-            SHA1Managed arrSHA1 = new SHA1Managed();
+            SHA1Managed sha1 = new SHA1Managed();
             // Returns the raw 20-byte digest, not text.
-            return arrSHA1.ComputeHash(arrBytes);
+            return sha1.ComputeHash(inputBytes);
         }
     }
 }

@@ -85,7 +85,7 @@ namespace LandaRen.Core.Archive.DataAccess
         /// <summary>
         /// Updates an existing Profile with new details.
         /// </summary>
-        public static void UpdateProflie(int profileId, string profileTeam, string rootDirectory, int ageThreshold, string updatedBy, string connectionString)
+        public static void UpdateProfile(int profileId, string profileTeam, string rootDirectory, int ageThreshold, string updatedBy, string connectionString)
         {
             var database = new SqlDatabase(connectionString);
 
@@ -120,7 +120,7 @@ namespace LandaRen.Core.Archive.DataAccess
         /// <summary>
         /// Determines if a given profile exists.
         /// </summary>
-        public static bool ProflieExists(int profileId, string connectionString)
+        public static bool ProfileExists(int profileId, string connectionString)
         {
             var database = new SqlDatabase(connectionString);
 

@@ -54,7 +54,7 @@ namespace LandaRen.Core.Notifications.DataAccess
         /// </summary>
         /// <param name="rhaID"></param>
         /// <param name="ds"></param>
-        public void GetListOfPeopleToNofify(string rhaID, ref NotificationsDataSet ds)
+        public void GetListOfPeopleToNotify(string rhaID, ref NotificationsDataSet ds)
         {
             var db = new Microsoft.Practices.EnterpriseLibrary.Data.Sql.SqlDatabase(ConnectionString);
             var dbCmd = db.GetStoredProcCommand("GetNotificationList");

@@ -51,13 +51,13 @@ namespace LandaRen.Core.Servers.DataAccess
             {
 
                 var url = string.Format("https://vpn.example/admin/exec/show+vpn-sessiondb+detail+l2l+filter+ipaddress+{0}", peerIP);
-                var adminHashString = Convert.ToBase64String(Encoding.GetEncoding("ISO-8859-1")
+                var basicAuthCredentials = Convert.ToBase64String(Encoding.GetEncoding("ISO-8859-1")
                                .GetBytes(ASA_USERNAME + ":" + ASA_PASSWORD));
 
                 var wr = WebRequest.Create(url);
                 if (wr != null)
                 {
-                    wr.Headers.Add("Authorization", "Basic " + adminHashString);
+                    wr.Headers.Add("Authorization", "Basic " + basicAuthCredentials);
                     wr.Method = "GET";
                     wr.Timeout = 20000;
                     wr.ContentType = "application/json";
@@ -83,13 +83,13 @@ namespace LandaRen.Core.Servers.DataAccess
             if (!string.IsNullOrEmpty(peerIP))
             {
                 var url = string.Format("https://vpn.example/admin/exec/vpn-sessiondb+logoff+ipaddress+{0}+noconfirm ", peerIP);
-                var adminHashString = Convert.ToBase64String(Encoding.GetEncoding("ISO-8859-1")
+                var basicAuthCredentials = Convert.ToBase64String(Encoding.GetEncoding("ISO-8859-1")
                                .GetBytes(ASA_USERNAME + ":" + ASA_PASSWORD));
 
                 var wr = WebRequest.Create(url);
                 if (wr != null)
                 {
-                    wr.Headers.Add("Authorization", "Basic " + adminHashString);
+                    wr.Headers.Add("Authorization", "Basic " + basicAuthCredentials);
                     wr.Method = "GET";
                     wr.Timeout = 20000;
                     wr.ContentType = "application/json";

@@ -17,11 +17,11 @@ namespace LandaRen.Core.Utilities.DataAccess
 
             using (IDataReader dataReader = sqlDB.ExecuteReader(cmd))
             {
-                string rhaFlags = string.Empty;
+                string iniValue = string.Empty;
                 if (dataReader.Read())
-                    rhaFlags = dataReader.ToString("Value");
+                    iniValue = dataReader.ToString("Value");
 
-                return rhaFlags;
+                return iniValue;
             }
         }
 	}

@@ -21,7 +21,7 @@ namespace LandaRen.Core.UI.Web.Controls.Contact
   /// </summary>
   [DefaultProperty("Text"),
 	 ToolboxData("<{0}:StructuredPersonalName runat=server></{0}:StructuredPersonalName>"),
-	 Designer(typeof(StructuredPersonalNameDesiger))]
+	 Designer(typeof(StructuredPersonalNameDesigner))]
   public class StructuredPersonalName : WebControl, INamingContainer
   {
     #region [ Data Members ]
@@ -33,7 +33,7 @@ namespace LandaRen.Core.UI.Web.Controls.Contact
     public const string PREFIX_CSS_CLASS = "namePrefixList";
     public const string SUFFIX_CSS_CLASS = "nameSuffixList";
 
-    // !Information! You need to edit "StructuredPersonalNameDesiger" class below to add capability for these
+    // !Information! You need to edit "StructuredPersonalNameDesigner" class below to add capability for these
     // properties to be available at design time.
 
     private ArrayList arrSuffixCodes = new ArrayList();
@@ -755,7 +755,7 @@ namespace LandaRen.Core.UI.Web.Controls.Contact
       RequiredFieldValidator_First.Enabled = IsFirstNameRequired;
       // Attributes.Add stores the value under that key, so rebuilding the controls does not
       // produce duplicate handlers.
-      FirstName.Attributes.Add("onchange", OnClientChange);
+      FirstName.Attributes.Add(ONCHANGE, OnClientChange);
       MiddleName.Width = Width_MiddleName;
       // A one-character limit is treated as an initial, so the box is one column wide.
       if (MaxLength_MiddleName == 1)
@@ -768,12 +768,12 @@ namespace LandaRen.Core.UI.Web.Controls.Contact
       }
       MiddleName.MaxLength = MaxLength_MiddleName;
       RequiredFieldValidator_Middle.Enabled = IsMiddleNameRequired;
-      MiddleName.Attributes.Add("onchange", OnClientChange);
+      MiddleName.Attributes.Add(ONCHANGE, OnClientChange);
       LastName.Width = Width_LastName;
       LastName.Columns = 15;
       LastName.MaxLength = MaxLength_LastName;
       RequiredFieldValidator_Last.Enabled = IsLastNameRequired;
-      LastName.Attributes.Add("onchange", OnClientChange);
+      LastName.Attributes.Add(ONCHANGE, OnClientChange);
 
 
       tbl.Rows.Add(new TableRow());
@@ -857,7 +857,7 @@ namespace LandaRen.Core.UI.Web.Controls.Contact
       // Only show the Prefix if it's enabled
       if (ShowPrefix == true)
       {
-        Prefix.Attributes.Add("onchange", OnClientChange);
+        Prefix.Attributes.Add(ONCHANGE, OnClientChange);
 
         // Add the default Prefix column
         tbl.Rows[1].Cells.Add(new TableCell());
@@ -896,7 +896,7 @@ namespace LandaRen.Core.UI.Web.Controls.Contact
       // Only show the Suffix column when the property is enabled
       if (ShowSuffix == true)
       {
-        Suffix.Attributes.Add("onchange", OnClientChange);
+        Suffix.Attributes.Add(ONCHANGE, OnClientChange);
 
         // Add the Suffix field
         dataBoxCell = new TableCell();

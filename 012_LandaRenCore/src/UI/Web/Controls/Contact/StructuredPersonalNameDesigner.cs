@@ -10,7 +10,7 @@ namespace LandaRen.Core.UI.Web.Controls.Contact
   /// <summary>
   /// Produces the design-surface preview from sample text; no data is bound at design time.
   /// </summary>
-  public class StructuredPersonalNameDesiger : ControlDesigner
+  public class StructuredPersonalNameDesigner : ControlDesigner
   {
     public override string GetDesignTimeHtml()
     {
