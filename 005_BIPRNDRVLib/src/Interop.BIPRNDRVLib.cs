@@ -52,29 +52,29 @@ namespace BIPRNDRVLib{
         /// The member name StarDoc must stay as spelled, because it implements the interface member
         /// of that name; renaming it breaks the interface implementation.
         /// </summary>
-        public void StarDoc(string name)
+        public void StarDoc(string groupFileName)
         {
             // Each handler copies nothing before the null check, so a delegate cleared on another
             // thread between the check and the call could still be invoked as null.
             if ((m_StarDocDelegate != null))
             {
-                m_StarDocDelegate(name);
+                m_StarDocDelegate(groupFileName);
             }
         }
         
-        public void EndPage(string name)
+        public void EndPage(string imageFileName)
         {
             if ((m_EndPageDelegate != null))
             {
-                m_EndPageDelegate(name);
+                m_EndPageDelegate(imageFileName);
             }
         }
         
-        public void EndDoc(string name)
+        public void EndDoc(string groupFileName)
         {
             if ((m_EndDocDelegate != null))
             {
-                m_EndDocDelegate(name);
+                m_EndDocDelegate(groupFileName);
             }
         }
         
@@ -126,27 +126,27 @@ namespace BIPRNDRVLib{
         /// The Ex callbacks add printer name, job id and document name so a handler can tell
         /// concurrent jobs apart; the plain callbacks carry no job identity.
         /// </summary>
-        public void StartDocEx(string printerName, int jobId, string documentName, string fileName)
+        public void StartDocEx(string printerName, int jobId, string documentName, string groupFileName)
         {
             if ((m_StartDocExDelegate != null))
             {
-                m_StartDocExDelegate(printerName, jobId, documentName, fileName);
+                m_StartDocExDelegate(printerName, jobId, documentName, groupFileName);
             }
         }
         
-        public void EndPageEx(string printerName, int jobId, string documentName, string fileName, string imageFileName, int pageNumber)
+        public void EndPageEx(string printerName, int jobId, string documentName, string imageFileName, string groupFileName, int pageNumber)
         {
             if ((m_EndPageExDelegate != null))
             {
-                m_EndPageExDelegate(printerName, jobId, documentName, fileName, imageFileName, pageNumber);
+                m_EndPageExDelegate(printerName, jobId, documentName, imageFileName, groupFileName, pageNumber);
             }
         }
         
-        public void EndDocEx(string printerName, int jobId, string documentName, string fileName, string groupFileName)
+        public void EndDocEx(string printerName, int jobId, string documentName, string imageFileName, string groupFileName)
         {
             if ((m_EndDocExDelegate != null))
             {
-                m_EndDocExDelegate(printerName, jobId, documentName, fileName, groupFileName);
+                m_EndDocExDelegate(printerName, jobId, documentName, imageFileName, groupFileName);
             }
         }
         
@@ -158,11 +158,11 @@ namespace BIPRNDRVLib{
             }
         }
         
-        public void StartPageEx(string printerName, int jobId, string documentName, string fileName, string imageFileName, int pageNumber)
+        public void StartPageEx(string printerName, int jobId, string documentName, string imageFileName, string groupFileName, int pageNumber)
         {
             if ((m_StartPageExDelegate != null))
             {
-                m_StartPageExDelegate(printerName, jobId, documentName, fileName, imageFileName, pageNumber);
+                m_StartPageExDelegate(printerName, jobId, documentName, imageFileName, groupFileName, pageNumber);
             }
         }
         
@@ -186,11 +186,11 @@ namespace BIPRNDRVLib{
             }
         }
         
-        public void OCRData(string printerName, int jobId, string documentName, string text, int pageNumber)
+        public void OCRData(string printerName, int jobId, string documentName, string ocrData, int ocrDataType)
         {
             if ((m_OCRDataDelegate != null))
             {
-                m_OCRDataDelegate(printerName, jobId, documentName, text, pageNumber);
+                m_OCRDataDelegate(printerName, jobId, documentName, ocrData, ocrDataType);
             }
         }
         

@@ -39,7 +39,7 @@ namespace BIPRNDRVLib
             // tries Init again.
             m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out tmp);
 
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)tmp;
+            m_ConnectionPoint = tmp;
 
             // Created only after the connection point is in hand, so both fields stay set or stay
             // null together.

@@ -18,7 +18,7 @@ namespace BIPRNDRVLib
     /// connects each handler to the component's connection point.
     /// </summary>
     [ComEventInterface(typeof(_DBiPrnDrvEvents), typeof(_DBiPrnDrvEvents_EventProvider))]
-    [TypeLibType((short)16)]
+    [TypeLibType(TypeLibTypeFlags.FHidden)]
     [ComVisible(false)]
     public interface _DBiPrnDrvEvents_Event
     {
