@@ -38,13 +38,13 @@ Public Class Utilities
         Dim UpdateURL As String = ResolveUpdaterURL(WSURL)
 
         ' write line vals to client CFG file
-        Dim pLine As String = "WSURL=" & UpdateURL
-        Dim sLine As String = "ServerID=" & ServerID.ToString
-        Dim tLine As String = "ProxyServer=" & ProxyServer
-        Dim uLine As String = "ProxyUserName=" & EncryptedProxyUser
-        Dim vLine As String = "ProxyPWD=" & EncryptedProxyPWD
+        Dim lstrWSURLLine As String = "WSURL=" & UpdateURL
+        Dim lstrServerIDLine As String = "ServerID=" & ServerID.ToString
+        Dim lstrProxyServerLine As String = "ProxyServer=" & ProxyServer
+        Dim lstrProxyUserLine As String = "ProxyUserName=" & EncryptedProxyUser
+        Dim lstrProxyPWDLine As String = "ProxyPWD=" & EncryptedProxyPWD
         ' Boolean.ToString writes "True" or "False", and StringToBool reads both back.
-        Dim wLine As String = "BypassProxy=" & BypassProxy.ToString
+        Dim lstrBypassProxyLine As String = "BypassProxy=" & BypassProxy.ToString
 
         ' Returns True only when all six lines were written. An exception from opening or writing
         ' the file propagates instead of producing False.
@@ -53,12 +53,12 @@ Public Class Utilities
         ' False overwrites any existing file. Each line is key=value, so the key names must match
         ' what the client reader expects.
         SW = New StreamWriter(FilePath, False)
-        SW.WriteLine(pLine)
-        SW.WriteLine(sLine)
-        SW.WriteLine(tLine)
-        SW.WriteLine(uLine)
-        SW.WriteLine(vLine)
-        SW.WriteLine(wLine)
+        SW.WriteLine(lstrWSURLLine)
+        SW.WriteLine(lstrServerIDLine)
+        SW.WriteLine(lstrProxyServerLine)
+        SW.WriteLine(lstrProxyUserLine)
+        SW.WriteLine(lstrProxyPWDLine)
+        SW.WriteLine(lstrBypassProxyLine)
         SW.Flush()
         SW.Close()
         bOK = True
@@ -159,12 +159,12 @@ Public Class Utilities
     Public Shared Function ResolveUpdaterURL(ByVal URL As String, Optional URLExt As String = "skateservices/skateservices.asmx") As String
 
         Dim tURL As String = ""
-        Dim URLPrefix As String = URLExt
+        Dim lstrServicePath As String = URLExt
         Dim firstPos As Integer = 0
         Dim slashCt As Integer = 0
 
         ' An empty extension argument falls back to the default service path.
-        If URLPrefix = "" Then URLPrefix = "skateservices/skateservices.asmx"
+        If lstrServicePath = "" Then lstrServicePath = "skateservices/skateservices.asmx"
 
         ' Counts slashes from the left and stops at the third, so firstPos ends on the slash after
         ' the host. A first slash at index 0 stops the count at zero.
@@ -179,9 +179,9 @@ Public Class Utilities
 
         If slashCt = 3 Then
             ' assume web service reference has been provided
-            tURL = URL.Substring(0, firstPos + 1) & URLPrefix
+            tURL = URL.Substring(0, firstPos + 1) & lstrServicePath
         Else
-            tURL = EnsureForwardSlash(URL) & URLPrefix
+            tURL = EnsureForwardSlash(URL) & lstrServicePath
         End If
 
         Return tURL

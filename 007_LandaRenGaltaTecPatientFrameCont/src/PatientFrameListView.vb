@@ -69,7 +69,7 @@ Public Class PatientFrameListView
         ' Each row is stacked under the last child control, so this relies on the control holding
         ' only frames.
         If (Me.Controls.Count > 0) Then
-            Dim objFrame As Control = CType(Me.Controls(Me.Controls.Count - 1), Control)
+            Dim objFrame As Control = Me.Controls(Me.Controls.Count - 1)
             top = objFrame.Top + objFrame.Height
         End If
 
