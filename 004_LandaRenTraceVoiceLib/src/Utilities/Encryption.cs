@@ -10,7 +10,7 @@ namespace LandaRen.TraceVoice.Lib.Utilities
 {
   public class Encryption
   {
-    static string processVal = "ENCRYPTION-PASSPHRASE-PLACEHOLDER";
+    static string passphrase = "ENCRYPTION-PASSPHRASE-PLACEHOLDER";
     public static string EncryptString(string clearText)
     {
       if (string.IsNullOrEmpty(clearText))
@@ -232,7 +232,7 @@ namespace LandaRen.TraceVoice.Lib.Utilities
 
     public static Rijndael GetKey()
     {
-      PasswordDeriveBytes pdb = new PasswordDeriveBytes(processVal,
+      PasswordDeriveBytes pdb = new PasswordDeriveBytes(passphrase,
         new byte[] { 0x00, 0x01, 0x02, 0x03, 0x04, 0x05, 0x06, 0x07, 0x08, 0x09, 0x0a, 0x0b, 0x0c });
 
       Rijndael alg = Rijndael.Create();
