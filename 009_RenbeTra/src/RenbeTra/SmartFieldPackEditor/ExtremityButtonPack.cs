@@ -41,9 +41,9 @@ namespace RenbeTra.SmartFieldPackEditor
             	}
             }
 
-			// Si il y a un reste de place, le terminer par un champ sans bordure ni traitement:
-			Rectangle restRect=new Rectangle(availableRect.Right,availableRect.Top,allAvailableRect.Right-availableRect.Right,availableRect.Height);
-			this.CurrentlyDisplayedAtRect=restRect;
+			// The pack's own rectangle is the area its buttons take.
+			Rectangle buttonsRect=new Rectangle(availableRect.Right,availableRect.Top,allAvailableRect.Right-availableRect.Right,availableRect.Height);
+			this.CurrentlyDisplayedAtRect=buttonsRect;
 		}
 
 		public override void Draw (Graphics graphics)

@@ -52,22 +52,6 @@ namespace RenbeTra.SmartFieldPackEditor
 			DT_RTLREADING = Win32Calls.DT_RTLREADING
 		}
 
-		public enum LButton
-		{
-			LM_LBUTTONDOWN = WM_LBUTTONDOWN,
-			LM_LBUTTONUP = WM_LBUTTONUP
-		}
-
-		public enum WM_BORDER
-		{
-			FIXED_SINGLE = WS_BORDER
-		}
-
-		public enum WS_EX
-		{
-			CLIENTEDGE = WS_EX_CLIENTEDGE
-		}
-
 		public class WM
 		{
 			public const int SETREDRAW = 0x000B;

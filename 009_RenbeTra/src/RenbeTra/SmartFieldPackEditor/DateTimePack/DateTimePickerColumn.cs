@@ -164,8 +164,8 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 			if (this.DataGridView.EditingControl != null && !IsIn)
 			{
 				IntPtr lParam=(IntPtr)Win32Calls.MakeLong(e.Location.X,e.Location.Y);
-				IntPtr res1=Win32Calls.SendMessage(this.DataGridView.EditingControl.Handle,(int)Win32Calls.LButton.LM_LBUTTONDOWN,IntPtr.Zero,lParam);
-				IntPtr res2=Win32Calls.SendMessage(this.DataGridView.EditingControl.Handle,(int)Win32Calls.LButton.LM_LBUTTONUP,IntPtr.Zero,lParam);
+				IntPtr res1=Win32Calls.SendMessage(this.DataGridView.EditingControl.Handle,Win32Calls.WM_LBUTTONDOWN,IntPtr.Zero,lParam);
+				IntPtr res2=Win32Calls.SendMessage(this.DataGridView.EditingControl.Handle,Win32Calls.WM_LBUTTONUP,IntPtr.Zero,lParam);
 			}
 		}
 

@@ -423,13 +423,13 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
                 switch (this.borderStyle)
                 {
                     case BorderStyle.FixedSingle:
-                        cp.Style |= (int)Win32Calls.WM_BORDER.FIXED_SINGLE;
+                        cp.Style |= Win32Calls.WS_BORDER;
                         break;
                     case BorderStyle.Fixed3D:
                         if (windowsXPStyleRequested)
-                            cp.Style |= (int)Win32Calls.WM_BORDER.FIXED_SINGLE;
+                            cp.Style |= Win32Calls.WS_BORDER;
                         else
-                            cp.ExStyle |= (int)Win32Calls.WS_EX.CLIENTEDGE;
+                            cp.ExStyle |= Win32Calls.WS_EX_CLIENTEDGE;
                         break;
                 }
 

@@ -153,7 +153,7 @@ namespace RenbeTra.SmartFieldPackEditor.DateTimePack
 				double coef = System.Math.Pow(10, MaxChars - this.Text.Length);
 				// fractions of second
 				// Edge cases
-				if (this.Value.Equals((int)MinValue))
+				if (this.Value.Equals(MinValue))
 					v = (int)((this.MaxValue / coef));
 				else if (this.currentPos != -1)
 					v = this.currentValue - 1;

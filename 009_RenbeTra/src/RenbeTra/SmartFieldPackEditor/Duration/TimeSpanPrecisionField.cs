@@ -13,7 +13,7 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
         public static readonly string FieldName = "PRECISION";
 
         bool fisFraction;
-        int valueToStartWith = -1, valueCurrentlyInEdition = -1;
+        int stepDigitCount = -1, steppedValue = -1;
 		#endregion
 
 		#region Constructors
@@ -80,8 +80,8 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
             {
                 // While stepping, the value is shown padded to the digit count of the first step,
                 // so "05" stays "05" and is not trimmed to "5".
-                if (valueToStartWith != -1)
-                    return valueCurrentlyInEdition.ToString(new string('0', valueToStartWith));
+                if (stepDigitCount != -1)
+                    return steppedValue.ToString(new string('0', stepDigitCount));
                 // Zero is special-cased because trimming trailing zeros from "0000" would leave an
                 // empty string.
                 if ((int)value == 0) return "0";
@@ -161,20 +161,20 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
                     // During a run of steps the count kept from earlier is used, not Text, since
                     // trailing zeros are trimmed from the text and its length would change the
                     // factor.
-                    if (valueToStartWith != -1) iValue = valueCurrentlyInEdition + 1;
+                    if (stepDigitCount != -1) iValue = steppedValue + 1;
                     else iValue = int.Parse(Text) + 1;
                 }
                 // The digit count is fixed on the first step so the following steps keep the same
                 // width and factor until a key press or deselection clears it.
-                if (valueToStartWith == -1) valueToStartWith = Text.Length;
-                valueCurrentlyInEdition = iValue;
+                if (stepDigitCount == -1) stepDigitCount = Text.Length;
+                steppedValue = iValue;
                 iValue = iValue * (int)dFactor;
                 bool s = OwnerFieldPack.ComputeAndSetValueFromField(this, iValue);
                 // The pack may clamp or reject the value; the count in edition is then re-derived
                 // from the stored value and the editor is repainted.
                 if ((int)Value != iValue)
                 {
-                    valueCurrentlyInEdition = (int)((int)Value / dFactor);
+                    steppedValue = (int)((int)Value / dFactor);
                     OwnerFieldPack.OwnerEditor.Invalidate();
                 }
             }
@@ -221,18 +221,18 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
                     iValue = (int)(MaxValue / dFactor);
                 else
                 {
-                    if (valueToStartWith != -1) iValue = valueCurrentlyInEdition - 1;
+                    if (stepDigitCount != -1) iValue = steppedValue - 1;
                     else iValue = int.Parse(Text) - 1;
                 }
-                if (valueToStartWith == -1) valueToStartWith = Text.Length;
-                valueCurrentlyInEdition = iValue;
+                if (stepDigitCount == -1) stepDigitCount = Text.Length;
+                steppedValue = iValue;
                 iValue = iValue * (int)dFactor;
                 OwnerFieldPack.ComputeAndSetValueFromField(this, iValue);
                 // Same handling as in Increment when the pack stores a value other than the one
                 // asked for.
                 if ((int)Value != iValue)
                 {
-                    valueCurrentlyInEdition = (int)((int)Value / dFactor);
+                    steppedValue = (int)((int)Value / dFactor);
                     OwnerFieldPack.OwnerEditor.Invalidate();
                 }
             }
@@ -247,7 +247,7 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
         {
             // Leaving the field ends the stepping run, so the next step reads its digit count from
             // Text again.
-            valueToStartWith = -1;
+            stepDigitCount = -1;
             base.OnDeselect();
         }
         /// <summary>
@@ -258,7 +258,7 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
         public override void OnKeyPress(KeyPressEventArgs e, out bool outOfEdition)
         {
             // Typing ends the stepping run so that typed digits replace the stepped value.
-            valueToStartWith = -1;
+            stepDigitCount = -1;
             base.OnKeyPress(e, out outOfEdition);
         }
         #endregion

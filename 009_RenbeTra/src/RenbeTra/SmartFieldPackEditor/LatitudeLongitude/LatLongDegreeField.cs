@@ -30,14 +30,14 @@ namespace RenbeTra.SmartFieldPackEditor.LatitudeLongitude
 				decimal floatValue=(decimal)OwnerFieldPack.Value;
 				
 				decimal integralPart=System.Convert.ToDecimal((int)floatValue);
-				decimal fixedPart=System.Math.Abs(floatValue)-System.Math.Abs(integralPart);
+				decimal fractionalPart=System.Math.Abs(floatValue)-System.Math.Abs(integralPart);
                     
 				// The comparisons below against new decimal(0,0,0,false,1) use this zero value.
-				if (fixedPart < ((LatLongFieldPack)OwnerFieldPack).Resolution)
+				if (fractionalPart < ((LatLongFieldPack)OwnerFieldPack).Resolution)
 				{
-					fixedPart=new decimal(0,0,0,false,1);
+					fractionalPart=new decimal(0,0,0,false,1);
 				}
-				return fixedPart;
+				return fractionalPart;
 			}
 		}
 
@@ -66,13 +66,13 @@ namespace RenbeTra.SmartFieldPackEditor.LatitudeLongitude
 		{
 			decimal floatValue=(decimal)OwnerFieldPack.Value;
 			int newValue=this.ValueCurrentlyInEdition;
-			decimal fixedPart=FloatingValue;
+			decimal fractionalPart=FloatingValue;
 			// Wraps to 0 past MaxValue. MaxValue itself is reached only when there is no fraction,
 			// since a value such as MaxValue.5 would go beyond the maximum.
 			newValue++;
 			if (newValue >= this.MaxValue)
 			{
-				if ((fixedPart!=new decimal(0,0,0,false,1)) || (newValue > this.MaxValue))
+				if ((fractionalPart!=new decimal(0,0,0,false,1)) || (newValue > this.MaxValue))
 				{
 					newValue=0;
 				}
@@ -85,14 +85,14 @@ namespace RenbeTra.SmartFieldPackEditor.LatitudeLongitude
 			decimal floatValue=(decimal)OwnerFieldPack.Value;
 			// Works from the absolute degrees, so the sign of the value does not affect stepping.
 			int newValue=(int)System.Math.Abs(floatValue);
-			decimal fixedPart=FloatingValue;
+			decimal fractionalPart=FloatingValue;
 			
 			newValue--;
 			// Going below 0 wraps to the top: MaxValue when there is no fraction, or MaxValue-1
 			// when there is one.
 			if (newValue==-1)
 			{
-				if (fixedPart!=new decimal(0,0,0,false,1))
+				if (fractionalPart!=new decimal(0,0,0,false,1))
 				{
 					newValue=this.MaxValue-1;
 				}
@@ -110,10 +110,10 @@ namespace RenbeTra.SmartFieldPackEditor.LatitudeLongitude
 		public override void GoEnd()
 		{
 			decimal floatValue=(decimal)OwnerFieldPack.Value;
-			decimal fixedPart=FloatingValue;
+			decimal fractionalPart=FloatingValue;
 			
 			int newValue;
-			if (fixedPart==new decimal(0,0,0,false,1))
+			if (fractionalPart==new decimal(0,0,0,false,1))
 			{
 				newValue=this.MaxValue;
 			}
@@ -130,20 +130,20 @@ namespace RenbeTra.SmartFieldPackEditor.LatitudeLongitude
 		/// </summary>
 		protected override void CommitChanges()
 		{
-			decimal fixedPart=FloatingValue;
+			decimal fractionalPart=FloatingValue;
 			int newValue=ValueCurrentlyInEdition;
-			int MAX;
-			if (fixedPart==new decimal(0,0,0,false,1))
+			int maxDegrees;
+			if (fractionalPart==new decimal(0,0,0,false,1))
 			{
-				MAX=this.MaxValue;
+				maxDegrees=this.MaxValue;
 			}
 			else
 			{
-				MAX=this.MaxValue-1;
+				maxDegrees=this.MaxValue-1;
 			}
-			if (newValue>MAX)
+			if (newValue>maxDegrees)
 			{
-				newValue=MAX;
+				newValue=maxDegrees;
 			}
 			bool res=this.OwnerFieldPack.ComputeAndSetValueFromField(this,newValue);
 			base.CommitChanges();

@@ -49,13 +49,13 @@ namespace RenbeTra.SmartFieldPackEditor.LatitudeLongitude
                 }
             }
             //ADD PRECISION
-            if ((int)Precision > 0)
+            if (Precision > 0)
             {
                 AddField(new StaticField("."));
                 AddField(new LatLongPrecisionField(Precision));
                 // One arc-second is 1/3600 degree, about 0.000278; each decimal digit on the last
                 // field divides that by ten, so precision 2 gives about 0.00000278 degree.
-                Resolution = 0.0002777777777777777777777778m / (decimal)Math.Pow(10, (double)Precision);
+                Resolution = 0.0002777777777777777777777778m / (decimal)Math.Pow(10, Precision);
             }
             else
             {
