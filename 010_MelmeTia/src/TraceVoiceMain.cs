@@ -424,7 +424,7 @@ namespace MelmeTia
                 cacheFile.Delete();
             }
 
-            if (File.Exists(SettingsManager.AppSettingsPath) && new SettingsManager(SettingsManager.AppSettingsPath).GetSetting("LEGACY_SETTINGS_IMPORTED", 0) == 1)
+            if (File.Exists(SettingsManager.AppSettingsPath) && new SettingsManager(SettingsManager.AppSettingsPath).GetSetting(SettingsManager.LEGACY_SETTINGS_IMPORTED, 0) == 1)
             {
                 try
                 {
@@ -709,7 +709,7 @@ namespace MelmeTia
             {
                 Utility.AddToDiagnosticsLog("Inside autoRecordDevicePollTimer_Tick method DEVICE WAS UNPLUGGED WHILE IN AUTO RECORD MODE");
                 isShowingDeviceAlertValue = true;
-                MessageBox.Show("We have detected and logged that your recording device has been unplugged. Please plug the device back into the USB port first then click 'OK'.", Utility.APPLICATION_NAME);
+                MessageBox.Show(Utility.DEVICE_REMINDER_TEXT, Utility.APPLICATION_NAME);
                 isShowingDeviceAlertValue = false;
                 deviceReconnected(this, new EventArgs());
             }
@@ -1156,7 +1156,7 @@ namespace MelmeTia
                 if (recordingInfoControlsCollection.Count == 0)
                 {
                     Label noRecordingsLabel = new Label();
-                    noRecordingsLabel.Text = "No Recordings";
+                    noRecordingsLabel.Text = Utility.NO_RECORDINGS;
                     stackPanelRecordings.Controls.Add(noRecordingsLabel);
                 }
                 else
@@ -1440,14 +1440,14 @@ namespace MelmeTia
                 DateTime dateOfBirth = DateTime.Parse(patientSearchItem.DateOfBirth);
                 ((SmartDateTimePicker)indexingPanel.Controls.Find("dateOfBirth", true)[0]).Value = dateOfBirth;
             }
-            ((FieldPackEditor)(SmartDateTimePicker)indexingPanel.Controls.Find("dateOfBirth", true)[0]).Enabled = false;
+            indexingPanel.Controls.Find("dateOfBirth", true)[0].Enabled = false;
 
             if (!string.IsNullOrEmpty(patientSearchItem.AdmitDate))
             {
                 DateTime admitDate = DateTime.Parse(patientSearchItem.AdmitDate);
                 ((SmartDateTimePicker)indexingPanel.Controls.Find("admitDate", true)[0]).Value = admitDate;
             }
-            ((FieldPackEditor)(SmartDateTimePicker)indexingPanel.Controls.Find("admitDate", true)[0]).Enabled = false;
+            indexingPanel.Controls.Find("admitDate", true)[0].Enabled = false;
 
             indexingPanel.Controls.Find("insuranceIDTextBox", true)[0].Text = patientSearchItem.InsurancePolicyNumber;
             indexingPanel.Controls.Find("insuranceIDTextBox", true)[0].Enabled = false;
@@ -1482,7 +1482,7 @@ namespace MelmeTia
                 RecordingData recordingData = BuildRecordingDataObject(recordingArgs);
                 if (!Utility.CheckRecordingDataIsValid(recordingData) && !recordingControl.AutoRecordEnabled)
                 {
-                    MessageBox.Show("Required fields missing or invalid data entered.");
+                    MessageBox.Show(Utility.REQUIRED_FIELDS_MISSING);
                     return;
                 }
 

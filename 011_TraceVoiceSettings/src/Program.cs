@@ -12,8 +12,8 @@ namespace TraceVoiceSettings
         [STAThread]
         static void Main( )
         {
-            System.Diagnostics.EventLog l = new System.Diagnostics.EventLog();
-            l.Source = "PCCall";
+            System.Diagnostics.EventLog eventLog = new System.Diagnostics.EventLog();
+            eventLog.Source = "PCCall";
             // Any exception escaping the settings window is written to the event log under the
             // source set above and then shown to the user.
             try
@@ -24,7 +24,7 @@ namespace TraceVoiceSettings
             }
             catch (Exception ex)
             {
-                l.WriteEntry("Trace Voice Settings Error:" + ex.Message);
+                eventLog.WriteEntry("Trace Voice Settings Error:" + ex.Message);
                 MessageBox.Show(ex.Message);
             }
         }

@@ -291,8 +291,8 @@ namespace MelmeTia.Controls
         }
 
         /// <summary>
-        /// Requires CurrentRecordingData and both of its field lists to be set. A null here throws,
-        /// because this method catches nothing.
+        /// Requires FormCustomFields and FormStandardFields to be set; CurrentRecordingData may be
+        /// null. A null list throws, because this method catches nothing.
         /// </summary>
         public void ResetFields()
         {
@@ -389,13 +389,13 @@ namespace MelmeTia.Controls
 
                 // A non-empty HL7 visit ID disables every standard field (name, account, MRN, DOB,
                 // insurance ID, payer, admit date). Custom fields and the comment stay editable.
-                var allowRedactEdit = true;
+                var allowStandardFieldEdit = true;
                 
                 if (CurrentRecordingData != null)
                 {
                     if (!string.IsNullOrEmpty(CurrentRecordingData.HL7VisitID))
                     {
-                        allowRedactEdit = false;
+                        allowStandardFieldEdit = false;
                     }
 
                     visitIDtextBox.Text = CurrentRecordingData.VisitID;
@@ -417,7 +417,7 @@ namespace MelmeTia.Controls
                 // The handler is attached after BuildRadTextBox has set the saved text, so filling
                 // the form does not raise NameChanged. Only later edits do.
                 patientLastNameTextBox.TextChanged += BuildRadTextBox_TextChanged;
-                patientLastNameTextBox.Enabled = allowRedactEdit;
+                patientLastNameTextBox.Enabled = allowStandardFieldEdit;
 
                 var lastNameLabel = BuildStandardLabel("Last Name");
                 var lastNameTable = GetTable();
@@ -433,7 +433,7 @@ namespace MelmeTia.Controls
                 var firstNameLabel = BuildStandardLabel("First Name");
                 var patientFirstNameTextBox = BuildRadTextBox("patientFirstNameTextBox", GetStandardFieldSavedValue(StandardFieldEnum.PatientFirstName), DEFAULT_WIDTH);
                 patientFirstNameTextBox.TextChanged += BuildRadTextBox_TextChanged;
-                patientFirstNameTextBox.Enabled = allowRedactEdit;
+                patientFirstNameTextBox.Enabled = allowStandardFieldEdit;
 
                 var firstNameTable = GetTable();
 
@@ -449,7 +449,7 @@ namespace MelmeTia.Controls
                 var accountNumberLabel = BuildStandardLabel("Account #");
                 var accountNumberTextBox = BuildRadTextBox("accountNumberTextBox", GetStandardFieldSavedValue(StandardFieldEnum.AccountNumber), DEFAULT_WIDTH);
                 accountNumberTextBox.TextChanged += BuildRadTextBox_TextChanged;
-                accountNumberTextBox.Enabled = allowRedactEdit;
+                accountNumberTextBox.Enabled = allowStandardFieldEdit;
 
                 var accountNumberTable = GetTable();
 
@@ -464,7 +464,7 @@ namespace MelmeTia.Controls
                 
                 var mrnLabel = BuildStandardLabel("MRN");
                 var mrnTextBox = BuildRadTextBox("medicalRecordNumberTextBox", GetStandardFieldSavedValue(StandardFieldEnum.MedicalRecordNumber), DEFAULT_WIDTH);
-                mrnTextBox.Enabled = allowRedactEdit;
+                mrnTextBox.Enabled = allowStandardFieldEdit;
 
                 var mrnTable = GetTable();
 
@@ -499,7 +499,7 @@ namespace MelmeTia.Controls
                     }
                 }
 
-                dobDateTimePicker.Enabled = allowRedactEdit;
+                dobDateTimePicker.Enabled = allowStandardFieldEdit;
 
                 var dobTable = GetTable();
                 dobTable.Name = "dobTable";
@@ -519,7 +519,7 @@ namespace MelmeTia.Controls
 
                 var insuranceIDLabel = BuildStandardLabel("Insurance ID");
                 var insuranceIDTextBox = BuildRadTextBox("insuranceIDTextBox", GetStandardFieldSavedValue(StandardFieldEnum.PatientInsuranceID), DEFAULT_WIDTH);
-                insuranceIDTextBox.Enabled = allowRedactEdit;
+                insuranceIDTextBox.Enabled = allowStandardFieldEdit;
 
                 var insuranceIDTable = GetTable();
                 insuranceIDTable.Name = "insuranceIDTable";
@@ -616,7 +616,7 @@ namespace MelmeTia.Controls
                 // Saved text that is not among the items still shows, because the DropDown style
                 // allows free text.
                 payerComboBox.Text = GetStandardFieldSavedValue(StandardFieldEnum.Payer);
-                payerComboBox.Enabled = allowRedactEdit;
+                payerComboBox.Enabled = allowStandardFieldEdit;
                 payerComboBox.AutoCompleteMode = AutoCompleteMode.Suggest;
                 payerComboBox.AutoCompleteSource = AutoCompleteSource.ListItems;
                 payerComboBox.KeyPress += payerComboBox_KeyPress;
@@ -652,7 +652,7 @@ namespace MelmeTia.Controls
                     }
                 }
 
-                admitDateTimePicker.Enabled = allowRedactEdit;
+                admitDateTimePicker.Enabled = allowStandardFieldEdit;
 
                 var admitDateTable = GetTable();
 

@@ -546,13 +546,13 @@ namespace MelmeTia.Controls {
             // stacking up.
             if (!AutoRecordEnabled && isRecordingSilenceValue) {
                 
-                var tslong = DateTime.Now.Subtract(beginReminderDateValue);
+                var timeSinceReminderReset = DateTime.Now.Subtract(beginReminderDateValue);
                 // With the default of 60, the warning comes once 61 s of silence have passed, up
                 // to 6 s later because of the timer interval.
-                if (tslong.TotalSeconds >= RecordingReminderSeconds + 1) {
+                if (timeSinceReminderReset.TotalSeconds >= RecordingReminderSeconds + 1) {
                     if (!isShowingReminderValue) {
                         isShowingReminderValue = true;
-                        MessageBox.Show(@"You are currently recording but no audio has been detected for some time.", Utility.APPLICATION_NAME);
+                        MessageBox.Show(Utility.RECORDING_REMINDER_TEXT, Utility.APPLICATION_NAME);
                         ResetReminder();
                         isShowingReminderValue = false;
                     }
