@@ -1279,8 +1279,8 @@ Module basMain
 
                 ' The saved dialog size is applied only when both dimensions are positive, so an
                 ' unset size keeps the form default.
-                If (gobjCurrentUser.CaptureDialogWidth > 0) And (gobjCurrentUser.CaptureDialogHeigth > 0) Then
-                    createDialog.Height = gobjCurrentUser.CaptureDialogHeigth
+                If (gobjCurrentUser.CaptureDialogWidth > 0) And (gobjCurrentUser.CaptureDialogHeight > 0) Then
+                    createDialog.Height = gobjCurrentUser.CaptureDialogHeight
                     createDialog.Width = gobjCurrentUser.CaptureDialogWidth
                 End If
 
@@ -1608,8 +1608,8 @@ Module basMain
 
     Sub PollTNBlocks()
 
-        Dim cUser As cUser
-        Dim cUserList() As String
+        Dim objUser As cUser
+        Dim strUserFiles() As String
         Dim mIndex As Integer = 0
 
 
@@ -1635,22 +1635,22 @@ Module basMain
             End If
 
             Try
-                cUserList = System.IO.Directory.GetFiles(gobjSettings.UsersDirectory, "*.xml")
+                strUserFiles = System.IO.Directory.GetFiles(gobjSettings.UsersDirectory, "*.xml")
             Catch ex As Exception
                 gobjLog.WriteEntry(ex, Nothing)
                 gflgPollingTN = False
                 Exit Sub
             End Try
 
-            If cUserList.Length = 0 Then
+            If strUserFiles.Length = 0 Then
                 gflgPollingTN = False
                 Exit Sub
             End If
 
-            For mIndex = 0 To cUserList.Length - 1
-                cUser = New cUserCommunal
-                cUser.LoadFile(cUserList(mIndex))
-                GetTNBlocks(cUser)
+            For mIndex = 0 To strUserFiles.Length - 1
+                objUser = New cUserCommunal
+                objUser.LoadFile(strUserFiles(mIndex))
+                GetTNBlocks(objUser)
             Next
 
             gflgPollingTN = False
@@ -1703,8 +1703,8 @@ Module basMain
 
 	Sub PollUserData()
 
-        Dim cUser As cUser
-		Dim cUserList() As String
+        Dim objUser As cUser
+		Dim strUserFiles() As String
 		Dim mIndex As Integer = 0
 
 		' Skips when a poll is already running or when the interval for the current mode has not
@@ -1730,7 +1730,7 @@ Module basMain
         ' If the users folder cannot be listed, the poll date is not advanced, so the next call
         ' tries again.
         Try
-            cUserList = System.IO.Directory.GetFiles(gobjSettings.UsersDirectory, "*.xml")
+            strUserFiles = System.IO.Directory.GetFiles(gobjSettings.UsersDirectory, "*.xml")
         Catch ex As Exception
             gobjLog.WriteEntry(ex, Nothing)
             gflgPollingUser = False
@@ -1738,15 +1738,15 @@ Module basMain
         End Try
 
 
-		If cUserList.Length = 0 Then
+		If strUserFiles.Length = 0 Then
 			gflgPollingUser = False
 			Exit Sub
 		End If
 
-		For mIndex = 0 To cUserList.Length - 1
-			cUser = New cUserCommunal
-			cUser.LoadFile(cUserList(mIndex))
-			GetUserData(cUser)
+		For mIndex = 0 To strUserFiles.Length - 1
+			objUser = New cUserCommunal
+			objUser.LoadFile(strUserFiles(mIndex))
+			GetUserData(objUser)
         Next
 
         ' The poll date is advanced only after every user file has been processed.
@@ -1757,8 +1757,8 @@ Module basMain
 	
 	Sub PollUserDataOverride()
 
-		Dim cUser As cUser
-		Dim cUserList() As String
+		Dim objUser As cUser
+		Dim strUserFiles() As String
 		Dim mIndex As Integer = 0
 
 
@@ -1784,7 +1784,7 @@ Module basMain
 		End If
 
 		Try
-			cUserList = System.IO.Directory.GetFiles(gobjSettings.UsersDirectory, "*.xml")
+			strUserFiles = System.IO.Directory.GetFiles(gobjSettings.UsersDirectory, "*.xml")
 		Catch ex As Exception
 			gobjLog.WriteEntry(ex, Nothing)
 			gflgPollingUser = False
@@ -1792,16 +1792,16 @@ Module basMain
 			Exit Sub
 		End Try
 
-		If cUserList.Length = 0 Then
+		If strUserFiles.Length = 0 Then
 			gflgPollingUser = False
 			gflgUpdatingProfile = False
 			Exit Sub
 		End If
 
-		For mIndex = 0 To cUserList.Length - 1
-			cUser = New cUserCommunal
-			cUser.LoadFile(cUserList(mIndex))
-			GetUserData(cUser)
+		For mIndex = 0 To strUserFiles.Length - 1
+			objUser = New cUserCommunal
+			objUser.LoadFile(strUserFiles(mIndex))
+			GetUserData(objUser)
 		Next
 
 		gflgPollingUser = False

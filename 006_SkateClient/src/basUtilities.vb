@@ -559,7 +559,7 @@ Module basUtilities
 
 		Dim lobjProxy As WebProxy
 		Dim lobjCredential As NetworkCredential
-		Dim lobjException As LoggerFieldValues
+		Dim lobjFieldValues As LoggerFieldValues
 
 		If gobjSettings.BypassProxy Then
 			Return
@@ -594,9 +594,9 @@ Module basUtilities
 			pService.Proxy = lobjProxy
 
 		Catch ex As Exception
-			lobjException = New LoggerFieldValues
-			lobjException.Add("Proxy Server", gobjSettings.ProxyServer)
-			gobjLog.WriteEntry(ex, lobjException)
+			lobjFieldValues = New LoggerFieldValues
+			lobjFieldValues.Add("Proxy Server", gobjSettings.ProxyServer)
+			gobjLog.WriteEntry(ex, lobjFieldValues)
 		End Try
 
 	End Sub

@@ -229,7 +229,7 @@ Public MustInherit Class cUser
     Private mstrLastUsedTeam As String = ""
     Private mintLastUsedServer As Integer = 0
     Private mintDialogWidth As Integer = 0
-    Private mintDialogHeigth As Integer = 0
+    Private mintDialogHeight As Integer = 0
 
     'Member Event Objects
     Public MustOverride Function Login(Optional ByRef pData As cActivationData = Nothing) As Boolean
@@ -314,12 +314,12 @@ Public MustInherit Class cUser
         End Set
     End Property
 
-    Public Property CaptureDialogHeigth() As Integer
+    Public Property CaptureDialogHeight() As Integer
         Get
-            Return mintDialogHeigth
+            Return mintDialogHeight
         End Get
         Set(ByVal value As Integer)
-            mintDialogHeigth = value
+            mintDialogHeight = value
         End Set
     End Property
 
@@ -620,10 +620,10 @@ Public MustInherit Class cUser
     ''' </summary>
     Public Function ActivateAccount(ByRef pActData As cActivationData) As Boolean
         Dim objActData As cActivationData
-        Dim strLogiName As String
+        Dim strLoginName As String
 
         ' The Windows user name is the default login name stored in the profile.
-        strLogiName = SystemInformation.UserName
+        strLoginName = SystemInformation.UserName
 
         objActData = ActivateUser(pActData)
 
@@ -649,11 +649,11 @@ Public MustInherit Class cUser
 
             ' In communal mode several people share the machine account, so the profile is keyed
             ' by the RHAID entered during activation instead of the Windows user name.
-            If gobjSettings.CommunalMode = True Then strLogiName = pActData.RHAID
+            If gobjSettings.CommunalMode = True Then strLoginName = pActData.RHAID
             ' pSaveToFile is True, so the new profile is written to UserFilePath straight away.
             ' The result of Update is not checked, and the success message below is shown either
             ' way.
-            Update(objActData.UserData, strLogiName, pActData.Password, True)
+            Update(objActData.UserData, strLoginName, pActData.Password, True)
 
             ' Home mode is saved to the global settings only on the success path. A failed or
             ' cancelled activation leaves the setting as it was.
@@ -922,7 +922,7 @@ Public MustInherit Class cUser
 
             ' The height and width are found by name on load, so their position among the user
             ' elements does not matter.
-            xw.WriteElementString(ELEMENT_CAPTUREDIALOGHEIGHT, CaptureDialogHeigth.ToString)
+            xw.WriteElementString(ELEMENT_CAPTUREDIALOGHEIGHT, CaptureDialogHeight.ToString)
             xw.WriteElementString(ELEMENT_CAPTUREDIALOGWIDTH, CaptureDialogWidth.ToString)
 
             'Save each Server.
@@ -1497,7 +1497,7 @@ Public MustInherit Class cUser
             strValue = Utilities.GetElementValue(pDoc, PATH_CAPTUREDIALOGHEIGHT)
             intDialogHeight = Utilities.StringToInt(strValue)
             If intDialogHeight > 0 Then
-                mintDialogHeigth = intDialogHeight
+                mintDialogHeight = intDialogHeight
             End If
             strValue = Utilities.GetElementValue(pDoc, PATH_CAPTUREDIALOGWIDTH)
             intDialogWidth = Utilities.StringToInt(strValue)

@@ -256,8 +256,8 @@ Partial Public Class frmDialog
         If gobjCurrentUser.LoggedIn Then
             ' Both saved dimensions must be positive. A zero means no size has been recorded yet,
             ' and the designer size is kept.
-            If gobjCurrentUser.CaptureDialogHeigth > 0 And gobjCurrentUser.CaptureDialogWidth > 0 Then
-                Me.Height = gobjCurrentUser.CaptureDialogHeigth
+            If gobjCurrentUser.CaptureDialogHeight > 0 And gobjCurrentUser.CaptureDialogWidth > 0 Then
+                Me.Height = gobjCurrentUser.CaptureDialogHeight
                 Me.Width = gobjCurrentUser.CaptureDialogWidth
             End If
         End If
@@ -958,7 +958,7 @@ Partial Public Class frmDialog
 
         Try
             gobjCurrentUser.CaptureDialogWidth = Me.Width
-            gobjCurrentUser.CaptureDialogHeigth = Me.Height
+            gobjCurrentUser.CaptureDialogHeight = Me.Height
             gobjCurrentUser.Save() ' good choice here if we have second thoughts about saving immediately
         Catch ex As Exception
             gobjLog.WriteEntry(ex)
