@@ -322,11 +322,11 @@ Public Class Patients_RP5
             Dim lobjPatient As Patient_RP5
             Do While lobjReader.Read()
                 lobjPatient = Add()
-                ' Concatenating "" turns a DBNull column into an empty string before CStr.
-                lobjPatient.LastName = CStr(lobjReader("PatLastName") & "")
-                lobjPatient.FirstName = CStr(lobjReader("PatFirstName") & "")
-                lobjPatient.AccountNumber = CStr(lobjReader("PatAcctNo") & "")
-                lobjPatient.MRN = CStr(lobjReader("PatMRNo") & "")
+                ' Concatenating "" turns a DBNull column into an empty string.
+                lobjPatient.LastName = lobjReader("PatLastName") & ""
+                lobjPatient.FirstName = lobjReader("PatFirstName") & ""
+                lobjPatient.AccountNumber = lobjReader("PatAcctNo") & ""
+                lobjPatient.MRN = lobjReader("PatMRNo") & ""
                 ' A NULL date leaves the field at the Date default, which GetXMLOutput then
                 ' writes as an empty element.
                 If lobjReader("PatDOB") IsNot DBNull.Value Then

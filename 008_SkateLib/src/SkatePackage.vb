@@ -1162,9 +1162,7 @@ Public Class SkatePackage
     ''' empty buffer returns an empty array.
     ''' </summary>
     Public Function ExtractImageBytes() As Byte()
-        Dim binaryData() As Byte
-        binaryData = System.Convert.FromBase64String(mstrImageFileBuffer)
-        Return binaryData
+        Return System.Convert.FromBase64String(mstrImageFileBuffer)
     End Function
 
 #Region " Private Procedures "
@@ -1366,7 +1364,7 @@ Public Class SkatePackage
             ' order BuildTransportFile writes them. CustomFields is found by name further down.
             For Each xNode In xNodes
                 intPatCount = intPatCount + 1
-                'Check to see if we need to instantiate a recip
+                'Check to see if we need to instantiate a patient
                 If PatientList.Count < intPatCount Then
                     pat = PatientList.Add()
                 Else
@@ -1463,7 +1461,7 @@ Public Class SkatePackage
         End Try
     End Function
 
-    'generates a guid file name
+    'generates a time-stamped file name
     Private Function GenerateFileName() As String
         ' Initialize
         Dim dtNow As DateTime
@@ -1514,7 +1512,7 @@ Public Class SkatePackage
 
         '* * * * * * Setup file name based on ordinal position of doc  * * * * * * * * * * * * * * * * *
         If ((pDocOrdPos = 0) Or (mCaptureType = skCaptureTypes.NETPrint)) Then
-            ' Based on recip ordinal position
+            ' Based on doc ordinal position
             strPackageFilePath = PackageFilePath
             ' Document 0, and every document of a NETPrint package, uses the base package path and
             ' name unchanged.

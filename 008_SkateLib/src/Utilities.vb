@@ -18,13 +18,11 @@ Public Class Utilities
         Return lstrRV
     End Function
     Public Shared Function ImageToByteArray(ByRef pImage As Image) As Byte()
-        Dim lbRV As System.Array
         Dim ms As New System.IO.MemoryStream
 
         ' Always JPEG, whatever the source format, so transparency is lost and quality may drop.
         pImage.Save(ms, Imaging.ImageFormat.Jpeg)
-        lbRV = ms.ToArray()
-        Return lbRV
+        Return ms.ToArray()
     End Function
     Public Shared Function ByteArrayToImage(ByRef pByteArray() As Byte) As System.Drawing.Image
         Dim lImage As System.Drawing.Image
@@ -173,9 +171,7 @@ Public Class Utilities
         Return "'" & rv & "'"
     End Function
     Public Shared Function EscapeQuotes(ByVal pStr As String) As String
-        Dim rv As String
-        rv = Replace(pStr, "'", "''")
-        Return rv
+        Return Replace(pStr, "'", "''")
     End Function
     Public Shared Function FormatVCTime(ByVal pDate As Date) As String
         ' Comparing a Date to Nothing tests for the default date. Both checks return an unquoted
