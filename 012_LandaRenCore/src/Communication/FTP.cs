@@ -91,7 +91,7 @@ namespace LandaRen.Core.Communication
 		}
 
 		/// <summary>
-		/// Gets a list of files based on the server path string passed in
+		/// Gets the list of files in the Test folder of the FTP root
 		/// </summary>
 		/// <returns>A List of Strings that are the path related files</returns>
 		public List<string> GetFileList()

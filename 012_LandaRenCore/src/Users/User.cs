@@ -60,10 +60,9 @@ namespace LandaRen.Core.Users
 
         
         /// <summary>
-        /// Check to see if <see cref="username"/> and <see cref="password"/> correspond to a user that may use Active Directory to login. Then set 
-        /// <see cref="userID"/> with the trace userID.
+        /// Check to see if <paramref name="userID"/> and <paramref name="password"/> correspond to a user that may use Active Directory to login.
         /// </summary>
-        /// <returns>True if the <see cref="username"/> and <see cref="password"/> correspond to a an AD login, and set the trace UserID.</returns>
+        /// <returns>The trace UserID of that AD login, or an empty string when the login is not valid.</returns>
         public static string UserIDFromADLogin(string connectionString, string userID, string password, string domainName)
         {
             if (IsValidActiveDirectoryLogin(userID, password, domainName))

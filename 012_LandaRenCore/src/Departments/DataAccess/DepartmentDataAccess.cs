@@ -139,8 +139,7 @@ END");
 			db.AddInParameter(cmd, "DepartmentName", DbType.String, departmentName);
 			db.AddOutParameter(cmd, "IsSuccess", DbType.Boolean, 1);
 			db.ExecuteNonQuery(cmd);
-			bool IsSuccess = (bool)db.GetParameterValue(cmd, "IsSuccess");
-			return IsSuccess;
+			return (bool)db.GetParameterValue(cmd, "IsSuccess");
 		}
 		#endregion
 		#region Update

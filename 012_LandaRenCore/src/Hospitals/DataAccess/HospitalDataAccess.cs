@@ -173,7 +173,7 @@ END
                         return false;
                     }
 
-                    // The old ID is now carried over to TeamMaster, DepartmentMaster and
+                    // The new ID replaces the old one in TeamMaster, DepartmentMaster and
                     // FlagMaster, and LastUpdate is stamped on each.
                     DbCommand dbCommandTeams = db.GetSqlStringCommand(@"
 UPDATE TeamMaster
