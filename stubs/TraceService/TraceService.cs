@@ -225,16 +225,17 @@ namespace TraceServiceStub
             XElement user = FindKnownUser(Encryption.DecryptString(userID));
             var response = new NotificationResponse();
             XElement notifications = Load("notifications.xml");
+            NotificationItem UserItem(XElement member) => new NotificationItem(Attr(member, "id"), Attr(member, "name"), "", Attr(user, "homeTeam"), "");
             foreach (XElement group in notifications.Elements("group"))
             {
                 var item = new NotificationItem("", Attr(group, "name"), Attr(group, "id"), Attr(user, "homeTeam"), "");
                 foreach (XElement member in group.Elements("user"))
-                    item.GroupUsers.Add(new NotificationItem(Attr(member, "id"), Attr(member, "name"), "", Attr(user, "homeTeam"), ""));
+                    item.GroupUsers.Add(UserItem(member));
                 response.NotificationsList.Add(item);
             }
             // Users who can be notified on their own follow the groups.
             foreach (XElement member in notifications.Elements("user"))
-                response.NotificationsList.Add(new NotificationItem(Attr(member, "id"), Attr(member, "name"), "", Attr(user, "homeTeam"), ""));
+                response.NotificationsList.Add(UserItem(member));
             return Encryption.EncryptBytes(Encryption.SerializeObject(response));
         }
 

@@ -194,6 +194,27 @@ namespace LandaRen.Core.Data
             reader = command.ExecuteXmlReader();
         }
 		/// <summary>
+		/// Only the commands that were supplied join the transaction. The adapter has no command
+		/// for any change type left null.
+		/// </summary>
+		private static void JoinTransaction(SqlDataAdapter adapter, SqlTransaction transaction)
+		{
+			if (adapter.InsertCommand != null)
+			{
+				adapter.InsertCommand.Transaction = transaction;
+			}
+
+			if (adapter.UpdateCommand != null)
+			{
+				adapter.UpdateCommand.Transaction = transaction;
+			}
+
+			if (adapter.DeleteCommand != null)
+			{
+				adapter.DeleteCommand.Transaction = transaction;
+			}
+		}
+		/// <summary>
 		/// Saves a DataSet using the insert, update and delete commands within a transaction. Returns whether or not the save was successful.
 		/// </summary>
 		public virtual bool Save(string tableName, DataSet dataset, SqlCommand insertCommand, SqlCommand updateCommand, SqlCommand deleteCommand)
@@ -215,23 +236,8 @@ namespace LandaRen.Core.Data
 			adapter.UpdateCommand = updateCommand;
 			adapter.DeleteCommand = deleteCommand;
 
-			// Only the commands that were supplied join the transaction. The adapter has no
-			// command for any change type left null.
-			if (adapter.InsertCommand != null)
-			{
-				adapter.InsertCommand.Transaction = transaction;
-			}
+			JoinTransaction(adapter, transaction);
 
-			if (adapter.UpdateCommand != null)
-			{
-				adapter.UpdateCommand.Transaction = transaction;
-			}
-
-			if (adapter.DeleteCommand != null)
-			{
-				adapter.DeleteCommand.Transaction = transaction;
-			}
-			
 			try
 			{
 				adapter.Update(dataset.Tables[tableName]);
@@ -246,18 +252,7 @@ namespace LandaRen.Core.Data
 					{
 						Thread.Sleep(100);
 						transaction = BuildTransaction();
-						if (adapter.InsertCommand != null)
-						{
-							adapter.InsertCommand.Transaction = transaction;
-						}
-						if (adapter.UpdateCommand != null)
-						{
-							adapter.UpdateCommand.Transaction = transaction;
-						}
-						if (adapter.DeleteCommand != null)
-						{
-							adapter.DeleteCommand.Transaction = transaction;
-						}
+						JoinTransaction(adapter, transaction);
 						adapter.Update(dataset.Tables[tableName]);
 					}
 					catch(Exception) // rollback
