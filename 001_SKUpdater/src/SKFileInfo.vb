@@ -101,7 +101,7 @@ Public Class SKFileInfo
     Public Sub ExtractImageFile(ByVal pTargetPath As String)
         Dim mb64Text As String
         Dim mbytData() As Byte
-        Dim mfs As System.IO.FileStream
+        Dim mfs As System.IO.FileStream = Nothing
 
         mb64Text = mstrFileBuffer
         ' An empty buffer writes nothing, so no file is created at the target path.
@@ -116,6 +116,8 @@ Public Class SKFileInfo
             ' Bad base64 or an IO failure is only logged, so the caller cannot tell that
             ' extraction failed.
             gobjLog.WriteEntry(ex, Nothing)
+        Finally
+            If mfs IsNot Nothing Then mfs.Close()
         End Try
 
     End Sub
