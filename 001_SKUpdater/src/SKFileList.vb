@@ -184,7 +184,7 @@ Public Class SKFileList
         mobjMemStream.Seek(0, IO.SeekOrigin.Begin)
 
         mobjMemStream.Read(b, 0, mobjMemStream.Length)
-        GetXMLOutput = Text.Encoding.ASCII.GetString(b, 0, b.Length)
+        GetXMLOutput = Text.Encoding.UTF8.GetString(b, 0, b.Length)
 
         ' The writer is closed only after the bytes have been copied out of the stream.
         mobjWriter.Close()
