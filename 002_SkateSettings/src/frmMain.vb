@@ -101,7 +101,12 @@ Public Class frmMain
             chkCommunal.Checked = mobjSettings.CommunalMode
             txtTimeout.Text = mobjSettings.CommunalTimeout.ToString()
         Catch ex As Exception
-            ' Throw away ex, response is default.
+            ' Without loaded settings, Apply and Delete have nothing to work on, so they are disabled.
+            If mobjSettings Is Nothing Then
+                cmdOK.Enabled = False
+                cmdDeleteProfiles.Enabled = False
+            End If
+            MessageBox.Show("The GaltaTec Settings could not be loaded. " & ex.Message, "GaltaTec Settings", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
