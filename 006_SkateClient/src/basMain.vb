@@ -21,6 +21,7 @@ Module basMain
 	Public gflgPollingTN As Boolean = False
 	Public gflgPollingPackages As Boolean = False
 	Public gflgPollingUser As Boolean = False
+	Private ReadOnly mTNPollLock As New Object
 
     ''' <summary>
     ''' A date far in the past makes the first CheckUserPollDate call report a poll as due.
@@ -394,10 +395,10 @@ Module basMain
 
 			oldSettings = Nothing
 
-			' This delete runs whatever the moves returned, so anything left under the legacy root
-			' is removed with it. A failure here is only logged and does not change the return
+			' This delete runs only when every move succeeded, so a failed move leaves the legacy
+			' root in place. A failure here is only logged and does not change the return
 			' value.
-			System.IO.Directory.Delete("c:\skate", True)
+			If flgMove Then System.IO.Directory.Delete("c:\skate", True)
 
 		Catch ex As Exception
 
@@ -612,9 +613,9 @@ Module basMain
 
 		Try
 
-			logFiles = System.IO.Directory.GetFiles("c:\skate\log\")
+			logFiles = System.IO.Directory.GetFiles(gobjSettings.LogDir)
 
-			' Cleanup runs only once the legacy log folder holds 21 or more files. A missing
+			' Cleanup runs only once the log folder holds 21 or more files. A missing
 			' folder exits silently.
 			If logFiles.Length < 21 Then Exit Sub
 
@@ -1147,7 +1148,7 @@ Module basMain
 			If gflgLoggingOn Then
 				lvnFields = New SkateLib.LoggerFieldValues
 				lvnFields.Add("URL", pURL)
-				gobjLog.WriteEntry(ex, Nothing)
+				gobjLog.WriteEntry(ex, lvnFields)
 			End If
 
 
@@ -1432,8 +1433,8 @@ Module basMain
 
 			If gflgLoggingOn Then
 				lvnFields = New SkateLib.LoggerFieldValues
-				lvnFields.Add("Package File", currPack.PackageFilePath)
-				lvnFields.Add("TrackNo", currPack.TrackNo.ToString)
+				lvnFields.Add("Package File", If(currPack IsNot Nothing, currPack.PackageFilePath, pPackageFilePath))
+				If currPack IsNot Nothing Then lvnFields.Add("TrackNo", currPack.TrackNo.ToString)
 				gobjLog.WriteEntry(ex, lvnFields)
 			End If
 
@@ -1463,8 +1464,8 @@ Module basMain
 			If gflgLoggingOn Then
 				lvnFields = New SkateLib.LoggerFieldValues
 				lvnFields.Add("URL", gobjCurrentUser.WSURL)
-				lvnFields.Add("Package File", currPack.PackageFilePath)
-				lvnFields.Add("TrackNo", currPack.TrackNo.ToString)
+				lvnFields.Add("Package File", If(currPack IsNot Nothing, currPack.PackageFilePath, pPackageFilePath))
+				If currPack IsNot Nothing Then lvnFields.Add("TrackNo", currPack.TrackNo.ToString)
 				gobjLog.WriteEntry(ex, lvnFields)
 			End If
 
@@ -1490,13 +1491,13 @@ Module basMain
 		Else
 
             lvnFields = New SkateLib.LoggerFieldValues
-            lvnFields.Add("TrackNo", currPack.TrackNo.ToString)
+            If currPack IsNot Nothing Then lvnFields.Add("TrackNo", currPack.TrackNo.ToString)
             gobjLog.WriteEntry(SkateLib.Logger.fcLogEntryTypes.INFORMATION, "Package upload failed.", 0, Nothing)
 
 			'---------------------------------------------------
 			' Move the failed package file to the Failover folder
 			'---------------------------------------------------
-			failoverPath = gobjSettings.FailureDir & currPack.PackageFileName
+			failoverPath = gobjSettings.FailureDir & If(currPack IsNot Nothing, currPack.PackageFileName, IO.Path.GetFileName(pPackageFilePath))
 
 			Try
                 ' The upload decrypted the file in place; it is encrypted again for the retry,
@@ -1513,9 +1514,9 @@ Module basMain
 				' silent and the file stays in the failover folder for the next retry.
 				If gflgLoggingOn Then
 					lvnFields = New SkateLib.LoggerFieldValues
-					lvnFields.Add("Package File", currPack.PackageFilePath)
+					lvnFields.Add("Package File", If(currPack IsNot Nothing, currPack.PackageFilePath, pPackageFilePath))
 					lvnFields.Add("Failure Path", failoverPath)
-					lvnFields.Add("TrackNo", currPack.TrackNo.ToString)
+					If currPack IsNot Nothing Then lvnFields.Add("TrackNo", currPack.TrackNo.ToString)
 					gobjLog.WriteEntry(ex, lvnFields)
 				End If
 
@@ -1617,9 +1618,11 @@ Module basMain
 
             ' This flag keeps polls from overlapping. Every exit path must clear it, or no TrackNo
             ' poll runs again until restart.
-            If gflgPollingTN Then Exit Sub
+            SyncLock mTNPollLock
+                If gflgPollingTN Then Exit Sub
 
-            gflgPollingTN = True
+                gflgPollingTN = True
+            End SyncLock
 
             '--------------------------------------------------------------------
             ' If this is not a communal client then verify if the current user 
