@@ -611,7 +611,8 @@ Private mstrDefScannerID As String = ""
             mintLogSizeLimit = basUtilities.StringToInt(strValue)
             ' Values below 50 become 100. For example, 40 becomes 100, while 75 is kept.
             If mintLogSizeLimit < 50 Then mintLogSizeLimit = 100
-            mstrAppGUID = "00000000-0000-0000-0000-000000000000"
+            mstrAppGUID = GetEntry(mstrAppGUIDKey)
+            If mstrAppGUID.Length = 0 Then mstrAppGUID = "00000000-0000-0000-0000-000000000000"
             mstrDefaultWSURL = GetEntry(mstrDefaultWSURLKey)
             mstrProxyServer = GetEntry(mstrProxyServerKey)
             mstrProxyUserName = GetEntry(mstrProxyUserNameKey)
@@ -699,9 +700,9 @@ Private mstrDefScannerID As String = ""
             ' Only zero is replaced with 75. Any other value is kept as read.
             If (mintFailoverScanResolution = 0) Then mintFailoverScanResolution = 75
             strValue = GetEntry(mstrUploadFileSizeLimitKey)
-            ' CInt is used here rather than StringToInt, so a value that CInt cannot convert
-            ' throws and ends Read with ERR_READFAILED.
-            mintUploadFileSizeLimit = CInt(strValue)
+            ' StringToInt is used here, as for the other numbers, so a missing attribute does not
+            ' end Read.
+            mintUploadFileSizeLimit = SkateLib.Utilities.StringToInt(strValue)
             ' Zero or below becomes 7 * 512, which is 3584.
             If mintUploadFileSizeLimit <= 0 Then mintUploadFileSizeLimit = 7 * 512
             strValue = GetEntry(mstrAppendAutoOnKey)
@@ -751,7 +752,7 @@ Private mstrDefScannerID As String = ""
         mflgCommunalMode = False
         mintCommunalTimeout = 10
         mintScanResolution = 200
-        mintBWScanResolution = 200
+        mintBWScanResolution = 300
         mintScanBitDepth = 8
         mintDefPrintResolution = 200
         mintCustomPrintResolution = 800

@@ -1,3 +1,5 @@
+Imports System.Text.RegularExpressions
+
 ''' <summary>
 ''' Drives 002's window on the capture client's own config file (/usr/share/skate/skate.net.config under
 ''' Mono; run under Xvfb). The file and the stored profiles are put back after each test.
@@ -112,6 +114,23 @@ Public Class FrmMainTests
         End Using
         Assert.Contains("CommunalTimeout=""0""", File.ReadAllText(mstrConfig))
         Assert.Equal(10, New SkateClient.cSettings("skate.net.config", False).CommunalTimeout)
+    End Sub
+
+    <Fact>
+    Public Sub AnOlderConfigKeepsItsCommunalModeAndApplicationIdThroughApply()
+        ' A config written before the upload size limit existed, holding the id the client was installed with.
+        Const APP_GUID As String = "6f9619ff-8b86-d011-b42d-00cf4fc964ff"
+        Dim config As String = Regex.Replace(Text.Encoding.UTF8.GetString(mbytConfig), " UploadFileSizeLimit=""\d*""", "")
+        config = Regex.Replace(config, "CommunalMode=""\w*""", "CommunalMode=""True""")
+        File.WriteAllText(mstrConfig, Regex.Replace(config, "AppGUID=""[^""]*""", "AppGUID=""" & APP_GUID & """"))
+        Using form As SkateSettings.frmMain = Open()
+            Assert.True(Find(Of CheckBox)(form, "chkCommunal").Checked)
+            Find(Of Button)(form, "cmdOK").PerformClick()
+        End Using
+
+        Dim client As New SkateClient.cSettings("skate.net.config", False)
+        Assert.True(client.CommunalMode)
+        Assert.Equal(APP_GUID, client.AppGUID)
     End Sub
 
     <Fact>
