@@ -112,7 +112,7 @@ Public Class cTNBlock
             If strTN.Length > 0 Then mobjTNQ.Enqueue(strTN)
         Next intCounter
         mainMutex.ReleaseMutex()
-        ' Startup loads skip the save, since Flush calls Load, which calls AddBlock again.
+        ' Startup loads skip the save, since Flush calls AddBlock this way to refill the queues.
         If Not pStartup And Not blnError Then Flush()
     End Sub
 
@@ -122,7 +122,7 @@ Public Class cTNBlock
         Dim strBlock As String = ""
         Dim intNewCount As Integer = 0
         If File.Exists(mstrTempBlockFile) Then File.Delete(mstrTempBlockFile)
-        ' Draining both queues empties memory. Load at the end rebuilds the supply from the file
+        ' Draining both queues empties memory. The end rebuilds the supply from the list
         ' just written, with requeued numbers placed in the main queue ahead of the rest.
         strTN = Dequeue()
         Dim objSB As New System.Text.StringBuilder(200)
@@ -136,11 +136,11 @@ Public Class cTNBlock
         Try
             ' Writing to a temporary file first means the block file is replaced only after the
             ' full list is written.
-            Dim objWriter As New StreamWriter(mstrTempBlockFile)
-            objWriter.Write(strBlock)
-            objWriter.Flush()
-            objWriter.Close()
-            objWriter = Nothing
+            Using objWriter As New StreamWriter(mstrTempBlockFile)
+                objWriter.Write(strBlock)
+                objWriter.Flush()
+                objWriter.Close()
+            End Using
             If File.Exists(mstrTempBlockFile) Then
                 If File.Exists(mstrBlockFile) Then File.Delete(mstrBlockFile)
                 File.Move(mstrTempBlockFile, mstrBlockFile)
@@ -148,8 +148,8 @@ Public Class cTNBlock
         Catch ex As Exception
             gobjLog.WriteEntry(ex, Nothing)
         End Try
+        AddBlock(strBlock, True)
         mainMutex.ReleaseMutex()
-        Load()
     End Sub
 
 #End Region
