@@ -82,13 +82,16 @@ Public Class frmCSNotes
             objNote.NoteTypeID = 1
             objNote.UserID = gobjCurrentUser.RHAID
 
-            Call basMain.UpdateCoversheetNote(objNote, "NEW", gobjCurrentUser.ServerList.DefaultServer.ServerID)
+            Dim flgAdded As Boolean = basMain.UpdateCoversheetNote(objNote, "NEW", gobjCurrentUser.ServerList.DefaultServer.ServerID)
             gobjCurrentUser.Save()
 
-            mobjNotes.Add(objNote.NoteID, objNote.NoteTypeID, objNote.UserID, objNote.Subject, objNote.Body)
-            DisplayNotes()
-            mflgChanged = True
+            If flgAdded Then
+                mobjNotes.Add(objNote.NoteID, objNote.NoteTypeID, objNote.UserID, objNote.Subject, objNote.Body)
+                DisplayNotes()
+                mflgChanged = True
+            End If
         End If
+        objNew.Dispose()
     End Sub
 
     Private Sub cmdEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEdit.Click
@@ -103,7 +106,9 @@ Public Class frmCSNotes
 
         objEdit.InitializeEdit(mobjSelectedNote)
         objEdit.ShowDialog(Me)
-        If objEdit.Canceled Then Exit Sub
+        Dim flgCanceled As Boolean = objEdit.Canceled
+        objEdit.Dispose()
+        If flgCanceled Then Exit Sub
 
         ' The edit dialog wrote the new subject and body into this same object, so the collection
         ' already holds them when the server is called.
@@ -137,6 +142,7 @@ Public Class frmCSNotes
 
     Private Sub lstNotes_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstNotes.SelectedIndexChanged
         ' Relies on list and collection order matching; see DisplayNotes.
+        If lstNotes.SelectedIndex < 0 Then Exit Sub
         Me.SelectedNote = mobjNotes.Item(lstNotes.SelectedIndex)
     End Sub
 
