@@ -33,6 +33,7 @@ Partial Class frmCSNotesEdit
         'txtBody
         '
         Me.txtBody.Location = New System.Drawing.Point(62, 39)
+        Me.txtBody.AcceptsReturn = True
         Me.txtBody.Multiline = True
         Me.txtBody.Name = "txtBody"
         Me.txtBody.Size = New System.Drawing.Size(381, 117)
