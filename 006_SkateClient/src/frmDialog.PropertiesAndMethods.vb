@@ -499,7 +499,7 @@ Partial Public Class frmDialog
         Dim lobjSecGrpRecip As cNotifyRecip
         Dim lobjFirstBin As TreeNode = Nothing
         Dim lobjUnsecNode As TreeNode
-        Dim lobjNodeFont As Font = New Font(tvNotifyList.Font.FontFamily, tvNotifyList.Font.Size, FontStyle.Regular)
+        Static lobjNodeFont As Font = New Font(tvNotifyList.Font.FontFamily, tvNotifyList.Font.Size, FontStyle.Regular)
 
         tvNotifyList.Nodes.Clear()
 
@@ -599,6 +599,7 @@ Partial Public Class frmDialog
 
         frmFax.InitializeDialog(mobjSkateItem, mobjSelectedServer)
         frmFax.ShowDialog(Me)
+        frmFax.Dispose()
 
     End Sub
 
@@ -984,7 +985,7 @@ Partial Public Class frmDialog
         ' this routine handles the patient search for the dialog
         Dim lobjSelectedPatient As Patient
         Dim lobjSearchResults As Patients
-        Dim lobjResultsForm As New frmSearchResults
+        Dim lobjResultsForm As frmSearchResults = Nothing
         Dim lstrMsg As String = ""
 
         ' logged in?
@@ -1026,6 +1027,14 @@ Partial Public Class frmDialog
 
             lobjSearchResults = GetSearchResults(searchPatient)
 
+            If lobjSearchResults Is Nothing Then
+                mflgPrompting = True
+                lstrMsg = "The patient search could not be completed. Please try again."
+                MessageBox.Show(Me, lstrMsg, "GaltaTec", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                mflgPrompting = False
+                Return Nothing
+            End If
+
             ' No match or a cancelled pick list returns Nothing. More than one match shows the
             ' pick list, and exactly one match is used directly.
             If lobjSearchResults.Count = 0 Then
@@ -1038,13 +1047,18 @@ Partial Public Class frmDialog
                 Return Nothing
             ElseIf lobjSearchResults.Count > 1 Then
                 ' too many results; show pick list
-                lobjResultsForm.Initialize(lobjSearchResults)
-                lobjResultsForm.ShowDialog(Me)
-                If lobjResultsForm.Canceled Then
-                    Return Nothing
-                Else
-                    lobjSelectedPatient = lobjResultsForm.SelectedPatient
-                End If
+                lobjResultsForm = New frmSearchResults
+                Try
+                    lobjResultsForm.Initialize(lobjSearchResults)
+                    lobjResultsForm.ShowDialog(Me)
+                    If lobjResultsForm.Canceled Then
+                        Return Nothing
+                    Else
+                        lobjSelectedPatient = lobjResultsForm.SelectedPatient
+                    End If
+                Finally
+                    lobjResultsForm.Dispose()
+                End Try
             Else
                 ' exactly one result was returned
                 lobjSelectedPatient = lobjSearchResults.Item(0)
@@ -1098,9 +1112,9 @@ Partial Public Class frmDialog
             ' be none.
             lobjResults.LoadXML(lstrResponse)
         Catch ex As Exception
-            ' Any failure yields an empty Patients list, so the caller shows "did not match any
-            ' patients". The error is logged only when gflgLoggingOn is set.
-            lobjResults = New Patients
+            ' Any failure yields Nothing, so the caller reports that the search could not be
+            ' completed. The error is logged only when gflgLoggingOn is set.
+            lobjResults = Nothing
             If gflgLoggingOn = True Then
                 gobjLog.WriteEntry(ex)
             End If
