@@ -14,6 +14,8 @@ Imports Gnostice.PDFOne
 Partial Public Class frmDialog
     Inherits Form
 
+    Private mcolRequiredLabels As New System.Collections.Generic.List(Of Label)
+
 #Region "Methods Pertaining to Saving"
     
     Private Sub ResolveNotificationRecipients()
@@ -92,12 +94,13 @@ Partial Public Class frmDialog
                 objCustomField = pPatient.CustomFields.Item(intRowCounter)
                 ' Checkbox fields are exempt because an unchecked box is a legitimate value and
                 ' may leave ActualValue empty.
-                If objCustomField.Required And _
-                    objCustomField.ActualValue.Length = 0 And _
-                    objCustomField.FieldType.ToUpper <> "B" Then Return False
+                If objCustomField.Required AndAlso _
+                    objCustomField.FieldType.ToUpper <> "B" AndAlso _
+                    String.IsNullOrEmpty(objCustomField.ActualValue) Then Return False
             Next
         Catch ex As Exception
             If gflgLoggingOn Then gobjLog.WriteEntry(ex)
+            Return False
         End Try
 
         'If we made it to here - no required field is empty
@@ -406,6 +409,7 @@ Partial Public Class frmDialog
                     ' and text as the built-in required markers.
                     pobjRequiredLabel.Left = pobjControl.Left + pobjControl.Width
                     pnlPatient.Controls.Add(pobjRequiredLabel)
+                    mcolRequiredLabels.Add(pobjRequiredLabel)
                 End If
 
                 'Adjust top position
@@ -444,6 +448,13 @@ Partial Public Class frmDialog
         Dim pobjCustomField As cCustomField
         Dim intRowCounter As Integer = 0
 
+        'Remove the required markers
+        For Each pobjMarker As Label In mcolRequiredLabels
+            pnlPatient.Controls.Remove(pobjMarker)
+            pobjMarker.Dispose()
+        Next
+        mcolRequiredLabels.Clear()
+
         'Ensure custom fields are present
         If mobjCustomFields Is Nothing Then Return
         If mobjCustomFields.Count = 0 Then Return
@@ -459,6 +470,8 @@ Partial Public Class frmDialog
             Try
                 pnlPatient.Controls.Remove(pobjCustomField.FieldControl)
                 pnlPatient.Controls.Remove(pobjCustomField.FieldLabel)
+                If pobjCustomField.FieldControl IsNot Nothing Then pobjCustomField.FieldControl.Dispose()
+                If pobjCustomField.FieldLabel IsNot Nothing Then pobjCustomField.FieldLabel.Dispose()
             Catch ex As Exception
             End Try
 
@@ -584,9 +597,11 @@ Partial Public Class frmDialog
         pdlgConfirm = New frmFaxConfirm
         pdlgConfirm.InitializeDialog(mobjSkateItem.FaxRecipients, txtFaxNumber.Text)
         pdlgConfirm.ShowDialog(Me)
+        Dim blnConfirmed As Boolean = pdlgConfirm.Confirmed
+        pdlgConfirm.Dispose()
 
         'Return the result granted by the user
-        Return pdlgConfirm.Confirmed
+        Return blnConfirmed
 
     End Function
 
@@ -950,6 +965,7 @@ Partial Public Class frmDialog
     Private Sub mnuSettings_Click(sender As Object, e As EventArgs) Handles mnuSettings.Click
         mainForm.ActivityLapse = 0
         ' A new settings form is created and shown modally each time the menu is used.
+        If settingsForm IsNot Nothing Then settingsForm.Dispose()
         settingsForm = New frmSettings
         settingsForm.Initialize()
         settingsForm.ShowDialog()
