@@ -250,7 +250,7 @@ Partial Public Class frmDialog
 
         If MessageBox.Show(strMsg, "GaltaTec", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             mobjSkateItem.DocumentList.Remove(intDocIndex)
-            If intDocIndex = tscboDocList.Items.Count Then
+            If intDocIndex = mobjSkateItem.DocumentList.Count Then
                 intDocIndex = intDocIndex - 1
             End If
             DisplayDocList(intDocIndex)
@@ -472,6 +472,7 @@ Partial Public Class frmDialog
             cboPatPayer.SelectedIndex = selIndex
             cboPatPayer.Enabled = Not CBool(pPatient.PatientInfoSource)
             txtComments.Text = pPatient.Comments
+            chkExportPatient.Checked = pPatient.IsToBeExported
             txtPatPageRange.Text = pPatient.PageRange
 
             For i = 0 To mobjCustomFields.Count - 1
