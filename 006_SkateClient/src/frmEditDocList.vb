@@ -76,6 +76,7 @@ Public Class frmEditDocList
         ' Edits act on this new list rather than on pDocList, so a cancelled edit leaves the
         ' caller's list as it was.
         mobjDocList = New CaptureDocList
+        Me.lstDocList.Items.Clear()
 
         For i = 0 To pDocList.Count - 1
             objDoc = pDocList.Item(i)
