@@ -180,68 +180,74 @@ Public Class frmMain
 
         gflgPollingPackages = True
 
-        lstrSourceFile = ""
-        lstrFileName = ""
-        lstrWorkingFile = ""
+        Try
 
-        lintCounter = 0
+            lstrSourceFile = ""
+            lstrFileName = ""
+            lstrWorkingFile = ""
 
-        ' Package any orphaned printer images
-        Dim larrFiles() As String = Directory.GetFiles(gobjSettings.FailureDir, "*.xml")
+            lintCounter = 0
 
-        ' An empty FailureDir does nothing, and only *.xml files are picked up.
-        If larrFiles.Length > 0 Then
+            ' Package any orphaned printer images
+            Dim larrFiles() As String = Directory.GetFiles(gobjSettings.FailureDir, "*.xml")
 
-            lintCount = larrFiles.Length
-            lintFinalCount = lintCount - 1
+            ' An empty FailureDir does nothing, and only *.xml files are picked up.
+            If larrFiles.Length > 0 Then
 
-            For lintCounter = 0 To (lintCount - 1)
-                lstrFile = larrFiles(lintCounter)
+                lintCount = larrFiles.Length
+                lintFinalCount = lintCount - 1
 
-                lstrSourceFile = lstrFile
-                lstrFileName = Utilities.GetFilename(lstrFile)
-                ' Plain concatenation, so WorkingFolder must end with a path separator. "C:\Work\"
-                ' and "a.xml" give "C:\Work\a.xml", while "C:\Work" would give "C:\Worka.xml".
-                lstrWorkingFile = gobjSettings.WorkingFolder & lstrFileName
+                For lintCounter = 0 To (lintCount - 1)
+                    lstrFile = larrFiles(lintCounter)
 
-                ' We should not have to worry about failed file deletes, as this is the only instance when a file will exist
-                ' in the working folder.
+                    lstrSourceFile = lstrFile
+                    lstrFileName = Utilities.GetFilename(lstrFile)
+                    ' Plain concatenation, so WorkingFolder must end with a path separator. "C:\Work\"
+                    ' and "a.xml" give "C:\Work\a.xml", while "C:\Work" would give "C:\Worka.xml".
+                    lstrWorkingFile = gobjSettings.WorkingFolder & lstrFileName
 
-                If System.IO.File.Exists(lstrWorkingFile) Then System.IO.File.Delete(lstrWorkingFile)
-                ' File.Move throws if the target exists, which is why the working copy is deleted
-                ' first. After the move, the next pass no longer sees this file in FailureDir.
-                System.IO.File.Move(lstrSourceFile, lstrWorkingFile)
+                    ' We should not have to worry about failed file deletes, as this is the only instance when a file will exist
+                    ' in the working folder.
 
-                ' Start a background thread to deal with the upload.
-                '
+                    If System.IO.File.Exists(lstrWorkingFile) Then System.IO.File.Delete(lstrWorkingFile)
+                    ' File.Move throws if the target exists, which is why the working copy is deleted
+                    ' first. After the move, the next pass no longer sees this file in FailureDir.
+                    System.IO.File.Move(lstrSourceFile, lstrWorkingFile)
 
-                Try
-                    ' Only the last file found in this pass gets False as the second argument;
-                    ' every earlier one gets True. With three files, indexes 0 and 1 pass True and
-                    ' index 2 passes False. The uploads run on pool threads side by side, and
-                    ' nothing here waits for them.
-                    If lintCounter = lintFinalCount Then
-                        ' Final package
-                        lobjUploadPackage = New UploadPackageDelegate(AddressOf UploadPackage)
-                        lobjUploadPackage.BeginInvoke(lstrWorkingFile, False, Nothing, Nothing)
-                    Else
-                        lobjUploadPackage = New UploadPackageDelegate(AddressOf UploadPackage)
-                        lobjUploadPackage.BeginInvoke(lstrWorkingFile, True, Nothing, Nothing)
-                    End If
-                Catch e As Exception
-                    ' This only catches failures creating or starting the call. An exception
-                    ' thrown inside UploadPackage stays with the async call and never reaches this
-                    ' handler.
-                    lobjLoggerValues = New LoggerFieldValues
-                    lobjLoggerValues.Add("Package File", lstrSourceFile)
-                    gobjLog.WriteEntry(e, lobjLoggerValues)
-                End Try
+                    ' Start a background thread to deal with the upload.
+                    '
 
-            Next
+                    Try
+                        ' Only the last file found in this pass gets False as the second argument;
+                        ' every earlier one gets True. With three files, indexes 0 and 1 pass True and
+                        ' index 2 passes False. The uploads run on pool threads side by side, and
+                        ' nothing here waits for them.
+                        If lintCounter = lintFinalCount Then
+                            ' Final package
+                            lobjUploadPackage = New UploadPackageDelegate(AddressOf UploadPackage)
+                            lobjUploadPackage.BeginInvoke(lstrWorkingFile, False, Nothing, Nothing)
+                        Else
+                            lobjUploadPackage = New UploadPackageDelegate(AddressOf UploadPackage)
+                            lobjUploadPackage.BeginInvoke(lstrWorkingFile, True, Nothing, Nothing)
+                        End If
+                    Catch e As Exception
+                        ' This only catches failures creating or starting the call. An exception
+                        ' thrown inside UploadPackage stays with the async call and never reaches this
+                        ' handler.
+                        lobjLoggerValues = New LoggerFieldValues
+                        lobjLoggerValues.Add("Package File", lstrSourceFile)
+                        gobjLog.WriteEntry(e, lobjLoggerValues)
+                    End Try
 
-        End If
+                Next
 
-        gflgPollingPackages = False
+            End If
+
+        Catch ex As Exception
+            gobjLog.WriteEntry(ex, Nothing)
+        Finally
+            gflgPollingPackages = False
+        End Try
 
     End Sub
 
@@ -257,9 +263,8 @@ Public Class frmMain
                 sysTray.Text = "GaltaTec - No user logged in."
             Else
                 sysTray.Icon = mMainIcon
-                ' The same 63-character limit applies here. The Catch below swallows the
-                ' exception, and the rest of the menu setup is then skipped.
-                sysTray.Text = "GaltaTec - " & gobjCurrentUser.RHAName & " is logged in."
+                ' The same 63-character limit applies here, so the text is cut to fit.
+                SetTrayText("GaltaTec - " & gobjCurrentUser.RHAName & " is logged in.")
             End If
 
             sysTray.Visible = True
@@ -427,7 +432,13 @@ Public Class frmMain
         Dim lobjLoggerValues As New LoggerFieldValues
 
         ' We need to first resolve which TWAIN Capture we are going to use.
-        If ResolveTWAINDevice(cConstants.TwainDeviceTypes.DeviceTypeScanner) = False Then
+        Dim lflgResolved As Boolean = False
+        Try
+            lflgResolved = ResolveTWAINDevice(cConstants.TwainDeviceTypes.DeviceTypeScanner)
+        Catch ex As Exception
+            gobjLog.WriteEntry(ex, Nothing)
+        End Try
+        If lflgResolved = False Then
             ' The user chose to cancel the selection of a scanner.
             MessageBox.Show("Either a scanner was not selected, or GaltaTec could not detect any connected scanners; scan failed.", "GaltaTec")
             gflgScanning = False
@@ -606,7 +617,7 @@ Public Class frmMain
                 Dim lfrmScanDuplexPref As New frmScanDuplexPref()
                 lfrmScanDuplexPref.ShowDialog(Me)
                 lflgDuplexMode = (lfrmScanDuplexPref.DuplexMode = cSettings.skScanDuplexMode.DuplexEnabled)
-                lfrmScanDuplexPref.Close()
+                lfrmScanDuplexPref.Dispose()
         End Select
 
         Return lflgDuplexMode
@@ -656,7 +667,7 @@ Public Class frmMain
                 Return True
             Else
 
-                If gobjSettings.DefaultScannerID.Length > 0 Then
+                If (pDeviceType = cConstants.TwainDeviceTypes.DeviceTypeScanner AndAlso gobjSettings.DefaultScannerID.Length > 0) OrElse (pDeviceType = cConstants.TwainDeviceTypes.DeviceTypeCamera AndAlso gobjSettings.DefaultCameraID.Length > 0) Then
                     ' Iterate through all connected devices, making sure that a selected default device is connected
                     For Each lobjSource In gobjTwain.Sources
                         Select Case (pDeviceType)
@@ -1189,8 +1200,7 @@ Public Class frmMain
 
 
         Try
-            ' With one server holding two or more teams, none of these branches assigns Visible,
-            ' so the item keeps its previous state.
+            ' With one server holding two or more teams, the item is shown.
             If (gobjCurrentUser.LoggedIn = False) Then
                 mMenuItems(MENUITEM_USERSETTINGS).Visible = False
             ElseIf (gobjCurrentUser.ServerList.Count < 2) Then
@@ -1198,6 +1208,8 @@ Public Class frmMain
                 If lobjServer IsNot Nothing Then
                     If (lobjServer.TeamList.Count < 2) Then
                         mMenuItems(MENUITEM_USERSETTINGS).Visible = False
+                    Else
+                        mMenuItems(MENUITEM_USERSETTINGS).Visible = True
                     End If
                 Else
                     ' This is bad
@@ -1376,6 +1388,11 @@ Public Class frmMain
 
     End Sub
 
+    Private Sub SetTrayText(ByVal pText As String)
+        If pText.Length > 63 Then pText = pText.Substring(0, 63)
+        sysTray.Text = pText
+    End Sub
+
 
 #End Region
 
@@ -1448,9 +1465,8 @@ Public Class frmMain
             ActivityLapse = 0
             sysTray.Icon = mMainIcon
             ' NotifyIcon.Text is limited to 63 characters on .NET Framework 4.0, and a longer
-            ' string throws ArgumentException. With this 10-character prefix and 14-character
-            ' suffix, RHAName may be at most 39 characters.
-            sysTray.Text = "GaltaTec - " & gobjCurrentUser.RHAName & " is logged in."
+            ' string throws ArgumentException, so the text is cut to fit.
+            SetTrayText("GaltaTec - " & gobjCurrentUser.RHAName & " is logged in.")
             UpdateDialogs()
 
         Else
