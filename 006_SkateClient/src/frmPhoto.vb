@@ -148,6 +148,9 @@ Public Class frmPhoto
             Exit Sub
         End If
 
+        'Are we good to go ?
+        If mobjPatient Is Nothing AndAlso VerifyPatientData(True) = False Then Exit Sub
+
         'Shut down the camera
         StopCamera(True)
 
@@ -163,9 +166,6 @@ Public Class frmPhoto
 
         'Add the patient information
         If mobjPatient Is Nothing Then
-            'Are we good to go ?
-            If VerifyPatientData(True) = False Then Exit Sub
-
             'This is a new patient
             objPackage.PhotoPatFirstName = txtPatFirstName.Text
             objPackage.PhotoPatLastName = txtPatLastName.Text
@@ -274,8 +274,8 @@ Public Class frmPhoto
         'Ask the web service for the list of matching patients
         objUL = GetSearchResults(objSearch)
 
-        ' GetSearchResults returns an empty list on any error, so a failed call is reported here
-        ' as no match.
+        ' GetSearchResults reports any error itself and returns Nothing.
+        If objUL Is Nothing Then Exit Sub
         If objUL.Count = 0 Then
             strMsg = "Your search did not match any patients."
             MessageBox.Show(Me, strMsg, "GaltaTec", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -297,10 +297,10 @@ Public Class frmPhoto
         If objPatient Is Nothing Then Exit Sub
         Me.SelectedPatient = objPatient
 
-        ' When a stored photo exists, it replaces mPatImage, and Save packages whatever mPatImage
-        ' holds at that moment.
+        ' When no photo has been taken and a stored photo exists, it replaces mPatImage, and Save
+        ' packages whatever mPatImage holds at that moment.
         img = basMain.GetPatientPhoto(objPatient.VisitID, objPatient.HL7_VisitID)
-        If img Is Nothing = False Then
+        If img Is Nothing = False AndAlso IsPhotoTaken = False Then
             Me.PatientImage = basMain.GetPatientPhoto(objPatient.VisitID, objPatient.HL7_VisitID)
         End If
     End Sub
@@ -346,10 +346,11 @@ Public Class frmPhoto
             objReply = New SkateLib.Patients
             objReply.LoadXML(strReply)
         Catch ex As Exception
-            ' Any failure in resolving, calling or parsing yields an empty list rather than an
-            ' exception; it is logged only when logging is on.
-            objReply = New SkateLib.Patients
+            ' Any failure in resolving, calling or parsing is reported to the user and yields
+            ' Nothing rather than an exception; it is logged only when logging is on.
+            objReply = Nothing
             If gflgLoggingOn = True Then gobjLog.WriteEntry(ex, Nothing)
+            MessageBox.Show(Me, "The patient search could not be completed. Please try again.", "GaltaTec", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Return objReply
@@ -419,6 +420,7 @@ Public Class frmPhoto
         Dim bmp As Bitmap = vidPatient.GetCurrentVideoFrame()
 
         PatientImage = ResolveImage(bmp)
+        If bmp Is Nothing = False Then bmp.Dispose()
         StopCamera(False)
     End Sub
     Private Sub CloseVideoSource()
@@ -486,6 +488,7 @@ Public Class frmPhoto
     End Sub
 
     Private Sub frmPhoto_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        CloseVideoSource()
         Try
             ' mPatImage is Nothing when no picture was taken or found; the resulting exception is
             ' swallowed.
