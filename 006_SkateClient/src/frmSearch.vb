@@ -175,6 +175,13 @@ Public Class frmSearch
             Me.Cursor = Cursors.WaitCursor
             pResults = GetSearchResults(pSearch)
             Me.Cursor = Cursors.Default
+            If pResults Is Nothing Then
+                MessageBox.Show("The patient search could not be completed. Please try again.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                cmdSearch.Enabled = True
+                cmdCancel.Enabled = True
+                cmdNewSearch.Enabled = True
+                Exit Sub
+            End If
             ' Results are loaded before the state becomes Searched, so the list is already filled
             ' when its panel appears.
             Results = pResults
@@ -204,9 +211,9 @@ Public Class frmSearch
             GetSearchResults = New Patients
             GetSearchResults.LoadXML(strResults)
         Catch oException As Exception
-            ' Any failure returns an empty collection, so the user sees no matches rather than an
-            ' error.
-            GetSearchResults = New Patients
+            ' Any failure returns Nothing, so the caller can report that the search failed rather
+            ' than showing no matches.
+            GetSearchResults = Nothing
             If gflgLoggingOn Then gobjLog.WriteEntry(oException, objLogValues)
         End Try
 
