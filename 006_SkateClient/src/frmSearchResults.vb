@@ -23,8 +23,9 @@ Public Class frmSearchResults
         Dim objRow As DataGridViewRow
         ' Path.Combine: the image is read by GDI+, which does not take a backslash as a separator.
         Dim strPicturePath As String = System.IO.Path.Combine(Application.StartupPath, "HL7Icon.png")
-        ' One bitmap is shared by all flagged rows; this throws if the icon file is missing.
-        Dim objBitmap As New Bitmap(strPicturePath)
+        ' One bitmap is shared by all flagged rows; it is loaded on first use as a copy so the icon
+        ' file is not held open, and loading throws if the icon file is missing.
+        Dim objBitmap As Bitmap = Nothing
         ' One row is added up front and one after each patient but the last, so 3 patients give
         ' exactly 3 rows.
         If (dgvPatients.Rows.Count = 0) Then
@@ -36,6 +37,11 @@ Public Class frmSearchResults
             objPatient = mobjPatients.Item(lngRowNumber)
             objRow = dgvPatients.Rows(lngRowNumber)
             If (objPatient.PatientInfoSource = SkateLib.Patient.skPatientInfoSource.skisPatientDemographicSystem) Then
+                If objBitmap Is Nothing Then
+                    Using objFileBitmap As New Bitmap(strPicturePath)
+                        objBitmap = New Bitmap(objFileBitmap)
+                    End Using
+                End If
                 objRow.Cells(0).Value = objBitmap
                 objRow.Cells(0).ToolTipText = "Record received from patient management system."
             Else
