@@ -109,8 +109,10 @@ Public Class PatientFrameListView
         End Try
 
         ' An index outside the list throws here, even though the handler removal above does not.
+        Dim objRemovedFrame As PatientFrame = mobjPatientFrames.Item(Index)
         mobjPatientFrames.RemoveAt(Index)
         Me.Refresh()
+        objRemovedFrame.Dispose()
     End Sub
 
     Public Overloads Sub Refresh()
