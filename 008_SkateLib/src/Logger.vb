@@ -28,6 +28,8 @@ Public Class Logger
 
     Public Sub New(ByVal pLogDirectory As String, ByVal pLogSizeLimit As Integer, Optional ByVal pLogFileName As String = "")
 
+        logLock = New Threading.Mutex()
+
         Try
 
             mstrLogPath = Utilities.EnsureBackSlash(pLogDirectory)
@@ -39,8 +41,6 @@ Public Class Logger
             ' The limit is given in kilobytes, so 500 gives 512000 bytes. Values above 2097151
             ' overflow Integer and are caught below.
             mintLogLimit = pLogSizeLimit * 1024
-
-            logLock = New Threading.Mutex()
 
         Catch ex As Exception
             WriteSystemEvent("Logger.New", ex.Message, EventLogEntryType.Error)
@@ -235,6 +235,7 @@ Public Class Logger
 
             Dim osBuilder As StringBuilder
             Dim oWriter As IO.StreamWriter
+            Dim strDesc As String = pDesc.ToUpper
 
             strSource = mi.DeclaringType.Namespace & "."
             strSource &= mi.DeclaringType.Name & "."
@@ -255,7 +256,7 @@ Public Class Logger
             osBuilder.Append(ControlChars.CrLf)
             osBuilder.Append(ControlChars.Tab)
 
-            osBuilder.Append(pDesc.ToUpper)
+            osBuilder.Append(strDesc)
             If pSkateItem Is Nothing = False Then
                 osBuilder.Append(ControlChars.CrLf)
                 osBuilder.Append(ControlChars.Tab)
