@@ -335,7 +335,7 @@ Public Class Patients_RP5
                 If lobjReader("AdmitDate") IsNot DBNull.Value Then
                     lobjPatient.AdmitDate = CDate(lobjReader("AdmitDate"))
                 End If
-                lobjPatient.LocationCode = CStr(lobjReader("LocationCode"))
+                lobjPatient.LocationCode = lobjReader("LocationCode") & ""
                 ' The procedure returns no server column, so every row is stamped with the
                 ' server that was searched.
                 lobjPatient.ServerID = lobjSearch.ServerID
