@@ -29,10 +29,16 @@ Public Class SKFileInfo
             Version = mstrVersion
         End Get
         Set(ByVal value As String)
+            Dim lstrOldVersion As String = mstrVersion
             mstrVersion = value
             ' Replaces the parts parsed from the string, undoing any earlier direct sets of
             ' VersionMajor through VersionBuild.
-            Call ResolveVersionParts()
+            Try
+                Call ResolveVersionParts()
+            Catch
+                mstrVersion = lstrOldVersion
+                Throw
+            End Try
         End Set
     End Property
     Public Property FileName() As String
@@ -125,15 +131,21 @@ Public Class SKFileInfo
     End Sub
     Private Sub ResolveVersionParts()
         Dim lstrVersionParts() As String
+        Dim lintMajor, lintMinor, lintRevision, lintBuild As Integer
 
         lstrVersionParts = Split(mstrVersion, ".")
         Try
-            mintVersionMajor = lstrVersionParts(0)
-            mintVersionMinor = lstrVersionParts(1)
-            mintVersionRevision = lstrVersionParts(2)
-            mintVersionBuild = lstrVersionParts(3)
+            lintMajor = lstrVersionParts(0)
+            lintMinor = lstrVersionParts(1)
+            lintRevision = lstrVersionParts(2)
+            lintBuild = lstrVersionParts(3)
         Catch ex As Exception
+            Throw New ArgumentException("Version must have four numeric parts separated by dots.", ex)
         End Try
+        mintVersionMajor = lintMajor
+        mintVersionMinor = lintMinor
+        mintVersionRevision = lintRevision
+        mintVersionBuild = lintBuild
     End Sub
 #End Region
 
