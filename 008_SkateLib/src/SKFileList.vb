@@ -183,8 +183,8 @@ Public Class SKFileList
         lstream.Seek(0, IO.SeekOrigin.Begin)
         lstream.Read(lbBuffer, 0, lstream.Length)
         ' The parameterless UTF8Encoding writes no BOM, so the text starts at "<?xml". Decoding as
-        ' ASCII turns bytes above 127 into '?', so only ASCII names survive.
-        lstrOutput = System.Text.Encoding.ASCII.GetString(lbBuffer, 0, lbBuffer.Length)
+        ' UTF-8 matches the writer, so non-ASCII names survive.
+        lstrOutput = System.Text.Encoding.UTF8.GetString(lbBuffer, 0, lbBuffer.Length)
         lobjWriter.Close()
         GetXMLOutput = lstrOutput
     End Function
