@@ -1109,7 +1109,7 @@ Public Class SkatePackage
             doc.XmlResolver = Nothing
             doc.LoadXml(pXMLString)
         Catch ex As Exception
-            mobjLog.WriteEntry(ex, Nothing)
+            If mobjLog IsNot Nothing Then mobjLog.WriteEntry(ex, Nothing)
             Return False
         End Try
 
@@ -1147,9 +1147,10 @@ Public Class SkatePackage
         Try
             Dim binaryData() As Byte
             binaryData = System.Convert.FromBase64String(strImageBuffer)
-            Dim fs As New System.IO.FileStream(pTargetPath, System.IO.FileMode.Create, System.IO.FileAccess.Write)
-            fs.Write(binaryData, 0, binaryData.Length)
-            fs.Close()
+            Using fs As New System.IO.FileStream(pTargetPath, System.IO.FileMode.Create, System.IO.FileAccess.Write)
+                fs.Write(binaryData, 0, binaryData.Length)
+                fs.Close()
+            End Using
         Catch ex As Exception
             Dim fldVals As New LoggerFieldValues
             fldVals.Add("File Path", pTargetPath)
@@ -1549,462 +1550,465 @@ Public Class SkatePackage
 
         ' Create new XML Document
         xmlTrans = New XmlTextWriter(strPackageFilePath, System.Text.Encoding.UTF8)
+        Try
 
-        'XML header information
-        xmlTrans.WriteStartDocument(True)
-        ' WriteStartDocument(True) marks the declaration standalone="yes". The explicit newlines
-        ' throughout only format the file.
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-        '####################################################################
-        'Main XML Transport Document
-        '####################################################################
-        'Root Element
-        xmlTrans.WriteStartElement(ELEMENT_PAYLOAD)
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-        '******************************************************************
-        ' Transport Header
-        '******************************************************************
-        'Payload Source
-        xmlTrans.WriteElementString(ELEMENT_PAYLOADSOURCE, mstrPayloadSource)
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-        'Payload Type
-        xmlTrans.WriteElementString(ELEMENT_PAYLOADTYPE, mstrPayloadType)
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-        'Source Version
-        xmlTrans.WriteElementString(ELEMENT_SOURCEVERSION, Application.ProductVersion.ToString)
-        ' The running application's version is written here, not SourceVersion, so a loaded
-        ' package's version is not carried forward.
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-        'PayloadDate
-        If mdtPayloadDate.Year < 2000 Then
-            ' A year before 2000, such as the default Date in year 1, is treated as unset and
-            ' replaced by the current time.
-            xmlTrans.WriteElementString(ELEMENT_PAYLOADDATE, Now.ToString)
-        Else
-            xmlTrans.WriteElementString(ELEMENT_PAYLOADDATE, mdtPayloadDate.ToString)
-        End If
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-        '******************************************************************
-        ' XML Transport XxML Document
-        '******************************************************************
-
-        'Element saveDoc
-        xmlTrans.WriteStartElement(ELEMENT_SKATEITEM)
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-        'PatientId
-        xmlTrans.WriteElementString(ELEMENT_PHOTOPATIENTID, mstrPhotoPatientID)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'VisitID
-        xmlTrans.WriteElementString(ELEMENT_PHOTOVISITID, mintPhotoVisitID.ToString)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'HL7_VisitID
-        xmlTrans.WriteElementString(ELEMENT_PHOTOHL7VISITID, mintPhotoHL7VisitID.ToString)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'PatFirstName
-        xmlTrans.WriteElementString(ELEMENT_PHOTOPATFIRSTNAME, mstrPhotoPatFirstName)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'PatLastName
-        xmlTrans.WriteElementString(ELEMENT_PHOTOPATLASTNAME, mstrPhotoPatLastName)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'PhotoMimeType
-        xmlTrans.WriteElementString(ELEMENT_PHOTOMIMETYPE, mstrPhotoMimeType)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'AccountNumber
-        xmlTrans.WriteElementString(ELEMENT_PHOTOACCOUNTNUMBER, mstrPhotoAccountNumber)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'MRN
-        xmlTrans.WriteElementString(ELEMENT_PHOTOMRN, mstrPhotoMRN)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'AdmitDate
-        xmlTrans.WriteElementString(ELEMENT_PHOTOADMITDATE, mdtPhotoAdmitDate.ToString)
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-        '********************************************************
-        ' TRANTYPE Nodes
-        '********************************************************
-        'Capture type
-        capType = CInt(mobjDocList.Item(pDocOrdPos).CaptureType)
-        ' The header CaptureType, CaptureDate, NumPages and SourcePath come from this document.
-        ' The buffer further down is chosen by the package-level CaptureType instead.
-        xmlTrans.WriteElementString(ELEMENT_CAPTURETYPE, capType.ToString)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'CaptureID
-        xmlTrans.WriteElementString(ELEMENT_CAPTUREID, mstrCaptureID)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'TrackNo
-        xmlTrans.WriteElementString(ELEMENT_TRACKNO, Me.TrackNo.ToString)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'RHA ID
-        xmlTrans.WriteElementString(ELEMENT_RHAID, RHAID)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'RHA Name
-        xmlTrans.WriteElementString(ELEMENT_RHANAME, RHAName)
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-
-        'CaptureDate
-        xmlTrans.WriteElementString(ELEMENT_CAPTUREDATE, mobjDocList.Item(pDocOrdPos).CaptureDate.ToString)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        '
-        'NumPages
-        xmlTrans.WriteElementString(ELEMENT_NUMPAGES, mobjDocList.Item(pDocOrdPos).NumPages.ToString)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'TranType
-        xmlTrans.WriteElementString(ELEMENT_TRANTYPE, Me.TranType)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'TranGUID
-        xmlTrans.WriteElementString(ELEMENT_TRANGUID, Me.TranGUID)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'ServerID
-        xmlTrans.WriteElementString(ELEMENT_SERVERID, ServerID.ToString)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'ServerName
-        xmlTrans.WriteElementString(ELEMENT_SERVERNAME, ServerName)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'MachineName
-        xmlTrans.WriteElementString(ELEMENT_MACHINENAME, MachineName)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'TeamID
-        xmlTrans.WriteElementString(ELEMENT_TEAMID, TeamID)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'UploadDir
-        xmlTrans.WriteElementString(ELEMENT_UPLOADDIR, UploadDir)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'Source Path
-        xmlTrans.WriteElementString(ELEMENT_SOURCEPATH, mobjDocList.Item(pDocOrdPos).SourcePath)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        ' Comments
-        If pDocOrdPos = 0 Then
-            ' Package-wide values appear only in the file for document 0.
-            xmlTrans.WriteElementString(ELEMENT_COMMENTS, Me.Comments)
-            xmlTrans.WriteWhitespace(vbNewLine)
-        End If
-        'NotifyMessage
-        If pDocOrdPos = 0 Then
-            xmlTrans.WriteElementString(ELEMENT_NOTIFYMESSAGE, Me.NotificationMessage)
-            xmlTrans.WriteWhitespace(vbNewLine)
-        End If
-        'Fax forwarding information
-        If pDocOrdPos = 0 Then
-            xmlTrans.WriteElementString(ELEMENT_FORWARDASFAX, Me.ForwardAsFax.ToString)
-            xmlTrans.WriteElementString(ELEMENT_FAXDESTCODE, Me.FaxDestCode.ToString)
-            xmlTrans.WriteElementString(ELEMENT_FAXNUMBER, Me.FaxNumber)
-            xmlTrans.WriteElementString(ELEMENT_INCLUDECOVER, Me.IncludeCover.ToString)
-            xmlTrans.WriteElementString(ELEMENT_FAXSUBJECT, Me.FaxSubject)
-            xmlTrans.WriteElementString(ELEMENT_FAXTO, Me.FaxTo)
-            xmlTrans.WriteElementString(ELEMENT_FAXTOLOCATION, Me.FaxToLocation)
-            xmlTrans.WriteElementString(ELEMENT_FAXFROM, Me.FaxFrom)
-            xmlTrans.WriteElementString(ELEMENT_FAXCOMPANY, Me.FaxCompany)
-            xmlTrans.WriteElementString(ELEMENT_FAXDATE, Me.FaxDate.ToString)
-            xmlTrans.WriteElementString(ELEMENT_FAXMESSAGE, Me.FaxMessage)
-            xmlTrans.WriteElementString(ELEMENT_FAXPAGES, Me.FaxPages)
-            xmlTrans.WriteWhitespace(vbNewLine)
-        End If
-
-
-        ' Save the recip nodes 
-        If pDocOrdPos = 0 Then
-            ' FaxRecips is always written for document 0, even with no recipients. The reader's
-            ' path then finds no nodes rather than a missing section.
-            xmlTrans.WriteStartElement(ELEMENT_FAXRECIPS)
+            'XML header information
+            xmlTrans.WriteStartDocument(True)
+            ' WriteStartDocument(True) marks the declaration standalone="yes". The explicit newlines
+            ' throughout only format the file.
             xmlTrans.WriteWhitespace(vbNewLine)
 
-            If Me.mobjFaxRecips.Count > 0 Then
-                For intFaxRecip = 0 To Me.mobjFaxRecips.Count - 1
-                    objFaxRecipient = mobjFaxRecips.Item(intFaxRecip)
-                    xmlTrans.WriteStartElement(ELEMENT_FAXRECIP)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    xmlTrans.WriteElementString(ELEMENT_FAXRECIPDIALID, objFaxRecipient.DialID.ToString)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    xmlTrans.WriteElementString(ELEMENT_FAXRECIPGROUPNAME, objFaxRecipient.GroupName)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    xmlTrans.WriteElementString(ELEMENT_FAXRECIPPHONENUM, objFaxRecipient.PhoneNumber)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    xmlTrans.WriteElementString(ELEMENT_FAXRECIPNAME, objFaxRecipient.RecipientName)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    xmlTrans.WriteEndElement()
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                Next
+            '####################################################################
+            'Main XML Transport Document
+            '####################################################################
+            'Root Element
+            xmlTrans.WriteStartElement(ELEMENT_PAYLOAD)
+            xmlTrans.WriteWhitespace(vbNewLine)
+
+            '******************************************************************
+            ' Transport Header
+            '******************************************************************
+            'Payload Source
+            xmlTrans.WriteElementString(ELEMENT_PAYLOADSOURCE, mstrPayloadSource)
+            xmlTrans.WriteWhitespace(vbNewLine)
+
+            'Payload Type
+            xmlTrans.WriteElementString(ELEMENT_PAYLOADTYPE, mstrPayloadType)
+            xmlTrans.WriteWhitespace(vbNewLine)
+
+            'Source Version
+            xmlTrans.WriteElementString(ELEMENT_SOURCEVERSION, Application.ProductVersion.ToString)
+            ' The running application's version is written here, not SourceVersion, so a loaded
+            ' package's version is not carried forward.
+            xmlTrans.WriteWhitespace(vbNewLine)
+
+            'PayloadDate
+            If mdtPayloadDate.Year < 2000 Then
+                ' A year before 2000, such as the default Date in year 1, is treated as unset and
+                ' replaced by the current time.
+                xmlTrans.WriteElementString(ELEMENT_PAYLOADDATE, Now.ToString)
+            Else
+                xmlTrans.WriteElementString(ELEMENT_PAYLOADDATE, mdtPayloadDate.ToString)
             End If
-            xmlTrans.WriteEndElement()
             xmlTrans.WriteWhitespace(vbNewLine)
-        End If
 
-        'Package File Path
-        xmlTrans.WriteElementString(ELEMENT_PACKAGEFILENAME, strPackageFileName)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'DocOrdPos
-        xmlTrans.WriteElementString(ELEMENT_DOCORDPOS, pDocOrdPos.ToString)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        ' Document List 
-        xmlTrans.WriteStartElement(ELEMENT_DOCLIST)
-        xmlTrans.WriteWhitespace(vbNewLine)
+            '******************************************************************
+            ' XML Transport XxML Document
+            '******************************************************************
 
-        ' Every file carries the complete document list, with child order matching what LoadXMLDoc
-        ' reads by position.
-        For intRec = 0 To mobjDocList.Count - 1
-            transDoc = mobjDocList.Item(intRec)
-            xmlTrans.WriteStartElement(ELEMENT_DOCUMENT)
+            'Element saveDoc
+            xmlTrans.WriteStartElement(ELEMENT_SKATEITEM)
             xmlTrans.WriteWhitespace(vbNewLine)
-            'Group FilePath
-            xmlTrans.WriteElementString(ELEMENT_GROUPFILEPATH, transDoc.GroupFilePath)
+
+            'PatientId
+            xmlTrans.WriteElementString(ELEMENT_PHOTOPATIENTID, mstrPhotoPatientID)
             xmlTrans.WriteWhitespace(vbNewLine)
-            'CaptureType
-            xmlTrans.WriteElementString(ELEMENT_CAPTURETYPE, CStr(CInt(transDoc.CaptureType)))
+            'VisitID
+            xmlTrans.WriteElementString(ELEMENT_PHOTOVISITID, mintPhotoVisitID.ToString)
             xmlTrans.WriteWhitespace(vbNewLine)
+            'HL7_VisitID
+            xmlTrans.WriteElementString(ELEMENT_PHOTOHL7VISITID, mintPhotoHL7VisitID.ToString)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'PatFirstName
+            xmlTrans.WriteElementString(ELEMENT_PHOTOPATFIRSTNAME, mstrPhotoPatFirstName)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'PatLastName
+            xmlTrans.WriteElementString(ELEMENT_PHOTOPATLASTNAME, mstrPhotoPatLastName)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'PhotoMimeType
+            xmlTrans.WriteElementString(ELEMENT_PHOTOMIMETYPE, mstrPhotoMimeType)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'AccountNumber
+            xmlTrans.WriteElementString(ELEMENT_PHOTOACCOUNTNUMBER, mstrPhotoAccountNumber)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'MRN
+            xmlTrans.WriteElementString(ELEMENT_PHOTOMRN, mstrPhotoMRN)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'AdmitDate
+            xmlTrans.WriteElementString(ELEMENT_PHOTOADMITDATE, mdtPhotoAdmitDate.ToString)
+            xmlTrans.WriteWhitespace(vbNewLine)
+
+            '********************************************************
+            ' TRANTYPE Nodes
+            '********************************************************
+            'Capture type
+            capType = CInt(mobjDocList.Item(pDocOrdPos).CaptureType)
+            ' The header CaptureType, CaptureDate, NumPages and SourcePath come from this document.
+            ' The buffer further down is chosen by the package-level CaptureType instead.
+            xmlTrans.WriteElementString(ELEMENT_CAPTURETYPE, capType.ToString)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'CaptureID
+            xmlTrans.WriteElementString(ELEMENT_CAPTUREID, mstrCaptureID)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'TrackNo
+            xmlTrans.WriteElementString(ELEMENT_TRACKNO, Me.TrackNo.ToString)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'RHA ID
+            xmlTrans.WriteElementString(ELEMENT_RHAID, RHAID)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'RHA Name
+            xmlTrans.WriteElementString(ELEMENT_RHANAME, RHAName)
+            xmlTrans.WriteWhitespace(vbNewLine)
+
+
             'CaptureDate
-            xmlTrans.WriteElementString(ELEMENT_CAPTUREDATE, transDoc.CaptureDate.ToString)
+            xmlTrans.WriteElementString(ELEMENT_CAPTUREDATE, mobjDocList.Item(pDocOrdPos).CaptureDate.ToString)
             xmlTrans.WriteWhitespace(vbNewLine)
+            '
             'NumPages
-            xmlTrans.WriteElementString(ELEMENT_NUMPAGES, transDoc.NumPages.ToString)
+            xmlTrans.WriteElementString(ELEMENT_NUMPAGES, mobjDocList.Item(pDocOrdPos).NumPages.ToString)
             xmlTrans.WriteWhitespace(vbNewLine)
-            'SourcePath
-            xmlTrans.WriteElementString(ELEMENT_SOURCEPATH, transDoc.SourcePath)
+            'TranType
+            xmlTrans.WriteElementString(ELEMENT_TRANTYPE, Me.TranType)
             xmlTrans.WriteWhitespace(vbNewLine)
-            'ImageFilePath
-            xmlTrans.WriteElementString(ELEMENT_IMAGEFILEPATH, transDoc.ImageFilePath)
+            'TranGUID
+            xmlTrans.WriteElementString(ELEMENT_TRANGUID, Me.TranGUID)
             xmlTrans.WriteWhitespace(vbNewLine)
-            'TextFilePath
-            xmlTrans.WriteElementString(ELEMENT_TEXTFILEPATH, transDoc.TextFilePath)
+            'ServerID
+            xmlTrans.WriteElementString(ELEMENT_SERVERID, ServerID.ToString)
             xmlTrans.WriteWhitespace(vbNewLine)
+            'ServerName
+            xmlTrans.WriteElementString(ELEMENT_SERVERNAME, ServerName)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'MachineName
+            xmlTrans.WriteElementString(ELEMENT_MACHINENAME, MachineName)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'TeamID
+            xmlTrans.WriteElementString(ELEMENT_TEAMID, TeamID)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'UploadDir
+            xmlTrans.WriteElementString(ELEMENT_UPLOADDIR, UploadDir)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'Source Path
+            xmlTrans.WriteElementString(ELEMENT_SOURCEPATH, mobjDocList.Item(pDocOrdPos).SourcePath)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            ' Comments
+            If pDocOrdPos = 0 Then
+                ' Package-wide values appear only in the file for document 0.
+                xmlTrans.WriteElementString(ELEMENT_COMMENTS, Me.Comments)
+                xmlTrans.WriteWhitespace(vbNewLine)
+            End If
+            'NotifyMessage
+            If pDocOrdPos = 0 Then
+                xmlTrans.WriteElementString(ELEMENT_NOTIFYMESSAGE, Me.NotificationMessage)
+                xmlTrans.WriteWhitespace(vbNewLine)
+            End If
+            'Fax forwarding information
+            If pDocOrdPos = 0 Then
+                xmlTrans.WriteElementString(ELEMENT_FORWARDASFAX, Me.ForwardAsFax.ToString)
+                xmlTrans.WriteElementString(ELEMENT_FAXDESTCODE, Me.FaxDestCode.ToString)
+                xmlTrans.WriteElementString(ELEMENT_FAXNUMBER, Me.FaxNumber)
+                xmlTrans.WriteElementString(ELEMENT_INCLUDECOVER, Me.IncludeCover.ToString)
+                xmlTrans.WriteElementString(ELEMENT_FAXSUBJECT, Me.FaxSubject)
+                xmlTrans.WriteElementString(ELEMENT_FAXTO, Me.FaxTo)
+                xmlTrans.WriteElementString(ELEMENT_FAXTOLOCATION, Me.FaxToLocation)
+                xmlTrans.WriteElementString(ELEMENT_FAXFROM, Me.FaxFrom)
+                xmlTrans.WriteElementString(ELEMENT_FAXCOMPANY, Me.FaxCompany)
+                xmlTrans.WriteElementString(ELEMENT_FAXDATE, Me.FaxDate.ToString)
+                xmlTrans.WriteElementString(ELEMENT_FAXMESSAGE, Me.FaxMessage)
+                xmlTrans.WriteElementString(ELEMENT_FAXPAGES, Me.FaxPages)
+                xmlTrans.WriteWhitespace(vbNewLine)
+            End If
+
+
+            ' Save the recip nodes 
+            If pDocOrdPos = 0 Then
+                ' FaxRecips is always written for document 0, even with no recipients. The reader's
+                ' path then finds no nodes rather than a missing section.
+                xmlTrans.WriteStartElement(ELEMENT_FAXRECIPS)
+                xmlTrans.WriteWhitespace(vbNewLine)
+
+                If Me.mobjFaxRecips.Count > 0 Then
+                    For intFaxRecip = 0 To Me.mobjFaxRecips.Count - 1
+                        objFaxRecipient = mobjFaxRecips.Item(intFaxRecip)
+                        xmlTrans.WriteStartElement(ELEMENT_FAXRECIP)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        xmlTrans.WriteElementString(ELEMENT_FAXRECIPDIALID, objFaxRecipient.DialID.ToString)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        xmlTrans.WriteElementString(ELEMENT_FAXRECIPGROUPNAME, objFaxRecipient.GroupName)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        xmlTrans.WriteElementString(ELEMENT_FAXRECIPPHONENUM, objFaxRecipient.PhoneNumber)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        xmlTrans.WriteElementString(ELEMENT_FAXRECIPNAME, objFaxRecipient.RecipientName)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        xmlTrans.WriteEndElement()
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                    Next
+                End If
+                xmlTrans.WriteEndElement()
+                xmlTrans.WriteWhitespace(vbNewLine)
+            End If
+
+            'Package File Path
+            xmlTrans.WriteElementString(ELEMENT_PACKAGEFILENAME, strPackageFileName)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'DocOrdPos
+            xmlTrans.WriteElementString(ELEMENT_DOCORDPOS, pDocOrdPos.ToString)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            ' Document List 
+            xmlTrans.WriteStartElement(ELEMENT_DOCLIST)
+            xmlTrans.WriteWhitespace(vbNewLine)
+
+            ' Every file carries the complete document list, with child order matching what LoadXMLDoc
+            ' reads by position.
+            For intRec = 0 To mobjDocList.Count - 1
+                transDoc = mobjDocList.Item(intRec)
+                xmlTrans.WriteStartElement(ELEMENT_DOCUMENT)
+                xmlTrans.WriteWhitespace(vbNewLine)
+                'Group FilePath
+                xmlTrans.WriteElementString(ELEMENT_GROUPFILEPATH, transDoc.GroupFilePath)
+                xmlTrans.WriteWhitespace(vbNewLine)
+                'CaptureType
+                xmlTrans.WriteElementString(ELEMENT_CAPTURETYPE, CStr(CInt(transDoc.CaptureType)))
+                xmlTrans.WriteWhitespace(vbNewLine)
+                'CaptureDate
+                xmlTrans.WriteElementString(ELEMENT_CAPTUREDATE, transDoc.CaptureDate.ToString)
+                xmlTrans.WriteWhitespace(vbNewLine)
+                'NumPages
+                xmlTrans.WriteElementString(ELEMENT_NUMPAGES, transDoc.NumPages.ToString)
+                xmlTrans.WriteWhitespace(vbNewLine)
+                'SourcePath
+                xmlTrans.WriteElementString(ELEMENT_SOURCEPATH, transDoc.SourcePath)
+                xmlTrans.WriteWhitespace(vbNewLine)
+                'ImageFilePath
+                xmlTrans.WriteElementString(ELEMENT_IMAGEFILEPATH, transDoc.ImageFilePath)
+                xmlTrans.WriteWhitespace(vbNewLine)
+                'TextFilePath
+                xmlTrans.WriteElementString(ELEMENT_TEXTFILEPATH, transDoc.TextFilePath)
+                xmlTrans.WriteWhitespace(vbNewLine)
+                'PrintStatus
+                xmlTrans.WriteElementString(ELEMENT_PRINTSTATUS, transDoc.PrintStatus)
+                xmlTrans.WriteWhitespace(vbNewLine)
+
+                xmlTrans.WriteEndElement()
+            Next
+
+            xmlTrans.WriteEndElement()
+            xmlTrans.WriteWhitespace(vbNewLine)
+
             'PrintStatus
-            xmlTrans.WriteElementString(ELEMENT_PRINTSTATUS, transDoc.PrintStatus)
+            xmlTrans.WriteElementString(ELEMENT_PRINTSTATUS, mobjDocList.Item(pDocOrdPos).PrintStatus)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'UploadFlag
+            xmlTrans.WriteElementString(ELEMENT_UPLOADFLAG, Me.Uploaded.ToString)
             xmlTrans.WriteWhitespace(vbNewLine)
 
-            xmlTrans.WriteEndElement()
-        Next
+            '********************************************************
+            ' Save Patients
+            '********************************************************
+            If ((pDocOrdPos = 0)) Then
+                'only please one batch on a fax as it can only have one cover page
+                'Re-capture collection into local var
+                pats = PatientList
 
-        xmlTrans.WriteEndElement()
-        xmlTrans.WriteWhitespace(vbNewLine)
+                ' Child order inside Patient is the positional order LoadXMLDoc reads, 0 HL7_VisitID
+                ' through 12 ExportFlag. CustomFields must stay after ExportFlag.
+                xmlTrans.WriteStartElement(ELEMENT_PATIENTS)
+                xmlTrans.WriteWhitespace(vbNewLine)
+                If pats.Count > 0 Then
+                    For intRec = 0 To pats.Count - 1
+                        'Re-capture object into temp var
+                        pat = pats.Item(intRec)
+                        xmlTrans.WriteStartElement(ELEMENT_PATIENT)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'HL7_VisitID
+                        xmlTrans.WriteElementString(ELEMENT_HL7VISITID, pat.HL7_VisitID.ToString)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'VisitID
+                        xmlTrans.WriteElementString(ELEMENT_VISITID, pat.VisitID.ToString)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'LastName
+                        xmlTrans.WriteElementString(ELEMENT_LASTNAME, pat.LastName)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'FirstName
+                        xmlTrans.WriteElementString(ELEMENT_FIRSTNAME, pat.FirstName)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'AccountNumber
+                        xmlTrans.WriteElementString(ELEMENT_ACCOUNTNUMBER, pat.AccountNumber)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'MRN
+                        xmlTrans.WriteElementString(ELEMENT_MRN, pat.MRN)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'DOB
+                        xmlTrans.WriteElementString(ELEMENT_DOB, pat.DOB.ToShortDateString)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'Payer
+                        xmlTrans.WriteElementString(ELEMENT_PAYER, pat.Payer)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'InsuranceID
+                        xmlTrans.WriteElementString(ELEMENT_INSURANCEID, pat.InsuranceID)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'Comments
+                        xmlTrans.WriteElementString(ELEMENT_COMMENTS, pat.Comments)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'AdmitDate
+                        xmlTrans.WriteElementString(ELEMENT_ADMITDATE, pat.AdmitDate.ToShortDateString)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'Page Range
+                        xmlTrans.WriteElementString(ELEMENT_PAGERANGE, pat.PageRange)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        'Export Flag
+                        xmlTrans.WriteElementString(ELEMENT_EXPORTFLAG, pat.IsToBeExported.ToString)
+                        xmlTrans.WriteWhitespace(vbNewLine)
 
-        'PrintStatus
-        xmlTrans.WriteElementString(ELEMENT_PRINTSTATUS, mobjDocList.Item(pDocOrdPos).PrintStatus)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'UploadFlag
-        xmlTrans.WriteElementString(ELEMENT_UPLOADFLAG, Me.Uploaded.ToString)
-        xmlTrans.WriteWhitespace(vbNewLine)
+                        'CustomFields
+                        xmlTrans.WriteStartElement(ELEMENT_CUSTOMFIELDS)
+                        xmlTrans.WriteWhitespace(vbNewLine)
 
-        '********************************************************
-        ' Save Patients
-        '********************************************************
-        If ((pDocOrdPos = 0)) Then
-            'only please one batch on a fax as it can only have one cover page
-            'Re-capture collection into local var
-            pats = PatientList
-
-            ' Child order inside Patient is the positional order LoadXMLDoc reads, 0 HL7_VisitID
-            ' through 12 ExportFlag. CustomFields must stay after ExportFlag.
-            xmlTrans.WriteStartElement(ELEMENT_PATIENTS)
-            xmlTrans.WriteWhitespace(vbNewLine)
-            If pats.Count > 0 Then
-                For intRec = 0 To pats.Count - 1
-                    'Re-capture object into temp var
-                    pat = pats.Item(intRec)
-                    xmlTrans.WriteStartElement(ELEMENT_PATIENT)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'HL7_VisitID
-                    xmlTrans.WriteElementString(ELEMENT_HL7VISITID, pat.HL7_VisitID.ToString)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'VisitID
-                    xmlTrans.WriteElementString(ELEMENT_VISITID, pat.VisitID.ToString)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'LastName
-                    xmlTrans.WriteElementString(ELEMENT_LASTNAME, pat.LastName)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'FirstName
-                    xmlTrans.WriteElementString(ELEMENT_FIRSTNAME, pat.FirstName)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'AccountNumber
-                    xmlTrans.WriteElementString(ELEMENT_ACCOUNTNUMBER, pat.AccountNumber)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'MRN
-                    xmlTrans.WriteElementString(ELEMENT_MRN, pat.MRN)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'DOB
-                    xmlTrans.WriteElementString(ELEMENT_DOB, pat.DOB.ToShortDateString)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'Payer
-                    xmlTrans.WriteElementString(ELEMENT_PAYER, pat.Payer)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'InsuranceID
-                    xmlTrans.WriteElementString(ELEMENT_INSURANCEID, pat.InsuranceID)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'Comments
-                    xmlTrans.WriteElementString(ELEMENT_COMMENTS, pat.Comments)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'AdmitDate
-                    xmlTrans.WriteElementString(ELEMENT_ADMITDATE, pat.AdmitDate.ToShortDateString)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'Page Range
-                    xmlTrans.WriteElementString(ELEMENT_PAGERANGE, pat.PageRange)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    'Export Flag
-                    xmlTrans.WriteElementString(ELEMENT_EXPORTFLAG, pat.IsToBeExported.ToString)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-
-                    'CustomFields
-                    xmlTrans.WriteStartElement(ELEMENT_CUSTOMFIELDS)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-
-                    If pat.CustomFields.Count > 0 Then
-                        For intCustomField = 0 To pat.CustomFields.Count - 1
-                            cust = pat.CustomFields.Item(intCustomField)
-                            xmlTrans.WriteStartElement(ELEMENT_CUSTOMFIELD)
-                            xmlTrans.WriteWhitespace(vbNewLine)
-                            '
-                            xmlTrans.WriteElementString(ELEMENT_FIELDID, cust.FieldID.ToString)
-                            xmlTrans.WriteWhitespace(vbNewLine)
-                            '
-                            xmlTrans.WriteElementString(ELEMENT_FIELDTYPE, cust.FieldType)
-                            xmlTrans.WriteWhitespace(vbNewLine)
-                            '
-                            xmlTrans.WriteElementString(ELEMENT_FIELDNAME, cust.FieldName)
-                            xmlTrans.WriteWhitespace(vbNewLine)
-                            '
-                            xmlTrans.WriteElementString(ELEMENT_DEFAULTVALUE, cust.DefaultValue)
-                            xmlTrans.WriteWhitespace(vbNewLine)
-                            '
-                            xmlTrans.WriteElementString(ELEMENT_REQUIRED, cust.Required.ToString)
-                            xmlTrans.WriteWhitespace(vbNewLine)
-                            '
-                            xmlTrans.WriteElementString(ELEMENT_ACTUALVALUE, cust.ActualValue)
-                            xmlTrans.WriteWhitespace(vbNewLine)
-                            xmlTrans.WriteEndElement()
-                            xmlTrans.WriteWhitespace(vbNewLine)
-                        Next
-                    End If
-                    xmlTrans.WriteEndElement()
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    ' End New Fields
+                        If pat.CustomFields.Count > 0 Then
+                            For intCustomField = 0 To pat.CustomFields.Count - 1
+                                cust = pat.CustomFields.Item(intCustomField)
+                                xmlTrans.WriteStartElement(ELEMENT_CUSTOMFIELD)
+                                xmlTrans.WriteWhitespace(vbNewLine)
+                                '
+                                xmlTrans.WriteElementString(ELEMENT_FIELDID, cust.FieldID.ToString)
+                                xmlTrans.WriteWhitespace(vbNewLine)
+                                '
+                                xmlTrans.WriteElementString(ELEMENT_FIELDTYPE, cust.FieldType)
+                                xmlTrans.WriteWhitespace(vbNewLine)
+                                '
+                                xmlTrans.WriteElementString(ELEMENT_FIELDNAME, cust.FieldName)
+                                xmlTrans.WriteWhitespace(vbNewLine)
+                                '
+                                xmlTrans.WriteElementString(ELEMENT_DEFAULTVALUE, cust.DefaultValue)
+                                xmlTrans.WriteWhitespace(vbNewLine)
+                                '
+                                xmlTrans.WriteElementString(ELEMENT_REQUIRED, cust.Required.ToString)
+                                xmlTrans.WriteWhitespace(vbNewLine)
+                                '
+                                xmlTrans.WriteElementString(ELEMENT_ACTUALVALUE, cust.ActualValue)
+                                xmlTrans.WriteWhitespace(vbNewLine)
+                                xmlTrans.WriteEndElement()
+                                xmlTrans.WriteWhitespace(vbNewLine)
+                            Next
+                        End If
+                        xmlTrans.WriteEndElement()
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        ' End New Fields
 
 
-                    xmlTrans.WriteEndElement()
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                Next
+                        xmlTrans.WriteEndElement()
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                    Next
+                End If
+                'Close Patients Node
+                xmlTrans.WriteEndElement()
+                xmlTrans.WriteWhitespace(vbNewLine)
             End If
-            'Close Patients Node
-            xmlTrans.WriteEndElement()
-            xmlTrans.WriteWhitespace(vbNewLine)
-        End If
 
-        '************************************************************************************
-        'Save notification list
-        '************************************************************************************
-        If pDocOrdPos = 0 Then
-            xmlTrans.WriteStartElement(ELEMENT_NOTIFYLIST)
-            xmlTrans.WriteWhitespace(vbNewLine)
-            If Me.NotificationList.Count > 0 Then
-                For intRec = 0 To Me.NotificationList.Count - 1
-                    objNotifyRecipient = Me.NotificationList.Item(intRec)
-                    xmlTrans.WriteStartElement(ELEMENT_NOTIFYRECIP)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    xmlTrans.WriteElementString(ELEMENT_NOTIFYRECIPID, objNotifyRecipient.RecipientID)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    xmlTrans.WriteElementString(ELEMENT_NOTIFYRECIPNAME, objNotifyRecipient.RecipientName)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    xmlTrans.WriteElementString(ELEMENT_NOTIFYRECIPTYPE, objNotifyRecipient.RecipientType)
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                    xmlTrans.WriteEndElement()
-                    xmlTrans.WriteWhitespace(vbNewLine)
-                Next
+            '************************************************************************************
+            'Save notification list
+            '************************************************************************************
+            If pDocOrdPos = 0 Then
+                xmlTrans.WriteStartElement(ELEMENT_NOTIFYLIST)
+                xmlTrans.WriteWhitespace(vbNewLine)
+                If Me.NotificationList.Count > 0 Then
+                    For intRec = 0 To Me.NotificationList.Count - 1
+                        objNotifyRecipient = Me.NotificationList.Item(intRec)
+                        xmlTrans.WriteStartElement(ELEMENT_NOTIFYRECIP)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        xmlTrans.WriteElementString(ELEMENT_NOTIFYRECIPID, objNotifyRecipient.RecipientID)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        xmlTrans.WriteElementString(ELEMENT_NOTIFYRECIPNAME, objNotifyRecipient.RecipientName)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        xmlTrans.WriteElementString(ELEMENT_NOTIFYRECIPTYPE, objNotifyRecipient.RecipientType)
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                        xmlTrans.WriteEndElement()
+                        xmlTrans.WriteWhitespace(vbNewLine)
+                    Next
+                End If
+                xmlTrans.WriteEndElement()
+                xmlTrans.WriteWhitespace(vbNewLine)
             End If
-            xmlTrans.WriteEndElement()
+
+            '************************************************************************************
+            'Write Image file path and insert binary data from image file
+            '************************************************************************************
+            strImageFilePath = mobjDocList.Item(pDocOrdPos).ImageFilePath
+            'ImageFilePath
+            xmlTrans.WriteElementString(ELEMENT_IMAGEFILEPATH, strImageFilePath)
             xmlTrans.WriteWhitespace(vbNewLine)
-        End If
 
-        '************************************************************************************
-        'Write Image file path and insert binary data from image file
-        '************************************************************************************
-        strImageFilePath = mobjDocList.Item(pDocOrdPos).ImageFilePath
-        'ImageFilePath
-        xmlTrans.WriteElementString(ELEMENT_IMAGEFILEPATH, strImageFilePath)
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-        ' ImageFileBuffer - send the data from the file
-        xmlTrans.WriteStartElement(ELEMENT_IMAGEFILEBUFFER)
-        ' Photo packages encode the in-memory image, and NETPrint writes an empty buffer. Other
-        ' types embed the file at strImageFilePath when it exists; otherwise the element stays
-        ' empty. An encoding error is logged and the element is still closed below, so the XML
-        ' stays well formed.
-        Try
-            Select Case CaptureType
-                Case skCaptureTypes.Photo
-                    imgData = Utilities.ImageToByteArray(mimgPhoto)
-                    xmlTrans.WriteBase64(imgData, 0, imgData.Length)
-                Case skCaptureTypes.NETPrint
-                    ' IGNORE THIS PAYLOAD - Package has been converted into a Document.
-                Case Else
-                    If System.IO.File.Exists(strImageFilePath) Then
-                        imgData = Utilities.GetFileBuffer(strImageFilePath)
+            ' ImageFileBuffer - send the data from the file
+            xmlTrans.WriteStartElement(ELEMENT_IMAGEFILEBUFFER)
+            ' Photo packages encode the in-memory image, and NETPrint writes an empty buffer. Other
+            ' types embed the file at strImageFilePath when it exists; otherwise the element stays
+            ' empty. An encoding error is logged and the element is still closed below, so the XML
+            ' stays well formed.
+            Try
+                Select Case CaptureType
+                    Case skCaptureTypes.Photo
+                        imgData = Utilities.ImageToByteArray(mimgPhoto)
                         xmlTrans.WriteBase64(imgData, 0, imgData.Length)
-                    End If
-            End Select
-        Catch ex As Exception
-            Dim fldVals As New LoggerFieldValues
-            fldVals.Add("File Path", strImageFilePath)
-            fldVals.Add("Action", "Encoding image file.")
-            mobjLog.WriteEntry(ex, fldVals)
+                    Case skCaptureTypes.NETPrint
+                        ' IGNORE THIS PAYLOAD - Package has been converted into a Document.
+                    Case Else
+                        If System.IO.File.Exists(strImageFilePath) Then
+                            imgData = Utilities.GetFileBuffer(strImageFilePath)
+                            xmlTrans.WriteBase64(imgData, 0, imgData.Length)
+                        End If
+                End Select
+            Catch ex As Exception
+                Dim fldVals As New LoggerFieldValues
+                fldVals.Add("File Path", strImageFilePath)
+                fldVals.Add("Action", "Encoding image file.")
+                mobjLog.WriteEntry(ex, fldVals)
+            End Try
+
+            xmlTrans.WriteEndElement()
+            xmlTrans.WriteWhitespace(vbNewLine)
+            Try
+                ' imgData is Nothing when no buffer was read, as with NETPrint or a missing file, and
+                ' Array.Clear then throws, which this Try absorbs. Otherwise the image bytes are
+                ' zeroed once they have been written.
+                Array.Clear(imgData, 0, imgData.Length)
+            Catch ex As Exception
+
+            End Try
+
+            strTextFilePath = mobjDocList.Item(pDocOrdPos).TextFilePath
+            xmlTrans.WriteElementString(ELEMENT_TEXTFILEPATH, strTextFilePath)
+            xmlTrans.WriteWhitespace(vbNewLine)
+            'TextFileBuffer
+            xmlTrans.WriteStartElement(ELEMENT_TEXTFILEBUFFER)
+            Try
+                ' The text buffer is filled only when the text file exists; otherwise the element is
+                ' empty.
+                If System.IO.File.Exists(strTextFilePath) Then
+                    imgData = Utilities.GetFileBuffer(strTextFilePath)
+                    xmlTrans.WriteBase64(imgData, 0, imgData.Length)
+                End If
+            Catch ex As Exception
+                Dim fldVals As New LoggerFieldValues
+                fldVals.Add("File Path", strTextFilePath)
+                fldVals.Add("Action", "Encoding text file.")
+                mobjLog.WriteEntry(ex, fldVals)
+            End Try
+
+            xmlTrans.WriteEndElement()
+            xmlTrans.WriteWhitespace(vbNewLine)
+
+
+
+            '********************************************************
+            ' Close saveDoc element
+            '********************************************************
+            xmlTrans.WriteEndElement()
+            xmlTrans.WriteWhitespace(vbNewLine)
+
+            '********************************************************
+            ' Close payload element
+            '********************************************************
+            xmlTrans.WriteEndElement()
+            xmlTrans.WriteWhitespace(vbNewLine)
+            ' WriteEndDocument closes any elements still open, and Close releases the file.
+            xmlTrans.WriteEndDocument()
+
+            'finally flush, commit, and close file
+            xmlTrans.Flush()
+        Finally
+            xmlTrans.Close()
         End Try
-
-        xmlTrans.WriteEndElement()
-        xmlTrans.WriteWhitespace(vbNewLine)
-        Try
-            ' imgData is Nothing when no buffer was read, as with NETPrint or a missing file, and
-            ' Array.Clear then throws, which this Try absorbs. Otherwise the image bytes are
-            ' zeroed once they have been written.
-            Array.Clear(imgData, 0, imgData.Length)
-        Catch ex As Exception
-
-        End Try
-
-        strTextFilePath = mobjDocList.Item(pDocOrdPos).TextFilePath
-        xmlTrans.WriteElementString(ELEMENT_TEXTFILEPATH, strTextFilePath)
-        xmlTrans.WriteWhitespace(vbNewLine)
-        'TextFileBuffer
-        xmlTrans.WriteStartElement(ELEMENT_TEXTFILEBUFFER)
-        Try
-            ' The text buffer is filled only when the text file exists; otherwise the element is
-            ' empty.
-            If System.IO.File.Exists(strTextFilePath) Then
-                imgData = Utilities.GetFileBuffer(strTextFilePath)
-                xmlTrans.WriteBase64(imgData, 0, imgData.Length)
-            End If
-        Catch ex As Exception
-            Dim fldVals As New LoggerFieldValues
-            fldVals.Add("File Path", strTextFilePath)
-            fldVals.Add("Action", "Encoding text file.")
-            mobjLog.WriteEntry(ex, fldVals)
-        End Try
-
-        xmlTrans.WriteEndElement()
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-
-
-        '********************************************************
-        ' Close saveDoc element
-        '********************************************************
-        xmlTrans.WriteEndElement()
-        xmlTrans.WriteWhitespace(vbNewLine)
-
-        '********************************************************
-        ' Close payload element
-        '********************************************************
-        xmlTrans.WriteEndElement()
-        xmlTrans.WriteWhitespace(vbNewLine)
-        ' WriteEndDocument closes any elements still open, and Close releases the file.
-        xmlTrans.WriteEndDocument()
-
-        'finally flush, commit, and close file
-        xmlTrans.Flush()
-        xmlTrans.Close()
     End Function
 
     Private Sub ResolveGUID()
