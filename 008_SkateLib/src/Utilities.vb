@@ -268,7 +268,7 @@ Public Class Utilities
     ''' </summary>
     Public Shared Function GetFileBuffer(ByVal pFile As String) As Byte()
         Dim lBuffer() As Byte
-        Dim lStream As System.IO.Stream
+        Dim lStream As System.IO.Stream = Nothing
         Try
             lStream = System.IO.File.Open(pFile, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
             ReDim lBuffer(lStream.Length - 1)
@@ -279,6 +279,8 @@ Public Class Utilities
             lStream = Nothing
             Return lBuffer
         Catch ex As Exception
+        Finally
+            If lStream IsNot Nothing Then lStream.Close()
         End Try
     End Function
     ''' <summary>
