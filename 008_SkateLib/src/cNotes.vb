@@ -51,12 +51,17 @@ Public Class cNotes
 
         Dim intCounter As Integer = 0
         Dim intNewIndex As Integer = -1
-        ' The new array is one shorter, so exactly one note in the list must share pNote's NoteID.
+        Dim intMatch As Integer = -1
+        For intCounter = 0 To Count - 1
+            If intMatch = -1 AndAlso maNotes(intCounter).NoteID = pNote.NoteID Then intMatch = intCounter
+        Next
+        If intMatch = -1 Then Exit Sub
+        ' The new array is one shorter, so only the first note sharing pNote's NoteID is removed.
         Dim astrNotes(Count - 2) As cNote
 
         For intCounter = 0 To Count - 1
-            ' Notes keep their order, and the matching one is skipped.
-            If maNotes(intCounter).NoteID <> pNote.NoteID Then
+            ' Notes keep their order, and the first matching one is skipped.
+            If intCounter <> intMatch Then
                 intNewIndex = intNewIndex + 1
                 astrNotes(intNewIndex) = maNotes(intCounter)
             End If
