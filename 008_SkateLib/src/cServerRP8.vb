@@ -78,6 +78,7 @@ Public Class cServerRP8
         mobjTeams = New cTeamList
         mobjNotifyList = New cNotifyList
         mobjCustomFields = New cCustomFields
+        mobjPayerList = New cPayerList
         mobjFaxRecips = New cFaxRecips
         mobjFaxFavorites = New cFaxRecips
         mobjBlackList = New cBlackList
