@@ -174,11 +174,17 @@ Public Class cUser
         End Set
     End Property
     Public Function Load(ByVal pRHAID As String, ByVal connectionString As String) As Boolean
-        ' Replaces this object's connection with a newly opened one. mobjServerList keeps the
-        ' connection it was built with.
+        ' Runs Load on a newly opened connection, which is closed afterwards; this object's own
+        ' connection is then restored. mobjServerList keeps the connection it was built with.
+        Dim objPrevConn As SqlClient.SqlConnection = mobjDBConn
         mobjDBConn = New SqlClient.SqlConnection(connectionString)
-        mobjDBConn.Open()
-        Return Load(pRHAID)
+        Try
+            mobjDBConn.Open()
+            Return Load(pRHAID)
+        Finally
+            mobjDBConn.Close()
+            mobjDBConn = objPrevConn
+        End Try
     End Function
     Public Function Load(ByVal pRHAID As String) As Boolean
         Dim flgRV As Boolean = False
@@ -223,7 +229,7 @@ Public Class cUser
             End If
         Catch ex As Exception
             flgRV = False
-            mobjLog.WriteEntry(ex, Nothing)
+            If mobjLog IsNot Nothing Then mobjLog.WriteEntry(ex, Nothing)
         End Try
         ' Placed outside the Try so the reader is closed after a failure too. It must be closed
         ' before the next command, because a SqlConnection allows only one open reader unless MARS
@@ -258,7 +264,7 @@ Public Class cUser
                 ' Servers added before the error stay in the list and still go through the
                 ' fax-cert step below.
                 flgRV = False
-                mobjLog.WriteEntry(ex, Nothing)
+                If mobjLog IsNot Nothing Then mobjLog.WriteEntry(ex, Nothing)
             End Try
             Utilities.CloseDataReader(pRdr)
         End If
@@ -417,7 +423,7 @@ Public Class cUser
         ' beginning.
         pMS.Seek(0, SeekOrigin.Begin)
         pMS.Read(bytOut, 0, CInt(pMS.Length))
-        strOut = System.Text.Encoding.ASCII.GetString(bytOut, 0, bytOut.Length)
+        strOut = System.Text.Encoding.UTF8.GetString(bytOut, 0, bytOut.Length)
 
         ' Closing the writer also closes pMS, so the bytes are read out first.
         pXML.Close()
