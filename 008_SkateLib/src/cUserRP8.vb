@@ -437,7 +437,7 @@ Public Class cUserRP8
             End If
         Catch excError As Exception
             rtnVal = False
-            mobjLog.WriteEntry(excError, Nothing)
+            If Not mobjLog Is Nothing Then mobjLog.WriteEntry(excError, Nothing)
         End Try
         ' Closed outside the Try so the reader is released whether or not the query threw.
         Utilities.CloseDataReader(rstData)
@@ -475,7 +475,7 @@ Public Class cUserRP8
                 ' A failure here marks the load as failed. Servers added before the error stay in
                 ' the list and are still loaded below.
                 rtnVal = False
-                mobjLog.WriteEntry(excError, Nothing)
+                If Not mobjLog Is Nothing Then mobjLog.WriteEntry(excError, Nothing)
             End Try
             Utilities.CloseDataReader(rstData)
         End If
@@ -540,7 +540,7 @@ Public Class cUserRP8
             rtnVal = (intResults > 0)
 
         Catch excError As Exception
-            mobjLog.WriteEntry(excError, Nothing)
+            If Not mobjLog Is Nothing Then mobjLog.WriteEntry(excError, Nothing)
             rtnVal = False
         End Try
 
@@ -1099,8 +1099,8 @@ Public Class cUserRP8
         ' can return any bytes.
         ms.Seek(0, SeekOrigin.Begin)
         ms.Read(bytUserStream, 0, CInt(ms.Length))
-        ' The bytes are decoded as ASCII, not UTF-8.
-        mstrUserXMLOutput = System.Text.Encoding.ASCII.GetString(bytUserStream, 0, bytUserStream.Length)
+        ' The bytes are decoded as UTF-8, matching the writer's encoding.
+        mstrUserXMLOutput = System.Text.Encoding.UTF8.GetString(bytUserStream, 0, bytUserStream.Length)
 
         ' Closed only after the bytes are copied, because closing the writer also closes the
         ' memory stream.
