@@ -65,16 +65,19 @@ Module basUtilities
 
     Public Function GetPDFPageCount(ByVal pPDFPath As String) As Integer
         Dim rVal As Integer = 0
-        Dim pdfDoc As Doc
+        Dim pdfDoc As Doc = Nothing
         Try
             pdfDoc = New Doc()
             pdfDoc.Read(pPDFPath)
             rVal = pdfDoc.PageCount
-            pdfDoc.Clear()
-            pdfDoc.Dispose()
         Catch ex As Exception
             ' A PDF that cannot be read also reports zero pages.
             rVal = 0
+        Finally
+            If pdfDoc IsNot Nothing Then
+                pdfDoc.Clear()
+                pdfDoc.Dispose()
+            End If
         End Try
         Return rVal
     End Function
