@@ -608,7 +608,7 @@ Public Class Patient
         pMemoryStream.Seek(0, System.IO.SeekOrigin.Begin)
         pMemoryStream.Read(bytOutput, 0, CType(pMemoryStream.Length, Integer))
 
-        pXML = System.Text.Encoding.ASCII.GetString(bytOutput, 0, bytOutput.Length)
+        pXML = System.Text.Encoding.UTF8.GetString(bytOutput, 0, bytOutput.Length)
 
         ' Closing the writer also closes the MemoryStream, so the bytes have to be copied out
         ' before this line.

@@ -476,9 +476,9 @@ Public Class cUserHDT
         ' The writer leaves the stream position at the end, so it is rewound before reading.
         mobjStream.Seek(0, IO.SeekOrigin.Begin)
         mobjStream.Read(mbytKeyArray, 0, CInt(mobjStream.Length))
-        ' The bytes are UTF-8 but are decoded as ASCII, so each non-ASCII byte becomes "?". A name
-        ' such as "José" comes out as "Jos??".
-        mstrHDTXML = System.Text.Encoding.ASCII.GetString(mbytKeyArray, 0, mbytKeyArray.Length)
+        ' The bytes are decoded as UTF-8, the writer's encoding, so a name such as "José" keeps its
+        ' accent.
+        mstrHDTXML = System.Text.Encoding.UTF8.GetString(mbytKeyArray, 0, mbytKeyArray.Length)
         ' Closing the writer also closes the MemoryStream, so this must stay after the bytes have
         ' been copied out.
         mobjXMLWriter.Close()
