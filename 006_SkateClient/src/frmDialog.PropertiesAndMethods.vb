@@ -157,10 +157,10 @@ Partial Public Class frmDialog
             Return mobjCustomFields
         End Get
         Set(ByVal Value As cCustomFields)
-            mobjCustomFields = Value
             ' The old custom field controls are removed before new ones are built, so fields from
             ' a previous server never remain.
             DestroyCustomFieldDisplay()
+            mobjCustomFields = Value
             BuildCustomFieldDisplay()
         End Set
     End Property
