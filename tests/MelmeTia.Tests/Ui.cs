@@ -214,7 +214,7 @@ namespace MelmeTia.Tests
 
         public static Controls.RecordingInfoControl Listed(TraceVoiceMain main, string trackingNumber)
         {
-            return main.recordingInfoControlsCollection.FirstOrDefault(c => c.TrackingNumber == trackingNumber && c.Parent != null);
+            return main.recordingInfoControlsCollection.ToArray().FirstOrDefault(c => c.TrackingNumber == trackingNumber && c.Parent != null);
         }
 
         /// <summary>Selects the listed recording as a click on its tracking number does, and waits for its data.</summary>
