@@ -236,7 +236,7 @@ Public Class frmPhoto
     'PURPOSE: Find the patient associated with this photo,
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Sub Search()
-        Dim objDialog As New frmSearchResults
+        Dim objDialog As frmSearchResults
         Dim objPatient As SkateLib.Patient
         Dim objSearch As SkateLib.Patient
         Dim objUL As SkateLib.Patients
@@ -285,10 +285,15 @@ Public Class frmPhoto
         ' Several matches need the user to pick one; a single match is taken without asking.
         If objUL.Count > 1 Then
             'We have to resolve which patient is the right one
-            objDialog.Initialize(objUL)
-            objDialog.ShowDialog(Me)
-            If objDialog.Canceled Then Exit Sub
-            objPatient = objDialog.SelectedPatient
+            objDialog = New frmSearchResults
+            Try
+                objDialog.Initialize(objUL)
+                objDialog.ShowDialog(Me)
+                If objDialog.Canceled Then Exit Sub
+                objPatient = objDialog.SelectedPatient
+            Finally
+                objDialog.Dispose()
+            End Try
         Else
             objPatient = objUL.Item(0)
         End If
