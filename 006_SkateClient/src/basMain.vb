@@ -1433,7 +1433,7 @@ Module basMain
 
 			If gflgLoggingOn Then
 				lvnFields = New SkateLib.LoggerFieldValues
-				lvnFields.Add("Package File", If(currPack IsNot Nothing, currPack.PackageFilePath, pPackageFilePath))
+				lvnFields.Add("Package File", pPackageFilePath)
 				If currPack IsNot Nothing Then lvnFields.Add("TrackNo", currPack.TrackNo.ToString)
 				gobjLog.WriteEntry(ex, lvnFields)
 			End If
@@ -1464,7 +1464,7 @@ Module basMain
 			If gflgLoggingOn Then
 				lvnFields = New SkateLib.LoggerFieldValues
 				lvnFields.Add("URL", gobjCurrentUser.WSURL)
-				lvnFields.Add("Package File", If(currPack IsNot Nothing, currPack.PackageFilePath, pPackageFilePath))
+				lvnFields.Add("Package File", pPackageFilePath)
 				If currPack IsNot Nothing Then lvnFields.Add("TrackNo", currPack.TrackNo.ToString)
 				gobjLog.WriteEntry(ex, lvnFields)
 			End If
@@ -1514,7 +1514,7 @@ Module basMain
 				' silent and the file stays in the failover folder for the next retry.
 				If gflgLoggingOn Then
 					lvnFields = New SkateLib.LoggerFieldValues
-					lvnFields.Add("Package File", If(currPack IsNot Nothing, currPack.PackageFilePath, pPackageFilePath))
+					lvnFields.Add("Package File", pPackageFilePath)
 					lvnFields.Add("Failure Path", failoverPath)
 					If currPack IsNot Nothing Then lvnFields.Add("TrackNo", currPack.TrackNo.ToString)
 					gobjLog.WriteEntry(ex, lvnFields)
