@@ -15,7 +15,7 @@ namespace LandaRen.Core.Servers
         public string GetPeerIP(int serverID)
         {
             var da = new ASAServerDataAccess(ConnectionString);
-            return da.GetServerStatus(serverID);
+            return da.GetPeerIP(serverID);
         }
 
         public string GetServerStatus(int serverID)

@@ -25,7 +25,7 @@ namespace LandaRen.Core.Servers.DataAccess
 
         #region Helper Functions
 
-        private string GetPeerIP(int serverID)
+        public string GetPeerIP(int serverID)
         {
             using (var conn = new SqlConnection(ConnectionString))
             {
