@@ -89,7 +89,7 @@ namespace LandaRen.Core.CustomFields
 								FieldID = userCustomFields.FieldID,
 							    IsRequired = userCustomFields.Required,
 								Label = userCustomFields.FieldName,
-								RecordType = userCustomFields.RecordType
+								RecordType = userCustomFields.IsRecordTypeNull() ? string.Empty : userCustomFields.RecordType
 							};
 				entry.SetFieldType(userCustomFields.FieldType);
 				if(!userCustomFields.IsDefaultValueNull())
