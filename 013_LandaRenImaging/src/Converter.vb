@@ -64,9 +64,11 @@ Public Class Converter
                 End If
                 oImage.Frame = iImage
                 ' A landscape frame that is no taller than the page gets a rect of its own
-                ' height.
+                ' height; any other frame gets the full page height back.
                 If oImage.Width > oImage.Height And oImage.Height <= dblHeight Then
                     oDoc.Rect.Height = oImage.Height
+                Else
+                    oDoc.Rect.Height = dblHeight
                 End If
                 oDoc.AddImageObject(oImage, False)
             Next
