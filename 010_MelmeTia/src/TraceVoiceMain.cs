@@ -2394,7 +2394,7 @@ namespace MelmeTia
             {
                 string sessionToken = Encryption.DecryptString(traceService.GetUserSession(Encryption.EncryptString(formUserObj.CurrentUser.UserID)));
                 Utility.AddToDiagnosticsLog("Inside radMenuItemViewHelp_Click method encryptedResponse received from web service at:" + traceService.Url);
-                System.Diagnostics.Process.Start(Uri.EscapeUriString(string.Format("http://support.example/MyTrace?Token={0}&SID={1}", sessionToken.Replace("{", string.Empty).Replace("}", string.Empty), formUserObj.CurrentServer.ServerID.ToString())));
+                System.Diagnostics.Process.Start(Uri.EscapeUriString(string.Format("https://support.example/MyTrace?Token={0}&SID={1}", sessionToken.Replace("{", string.Empty).Replace("}", string.Empty), formUserObj.CurrentServer.ServerID.ToString())));
             }
             catch (Exception ex)
             {
