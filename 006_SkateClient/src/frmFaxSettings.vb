@@ -47,8 +47,8 @@ Public Class frmFaxSettings
 
         txtFaxNumber.Text = mobjSkateItem.FaxNumber
 
-        ' This raises CheckedChanged, which copies the value onto the package right away and
-        ' enables the cover sheet group.
+        ' This raises CheckedChanged, which enables the cover sheet group. The package takes the
+        ' value only in cmdOK_Click, so Cancel leaves it as it was.
         chkIncludeCover.Checked = mobjSkateItem.IncludeCover
 
         txtSubject.Text = mobjSkateItem.FaxSubject
@@ -85,7 +85,6 @@ Public Class frmFaxSettings
 
     Private Sub chkIncludeCover_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkIncludeCover.CheckedChanged
         mainForm.ActivityLapse = 0
-        mobjSkateItem.IncludeCover = chkIncludeCover.Checked()
         gbCoversheet.Enabled = chkIncludeCover.Checked()
     End Sub
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
