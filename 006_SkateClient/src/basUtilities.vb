@@ -620,7 +620,8 @@ Module basUtilities
 		sw.Close()
 	End Sub
 	''' <summary>
-	''' Same order as EncryptFile: the file is deleted first, then the decrypted text is written.
+	''' The contents are decrypted before the file is deleted, so a file that does not decrypt is left
+	''' as it was; then the decrypted text is written.
 	''' </summary>
 	Public Sub DecryptFile(filePath As String)
 		Dim sr As New System.IO.StreamReader(filePath)
@@ -628,9 +629,9 @@ Module basUtilities
 
 		contents = sr.ReadToEnd
 		sr.Close()
-		System.IO.File.Delete(filePath)
-
 		contents = Decrypt(contents)
+
+		System.IO.File.Delete(filePath)
 
 		Dim sw As New System.IO.StreamWriter(filePath)
 		sw.Write(contents)

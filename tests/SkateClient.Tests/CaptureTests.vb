@@ -199,6 +199,15 @@ Public Class CaptureTests
     End Sub
 
     <Fact>
+    Public Sub APackageFileThatDoesNotDecryptIsKeptAsItWas()
+        Dim path As String = IO.Path.Combine(gobjSettings.WorkingFolder, "plain-package.xml")
+        File.WriteAllText(path, "<SkateItem/>")
+        Assert.ThrowsAny(Of FormatException)(Sub() DecryptFile(path))
+        Assert.Equal("<SkateItem/>", File.ReadAllText(path))
+        File.Delete(path)
+    End Sub
+
+    <Fact>
     Public Sub TrackNumberBlockIsFetchedAndUsed()
         Dim server As cServer = gobjCurrentUser.ServerList.DefaultServer
         Dim counter As String = Path.Combine(mobjEnv.Root, "data", "tncounter.txt")
