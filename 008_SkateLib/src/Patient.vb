@@ -483,6 +483,8 @@ Public Class Patient
         With pobjPatient
             .AccountNumber = AccountNumber
             .AdmitDate = AdmitDate
+            .AssignedPages = AssignedPages
+            .Comments = Comments
             ' Custom fields go through their own Clone instead of sharing the collection reference
             ' with the source.
             .CustomFields = CustomFields.Clone()
@@ -493,7 +495,12 @@ Public Class Patient
             .IsToBeExported = IsToBeExported
             .LastName = LastName
             .MRN = MRN
+            .PageRange = PageRange
+            .PatientIndex = PatientIndex
             .Payer = Payer
+            .RHAID = RHAID
+            .ServerID = ServerID
+            .SiteID = SiteID
             .VisitID = VisitID
 
 

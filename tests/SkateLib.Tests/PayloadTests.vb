@@ -38,6 +38,19 @@ Public Class PayloadTests
     End Sub
 
     <Fact>
+    Public Sub PatientCloneKeepsTheCommentsPagesAndOrigin()
+        Dim pat As New Patient(11, 22, "Doe", "Jane", "A-9", "M-1", New Date(1970, 5, 6), New Date(2020, 1, 2), "Payer", "INS", "S1")
+        pat.Comments = "Allergic to latex"
+        pat.PageRange = "1-2"
+        pat.AssignedPages = "1,2"
+        pat.PatientIndex = 3
+        pat.ServerID = 4
+        pat.RHAID = "1001"
+        Dim copy As Patient = pat.Clone()
+        Assert.Equal({"Allergic to latex", "1-2", "1,2", "3", "4", "1001", "S1"}, {copy.Comments, copy.PageRange, copy.AssignedPages, copy.PatientIndex.ToString, copy.ServerID.ToString, copy.RHAID, copy.SiteID})
+    End Sub
+
+    <Fact>
     Public Sub NoteXmlRoundTrip()
         Dim id As Guid = Guid.NewGuid
         Dim note As New cNote(id, 3, "U1", "Subject", "Body text")
