@@ -27,6 +27,22 @@ namespace RenbeTra.Tests
 		}
 
 		[Fact]
+		public void AFramesOnlyFormatTakesAMaximumDuration()
+		{
+			TimeSpanEditor editor = new TimeSpanEditor();
+			editor.Format = TimeSpanEditor.TimeSpanEditorFormat.Custom;
+			editor.CustomFormat = "v25";
+			editor.MaxDuration = TimeSpan.FromHours(1);
+			using (new Host(editor))
+			{
+				editor.Focus();
+				editor.SelectFirstEditableField();
+				Host.Type(editor, "05");
+				Assert.Equal(TimeSpan.FromSeconds(0.2), editor.Value);
+			}
+		}
+
+		[Fact]
 		public void LatitudeAndLongitudeTypedIntoLatLongEditor()
 		{
 			LatLongEditor editor = new LatLongEditor();

@@ -261,10 +261,9 @@ namespace RenbeTra.SmartFieldPackEditor.Duration
                     // the format.
                     m_PrecisionField.MaxValue = (int)max.Ticks;
                 }
-                else
+                else if (m_DayField != null)
                 {
-                    // Reached when none of the other fields leads, so it assumes a day field
-                    // exists.
+                    // A format with none of these fields, such as frames alone, gets no limit.
                     m_DayField.MaxValue = (int)max.TotalDays;
                     m_DayField.MaxChars = ((int)max.TotalDays).ToString().Length;
                 }
