@@ -272,7 +272,7 @@ namespace MelmeTia
                 // ReSharper disable once InconsistentNaming
                 else if (proxyType == ProxyEnum.CustomAnonymousProxy)
                 {
-                    proxyServer = string.Empty;
+                    proxyServer = settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyServerName.ToString(), string.Empty);
                     userName = string.Empty;
                     password = string.Empty;
                 }
@@ -333,6 +333,10 @@ namespace MelmeTia
                 SettingsManager settingsMgr = new SettingsManager(SettingsManager.AppSettingsPath);
 
                 string remoteFileUrl = settingsMgr.GetSetting(UserSettingsEnum.LocalWebServiceUrl.ToString(), String.Empty);
+                if (string.IsNullOrEmpty(remoteFileUrl))
+                {
+                    remoteFileUrl = settingsMgr.GetSetting(ApplicationSettingsEnum.HostedWebServiceUrl.ToString(), Utility.GetDefaultHostedWebServiceUrl());
+                }
                 ProxyEnum proxyType = (ProxyEnum)settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyType.ToString(), (int)ProxyEnum.Default);
                 string proxyServer = settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyServerName.ToString(), String.Empty);
                 string userName = Encryption.DecryptString(settingsMgr.GetSetting(ApplicationSettingsEnum.ProxyUserName.ToString(), String.Empty));

@@ -47,6 +47,35 @@ namespace MelmeTia.Tests
         }
 
         [Fact]
+        public void AnAnonymousProxyReachesTheServiceThroughTheProxyServerSet()
+        {
+            Settings(ApplicationSettingsEnum.ProxyType, (int)ProxyEnum.CustomAnonymousProxy, ApplicationSettingsEnum.ProxyServerName, "http://127.0.0.1:3128");
+            System.Reflection.FieldInfo instance = typeof(Utility).GetField("serviceInstance", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static);
+            instance.SetValue(null, null);
+            try
+            {
+                Assert.Equal(new System.Uri("http://127.0.0.1:3128/"), ((System.Net.WebProxy)Utility.GetWebServiceInstance().Proxy).Address);
+            }
+            finally
+            {
+                instance.SetValue(null, null);
+            }
+        }
+
+        [Fact]
+        public void TheUpdaterFileTakesTheHostedUrlWhenNoUrlOfTheUserIsSet()
+        {
+            Sta(() =>
+            {
+                Settings(ApplicationSettingsEnum.HostedWebServiceUrl, Url);
+                new SettingsManager(SettingsManager.AppSettingsPath).SaveSetting(UserSettingsEnum.LocalWebServiceUrl.ToString(), string.Empty);
+                Start("jdoe", "the quick brown fox jumps");
+                string line = System.IO.File.ReadAllLines(System.IO.Path.Combine(Utility.AppDirectory.FullName, "tracevoice.dat"))[0];
+                Assert.StartsWith("WSURL=" + new System.Uri(Url).GetLeftPart(System.UriPartial.Authority) + "/", line);
+            });
+        }
+
+        [Fact]
         public void ChangingThePassphraseEnforcesItsLengthAndLogsInWithTheNewOne()
         {
             Sta(() =>
