@@ -1512,11 +1512,10 @@ Public Class SkatePackage
         Dim capType As Integer = 0
 
         '* * * * * * Setup file name based on ordinal position of doc  * * * * * * * * * * * * * * * * *
-        If ((pDocOrdPos = 0) Or (mCaptureType = skCaptureTypes.NETPrint)) Then
+        If (pDocOrdPos = 0) Then
             ' Based on doc ordinal position
             strPackageFilePath = PackageFilePath
-            ' Document 0, and every document of a NETPrint package, uses the base package path and
-            ' name unchanged.
+            ' Document 0 uses the base package path and name unchanged.
             strPackageFileName = PackageFileName
             '-----------------------------------------------------
         Else

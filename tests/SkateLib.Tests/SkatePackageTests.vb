@@ -66,6 +66,24 @@ Public Class SkatePackageTests
     End Sub
 
     <Fact>
+    Public Sub NetPrintPackageKeepsAFileForEachDocument()
+        Using dir As New TempFolder
+            Dim log As New Logger(dir.Path, 100)
+            Dim pkg As New SkatePackage(dir.Path, log)
+            pkg.CaptureType = SkatePackage.skCaptureTypes.NETPrint
+            pkg.DocumentList.Add(New CaptureDoc(WriteGroupFile(dir, "letter", 1, {1})))
+            pkg.DocumentList.Add(New CaptureDoc(WriteGroupFile(dir, "report", 1, {2})))
+            pkg.PatientList.Add().LastName = "Doe"
+
+            pkg.Save()
+
+            Assert.NotEqual(pkg.DocumentList.Item(0).PackageFilePath, pkg.DocumentList.Item(1).PackageFilePath)
+            Dim back As New SkatePackage(dir.Path, pkg.DocumentList.Item(0).PackageFilePath, log)
+            Assert.Equal("Doe", back.PatientList.Item(0).LastName)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PhotoAssignmentPackageEmbedsItsPhoto()
         Using dir As New TempFolder
             Dim log As New Logger(dir.Path, 100)
