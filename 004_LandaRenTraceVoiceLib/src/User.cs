@@ -211,9 +211,7 @@ namespace LandaRen.TraceVoice.Lib
         /// <param name="userID">The User's Unique ID</param>
         public static FileInfo GetUserLoginCacheFileName(string userID)
         {
-            // This path is built from UserDirectory rather than the per-user folder, and userID is
-            // not used in it.
-            return new FileInfo(Path.Combine(UserDirectory.FullName, "login.enc"));
+            return new FileInfo(Path.Combine(GetUserRootFolder(userID).FullName, "login.enc"));
         }
 
         /// <summary>
